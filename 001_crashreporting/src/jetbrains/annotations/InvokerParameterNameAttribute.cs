@@ -1,0 +1,22 @@
+using System;
+
+namespace crashreporting.jetbrains.annotations
+{
+  /// <summary>
+  /// Indicates that the function argument should be string literal and match one 
+  /// of the parameters of the caller function. 
+  /// </summary>
+  /// <example>
+  /// <code>
+  /// public void Foo(string param)
+  /// {
+  ///   if (param == null)
+  ///     throw new ArgumentNullException("par"); // Warning: Cannot resolve symbol
+  /// }
+  /// </code>
+  /// </example>
+  [AttributeUsage(AttributeTargets.Parameter, AllowMultiple = false, Inherited = true)]
+  public sealed class InvokerParameterNameAttribute : Attribute
+  {
+  }
+}
