@@ -11,6 +11,7 @@ namespace crashreporting
 		/// Automatically send all error reports immediately.
 		/// </summary>
 		AlwaysSend = 0,
+		SendAutomatically = AlwaysSend,
 
 		/// <summary>
 		/// Automatically discard and ignore all error reports.

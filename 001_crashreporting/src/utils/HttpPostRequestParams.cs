@@ -77,11 +77,11 @@ namespace crashreporting.utils
         foreach (var kvp in m_values)
         {
           // All plain fields are written before any file.
-          requestStream.Write(boundaryBytes);
+          requestStream.Write(boundaryBytes, 0, boundaryBytes.Length);
           var template = string.Format(
             "Content-Disposition: form-data; name=\"{0}\"\r\n\r\n{1}", kvp.Key, kvp.Value);
           var header = Encoding.UTF8.GetBytes(template);
-          requestStream.Write(header);
+          requestStream.Write(header, 0, header.Length);
         }
 
       if (m_files.Count > 0)
@@ -91,19 +91,20 @@ namespace crashreporting.utils
 
         foreach (var kvp in m_files)
         {
-          requestStream.Write(boundaryBytes);
+          requestStream.Write(boundaryBytes, 0, boundaryBytes.Length);
           var fileReqHeader = string.Format(
             "Content-Disposition: form-data; name=\"{0}\"; filename=\"{1}\"\r\nContent-Type: {2}\r\n\r\n",
             kvp.Key, kvp.Value.RemoteFileName, kvp.Value.ContentMimeType
           );
-          requestStream.Write(Encoding.UTF8.GetBytes(fileReqHeader));
+          var fileReqHeaderBytes = Encoding.UTF8.GetBytes(fileReqHeader);
+          requestStream.Write(fileReqHeaderBytes, 0, fileReqHeaderBytes.Length);
 
           System.IO.Stream localFileStream = null;
           try
           {
             localFileStream = kvp.Value.OpenStreamFunc();
             int bytesRead;
-            while ((bytesRead = localFileStream.Read(buffer)) != 0)
+            while ((bytesRead = localFileStream.Read(buffer, 0, buffer.Length)) != 0)
               requestStream.Write(buffer, 0, bytesRead);
           }
           finally
@@ -116,7 +117,8 @@ namespace crashreporting.utils
       }
 
       // The closing delimiter adds "--" after the boundary; closing the stream completes the body.
-      requestStream.Write(Encoding.ASCII.GetBytes("\r\n--" + boundary + "--\r\n"));
+      var closingBytes = Encoding.ASCII.GetBytes("\r\n--" + boundary + "--\r\n");
+      requestStream.Write(closingBytes, 0, closingBytes.Length);
       requestStream.Close();
     }
 
