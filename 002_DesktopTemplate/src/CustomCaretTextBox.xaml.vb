@@ -215,7 +215,7 @@ Partial Public Class CustomCaretTextBox
     ''' </summary>
     Private Sub bw_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bw.DoWork
         ' Wait until all item is rendered...
-        Threading.Thread.Sleep(100)
+        System.Threading.Thread.Sleep(100)
     End Sub
 
     Private Sub bw_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bw.RunWorkerCompleted
