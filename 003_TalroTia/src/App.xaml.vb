@@ -270,6 +270,7 @@ Implements MicrosoftEx.Shell.ISingleInstanceApp
 
         ' Set up custom startup URI
         StartupUri = New System.Uri("Windows\HomeWindow2.xaml", UriKind.Relative)
+        Resources = CType(LoadComponent(New System.Uri("App.xaml", UriKind.Relative)), ResourceDictionary)
 
     End Sub
 

@@ -839,7 +839,7 @@ Partial Public Class ArcControl
 
         Else
 
-            If GlobalFunctions.ToolBoxCursorHelper.CursorType = "PathTool" Then
+            If GlobalFunctions.ToolBoxCursorHelper(False) = "PathTool" Then
                 Me.Cursor = New Cursor(New IO.MemoryStream(My.Resources.Cursors_Pencil_Target_Anim))
             Else
                 Me.Cursor = Nothing
@@ -1258,6 +1258,21 @@ Partial Public Class ArcControl
 
         End If
 
+    End Function
+
+    Public Sub DisposeOfArcControl()
+        RemoveHandler GlobalFunctions.GlobalEventThingy.NodeMovingStarted, AddressOf GlobalEvents_Instance_NodeMovingStarted
+        RemoveHandler GlobalFunctions.GlobalEventThingy.NodeMovingStopped, AddressOf GlobalEvents_Instance_NodeMovingStopped
+        RemoveHandler GlobalFunctions.GlobalEventThingy.DisplaySettings_PathShowEndCapChanged, AddressOf Me.GlobalEvents_DisplaySettings_PathShowEndCapChanged
+        BindingOperations.ClearAllBindings(Me)
+    End Sub
+
+    Private Shared Function PointsAlongALine(ByVal pt As Point, ByVal pt2 As Point, ByVal count As Integer) As Point()
+        Dim pts(Math.Max(count, 0) - 1) As Point
+        For i As Integer = 1 To count
+            pts(i - 1) = pt + (pt2 - pt) * (i / count)
+        Next
+        Return pts
     End Function
 
     Public Sub RemoveArrowDashes()

@@ -764,6 +764,11 @@ Partial Public Class EllipseControl
         End If
     End Sub
 
+    Public Sub DisposeOfEllipseControl()
+        RemoveHandler GlobalFunctions.GlobalEventThingy.ActivePoiListChanged, AddressOf GlobalEvents_Instance_ActivePoiListChanged
+        BindingOperations.ClearAllBindings(Me)
+    End Sub
+
 #Region "Constructor"
     Public Sub New()
         InitializeComponent()

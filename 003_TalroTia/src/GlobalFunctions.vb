@@ -151,6 +151,7 @@ Module GlobalFunctions
     Public OpenFileDialogFilter_Images As String = "Image Files (*.BMP;*.JPG;*.JPEG;*.GIF;*.PNG;*.DIB;*.JPE;*.TIF;*.TIFF)|*.BMP;*.JPG;*.JPEG;*.GIF;*.PNG;*.DIB;*.JPE;*.TIF;*.TIFF"
     Public IsOpenFileDialogOpen As Boolean = False
 
+    <System.Runtime.CompilerServices.Extension()>
     Public Function ToObservableCollection(Of T)(ByVal coll As IEnumerable(Of T)) As ObservableCollection(Of T)
         Dim c As New ObservableCollection(Of T)
         For Each e As Object In coll
@@ -513,7 +514,7 @@ LTryAgain:
         End If
         IsDoingEvents = True
         Try
-            Application.Current.Dispatcher.Invoke(New Action(Sub()
+            Application.Current.Dispatcher.Invoke(New System.Action(Sub()
                                                                  IsDoingEvents = False
                                                              End Sub), System.Windows.Threading.DispatcherPriority.Background, Nothing)
         Catch ex As Exception

@@ -589,7 +589,7 @@ Public Sub findInterSects()
         Return True
     End Function
 
-    Public Function RemoveArc(ByVal ArcToRemove As Arc) As Boolean
+    Public Function RemoveArc(ByVal ArcToRemove As Arc, Optional ByVal AlsoDeleteOpositeArc As Boolean = True) As Boolean
         If ArcToRemove Is Nothing Then Return False
 
         ' The arc is dropped from both the outgoing and incoming lists of both end nodes, so it is
@@ -601,7 +601,7 @@ Public Sub findInterSects()
             ArcToRemove.EndNode.OutgoingArcs.Remove(ArcToRemove)
             ArcToRemove.EndNode.IncomingArcs.Remove(ArcToRemove)
 
-            If Not IsNothing(ArcToRemove.oppositeArc) Then
+            If AlsoDeleteOpositeArc AndAlso Not IsNothing(ArcToRemove.oppositeArc) Then
                 ArcToRemove.oppositeArc.StartNode.OutgoingArcs.Remove(ArcToRemove.oppositeArc)
                 ArcToRemove.oppositeArc.StartNode.IncomingArcs.Remove(ArcToRemove.oppositeArc)
                 ArcToRemove.oppositeArc.EndNode.OutgoingArcs.Remove(ArcToRemove.oppositeArc)

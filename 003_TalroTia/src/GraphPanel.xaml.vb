@@ -25,9 +25,9 @@ Partial Public Class GraphPanel
 
     'Undo Redo
     Private WithEvents UndoRedoManager As New UndoRedo
-    Public Event EnableDisableUndoRedoFeature As EnableDisableUndoRedoFeatureEventHandler
-    Public Event MapImageChanged As MapImageChangedEventHandler
-    Public Event IsSavedChanged As IsSavedChangedEventHandler
+    Public Event EnableDisableUndoRedoFeature(ByVal CanUndo As Boolean, ByVal CanRedo As Boolean)
+    Public Event MapImageChanged()
+    Public Event IsSavedChanged(ByVal IsSaved As Boolean)
 
     'for splitting arcs with nodes
     Private tempN1 As Node = Nothing
@@ -65,7 +65,7 @@ Partial Public Class GraphPanel
     Private selectedArcs As New List(Of ArcControl)
     Private WithEvents SplitArcsBW As BackgroundWorker
 
-    Public Event ZoomChanged As ZoomChangedEventHandler
+    Public Event ZoomChanged(ByVal NewValue As Double)
 
     Private MapImageSet As Boolean = False
     Public MapImageUpdated As Boolean = False
@@ -436,32 +436,5 @@ Partial Public Class GraphPanel
             End If
         End If
     End Sub
-
-    Friend WithEvents root As GraphPanel
-    Friend WithEvents GraphPanel_1 As System.Windows.Controls.Grid
-    Friend WithEvents ImageMap As System.Windows.Controls.Image
-    Friend WithEvents ScrollViewer1 As ScrollViewerEx
-    Friend WithEvents VertScrollGrid As System.Windows.Controls.Grid
-    Friend WithEvents ScrollViewer2 As ScrollViewerEx
-    Friend WithEvents HorScrollGrid As System.Windows.Controls.Grid
-    Friend WithEvents MyBusyIndicator As Xceed.Wpf.Toolkit.BusyIndicator
-    Friend WithEvents lblBusyIsects As System.Windows.Controls.TextBlock
-    Friend WithEvents lblBusyLoading As System.Windows.Controls.TextBlock
-    Friend WithEvents ZoomControl1 As WPFExtensions.Controls.ZoomControl
-    Friend WithEvents ImageBorder As System.Windows.Shapes.Rectangle
-    Friend WithEvents ZoomControlContentBase As System.Windows.Controls.Canvas
-    Friend WithEvents ArcsPanel As Global.TalroTia.CanvasEx
-    Friend WithEvents NodesPanel As Global.TalroTia.CanvasEx
-    Friend WithEvents NodeIconsPanel As System.Windows.Controls.Canvas
-    Friend WithEvents TempPanel As System.Windows.Controls.Canvas
-    Friend WithEvents PathPanel As System.Windows.Controls.Canvas
-    Friend WithEvents FlagsPanel As System.Windows.Controls.Canvas
-    Friend WithEvents imgStartFlag As System.Windows.Controls.Image
-    Friend WithEvents imgEndFlag As System.Windows.Controls.Image
-    Friend WithEvents Border_SelectBox As System.Windows.Controls.Border
-    Friend WithEvents Border_EraserBox As System.Windows.Controls.Border
-    Friend WithEvents TglBtnRouteTest As System.Windows.Controls.Primitives.ToggleButton
-    Friend WithEvents Button1 As System.Windows.Controls.Button
-    Friend WithEvents Button2 As System.Windows.Controls.Button
 
 End Class

@@ -552,7 +552,7 @@ Partial Public Class HomeWindow2
 
             ' If the image cannot be loaded, MapImage stays Nothing while the path is still
             ' recorded.
-            Dim MyBI As BitmapImage = ImagePathToBitmapImage(ofd.FileName)
+            Dim MyBI As BitmapImage = Imaging.ImagePathToBitmapImage(ofd.FileName)
 
             If IsNothing(MyBI) = False Then
                 ' WPF sizes a bitmap in device-independent units, PixelHeight * 96 / dpi. A 1000
@@ -650,8 +650,8 @@ Partial Public Class HomeWindow2
     Dim ofd As New OpenFileDialog(Of OpenImageWindow)()
     Public Property IgnoreKeyStrokes As Boolean = False
 
-    Private TrialStatusUpdateTimer As New DispatcherTimer()
-    Private UserInfoUpdateTimer As New DispatcherTimer()
+    Private WithEvents TrialStatusUpdateTimer As New DispatcherTimer()
+    Private WithEvents UserInfoUpdateTimer As New DispatcherTimer()
     Private sw As New System.Diagnostics.Stopwatch
 
 

@@ -511,7 +511,7 @@ Partial Public Class HomeWindow2
                         .cboCatLists.IsDropDownOpen = True '<~~ allows comboBox to load first
                         ' Where(...)(0) throws if no list has SelectedPoiListId. IndexOf gives -1
                         ' when that list is not in Items, which clears the selection.
-                        .cboCatLists.SelectedIndex = .cboCatLists.Items.IndexOf(PoiLists.Where(Function(pl) pl.PoiListId = SelectedPoiListId)(0))
+                        .cboCatLists.SelectedIndex = .cboCatLists.Items.IndexOf(PoiLists.Where(Function(pl) pl.IsActive)(0))
                         .cboCatLists.IsDropDownOpen = False '<~~ once loaded we close it
                     End With
                 End If

@@ -56,7 +56,7 @@ Partial Public Class HomeWindow2
         If nupValue.HasValue Then
             Dim info = CurrentlySelectedBuilding.AllowedFloorNumbers.Where( _
                     Function(c)
-                        Return c.num = nupValue
+                        Return c.number = nupValue
                     End Function).ElementAtOrDefault(0)
             ' IsNewFloorNumInValid holds the result of this check for later use.
             If info.frozen OrElse info.used Then
@@ -162,7 +162,7 @@ Partial Public Class HomeWindow2
         If ChildWindow_NewCampusMap.DialogResult = True Then
             Dim tbi As New CampusMapToolBoxItem(True)
             Dim imgSource As BitmapSource = Nothing
-            Dim bitmap As BitmapImage = ImagePathToBitmapImage(ofd.FileName)
+            Dim bitmap As BitmapImage = Imaging.ImagePathToBitmapImage(ofd.FileName)
             ' Width and Height are in device-independent units, so they differ from the pixel size
             ' when the image DPI is not 96. For example, a 300 dpi image 1200 px wide has Width
             ' 384. The 2-unit tolerance allows for rounding. Rebuilding the bitmap at 96 dpi makes

@@ -83,7 +83,6 @@ Partial Public Class HomeWindow2
 
 #Region "Variables"
     Private WithEvents bwStateChanged As BackgroundWorker
-    Private IgnoreKeyStrokes As Boolean
 #End Region
 
 
@@ -111,8 +110,6 @@ Partial Public Class HomeWindow2
 #End Region
 
 #Region "Dates/Trial Version etc"
-    Private WithEvents TrialStatusUpdateTimer As DispatcherTimer
-    Private WithEvents UserInfoUpdateTimer As DispatcherTimer
 #End Region
 
 #Region "DestsWindow"
@@ -121,53 +118,9 @@ Partial Public Class HomeWindow2
 #End Region
 
 #Region "Loading and other state"
-    Private LastDir As String
-    Private prevPID As Integer
-    Private IsNewFloorNumInValid As Boolean
-    Private InvalidCharacters As Char()
-    Private IsProcessingMessage As Boolean
-    Private ReZoomCnt As Integer
     Private prevZoomedNode As EllipseControl
 #End Region
 
-#Region "Controls"
-    Friend WithEvents root As HomeWindow2
-    Friend WithEvents rootGrid As System.Windows.Controls.Grid
-    Friend WithEvents ImageNotFoundRenderSource As System.Windows.Controls.Grid
-    Friend WithEvents MyBusyIndicator As Xceed.Wpf.Toolkit.BusyIndicator
-    Friend WithEvents lblPleaseWait As System.Windows.Controls.TextBlock
-    Friend WithEvents lblLoadingProject As System.Windows.Controls.TextBlock
-    Friend WithEvents lblSavingProject As System.Windows.Controls.TextBlock
-    Friend WithEvents lblLoadingElevatorEditor As System.Windows.Controls.TextBlock
-    Friend WithEvents lblReloadingBuilding As System.Windows.Controls.TextBlock
-    Friend WithEvents baseGrid As System.Windows.Controls.Grid
-    Friend WithEvents ColDef_NavPanel As System.Windows.Controls.ColumnDefinition
-    Friend WithEvents ColDef_GraphPanel As System.Windows.Controls.ColumnDefinition
-    Friend WithEvents Menu1 As System.Windows.Controls.Menu
-    Friend WithEvents mnuFile As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuOpenProject As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuSaveProject As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuViewWeb As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuExit As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuEdit As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuUndo As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuRedo As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuProject As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuReloadProject As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuDisplay As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuDisplayDefaults As System.Windows.Controls.MenuItem
-    Friend WithEvents btnDisplayDefaults As System.Windows.Controls.Button
-    Friend WithEvents LineOptionsMenuControl1 As LineOptionsMenuControl
-    Friend WithEvents mnuManageUsers As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuPoiManager As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuDestManager As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuHelp As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuShowHelp As System.Windows.Controls.MenuItem
-    Friend WithEvents mnuShowAbout As System.Windows.Controls.MenuItem
-    Friend WithEvents lblCurZoom As System.Windows.Controls.TextBlock
-    Friend WithEvents OutlookBar1 As Odyssey.Controls.OutlookBar
-    Friend WithEvents OutlookSection1 As Odyssey.Controls.OutlookSection
-#End Region
 
 
     ''' <summary>

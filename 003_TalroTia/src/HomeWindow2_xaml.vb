@@ -241,7 +241,7 @@ Partial Public Class HomeWindow2
 
             ' A WPF element can have only one parent. Adding the panel to GraphGrid while it is
             ' still inside another panel would throw, so it is detached first.
-            If IsNothing(sender.MyGraphPanel.Parent) = False Then sender.MyGraphPanel.Parent.Children.Remove(sender.MyGraphPanel)
+            If IsNothing(sender.MyGraphPanel.Parent) = False Then CType(sender.MyGraphPanel.Parent, Panel).Children.Remove(sender.MyGraphPanel)
 
             GraphGrid.Children.Add(sender.MyGraphPanel)
 
@@ -289,7 +289,7 @@ Partial Public Class HomeWindow2
             AddHandler sender.MyGraphPanel.EnableDisableUndoRedoFeature, AddressOf GraphPanel_EnableDisableUndoRedoFeature
             sender.MyGraphPanel.AddNodeInfoPopUpControlHandlers()
 
-            If IsNothing(sender.MyGraphPanel.Parent) = False Then sender.MyGraphPanel.Parent.Children.Remove(sender.MyGraphPanel)
+            If IsNothing(sender.MyGraphPanel.Parent) = False Then CType(sender.MyGraphPanel.Parent, Panel).Children.Remove(sender.MyGraphPanel)
 
             GraphGrid.Children.Add(sender.MyGraphPanel)
 
@@ -468,6 +468,13 @@ Partial Public Class HomeWindow2
     End Sub
 
 #End Region
+
+    Private Sub ThreadStarter()
+        Dispatcher.Invoke(Sub()
+                              Dim FloorOffsets As List(Of FloorOffset) = MyProjectData.GetOffsetsListAndImagesList(GlobalFunctions.CurrentlySelectedBuilding)(0)
+                              MyProjectData.LoadMergedFloorsProject(BuildingsAndFloors_ToolBox1, MyProjectData.GetMergedMapsXml_Integers(MyProjectData.ProjectToXmlDoc.OuterXml, FloorOffsets), FloorOffsets)
+                          End Sub)
+    End Sub
 
 #Region "GraphGridHelper"
 

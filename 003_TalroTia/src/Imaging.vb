@@ -293,7 +293,7 @@ Public Class Imaging
     ''' <summary>
     ''' The debugger steps over this method.
     ''' </summary>
-    <Diagnostics.DebuggerStepThrough()> _
+    <DebuggerStepThrough()> _
     Public Shared Function ImagePathToBitmapImage(ByVal ImgPath As String) As Windows.Media.Imaging.BitmapImage
         ' Unlike ImageToByteArray, this method has no outer Try, so file and decode errors reach
         ' the caller.

@@ -19,7 +19,7 @@ Public Class InfoBarControl
     Private WithEvents timer As New DispatcherTimer
     Private IgnoreMouse As Boolean = False
 
-    Const PART_Border As String = "PART_Border"
+    Friend Const PART_Border As String = "PART_Border"
 
     Private Property Border As Border
 

@@ -118,6 +118,18 @@ Partial Friend NotInheritable Class MySettings
     <Global.System.Configuration.UserScopedSettingAttribute(), _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
      Global.System.Configuration.DefaultSettingValueAttribute("")> _
+    Public Property LastCartographerInitials() As String
+        Get
+            Return CType(Me("LastCartographerInitials"), String)
+        End Get
+        Set(ByVal value As String)
+            Me("LastCartographerInitials") = value
+        End Set
+    End Property
+
+    <Global.System.Configuration.UserScopedSettingAttribute(), _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+     Global.System.Configuration.DefaultSettingValueAttribute("")> _
     Public Property LockedBuildings() As String
         Get
             Return CType(Me("LockedBuildings"), String)

@@ -68,7 +68,7 @@ Public Class NagScreenControl
 
     Private Sub btnFree_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnFree.Click
         ' The dialog result is set before listeners of BtnFreeClicked run.
-        TalroTia.HomeWindow2.Instance.ChildWindow_NagScreen.DialogResult = False
+        HomeWindow2.Instance.ChildWindow_NagScreen.DialogResult = False
         RaiseEvent BtnFreeClicked()
     End Sub
 End Class

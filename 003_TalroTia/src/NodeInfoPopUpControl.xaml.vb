@@ -247,7 +247,7 @@ Public Class NodeInfoPopUpControl
     End Sub
 
     Private Sub bwSleep_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bwSleep.DoWork
-        Threading.Thread.Sleep(500)
+        System.Threading.Thread.Sleep(500)
     End Sub
 
     Private Sub bwSleep_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bwSleep.RunWorkerCompleted

@@ -458,7 +458,7 @@ Partial Public Class ProjectData
         Dim NewSerializedDisplaySettings As String = ""
         If Not String.IsNullOrEmpty(OriginalSerializedDisplaySettings) Then
             GlobalDisplaySettings.IsNodeBorderThicknessFrozen = True
-            NewSerializedDisplaySettings = Newtonsoft.Json.JsonConvert.SerializeObject(GlobalDisplaySettings()) 'string format for database
+            NewSerializedDisplaySettings = Newtonsoft.Json.JsonConvert.SerializeObject(GlobalDisplaySettings) 'string format for database
             GlobalDisplaySettings.IsNodeBorderThicknessFrozen = False
             If OriginalSerializedDisplaySettings <> NewSerializedDisplaySettings Then
                 ProjectIsDirty = False
@@ -658,7 +658,7 @@ Partial Public Class ProjectData
     Private Sub SaveBuildingXmlToDataBase(ByVal btbi As BuildingToolBoxItem)
         Dim bo As Object() = Me.GetOffsetsListAndImagesList(btbi)
         Dim FloorOffsets As List(Of FloorOffset) = bo(0)
-        Dim XmlDoc As XmlDocument = Me.ProjectToXml(False)
+        Dim XmlDoc As XmlDocument = Me.ProjectToXmlDoc()
         Dim ProjectXmlStr As String = XmlDoc.OuterXml
 
         Dim FinalXmlStr As String = Me.GetMergedMapsXml_Integers(ProjectXmlStr, FloorOffsets)

@@ -8,11 +8,6 @@ Imports System.Linq
 
 Partial Public Class ProjectData
     Implements INotifyPropertyChanged
-    ''' <summary>
-    ''' Every lock call goes through this client. A Nothing client makes those calls throw, and they
-    ''' are caught and turned into False or Nothing.
-    ''' </summary>
-    Private Property _RENTETORWebService As RENTETORWebService.RENTETORSoapClient
 #Region "Uploading"
     ''' <summary>
     ''' Returns only the floor element's OuterXml, with no XML declaration. DataBaseId is written
@@ -244,7 +239,7 @@ Partial Public Class ProjectData
         myXmlDocument.AppendChild(XmlRoot)
 
         Dim xmlCategoryList As XmlElement = myXmlDocument.CreateElement("CategoryList")
-        Dim CurrentCategory = From category In GlobalFunctions.PoiLists Where category.IsCurrent = True
+        Dim CurrentCategory = From category In GlobalFunctions.PoiLists Where category.IsActive = True
         ' Indexing a VB query calls ElementAtOrDefault, so with no current category this yields
         ' Nothing instead of throwing, and the value is written as "". The query is evaluated
         ' again on each index.

@@ -147,7 +147,7 @@ Partial Public Class ProjectData
 
     Private Sub UnFreezeIds()
         ' Only updateable ids are pushed back. Buildings pass -1 as the parent id.
-        Dim filterItems = From f As IdInfo In HomeWindow2.Instance.XPanderPanel1.Campus_ToolBox1.BuildingsAndFloors_ToolBox1.AllowedBuildingIds Where f.Updateable
+        Dim filterItems = From f As IdInfo In HomeWindow2.Instance.XPanderPanel1.Campus_ToolBox1.BuildingsAndFloors_ToolBox1.AllowedBuildingIds Where f.frozen
 
         For Each item As IdInfo In filterItems
             GlobalFunctions.CurrentProjectData.PushItemIdUsed(LockedItemType.Building, -1, item.id, True)
@@ -159,7 +159,7 @@ Partial Public Class ProjectData
             If TypeOf item Is BuildingToolBoxItem Then
                 Dim btbi As BuildingToolBoxItem = item
 
-                Dim filterFloorItems = From f As IdInfo In btbi.AllowedFloorIds Where f.Updateable
+                Dim filterFloorItems = From f As IdInfo In btbi.AllowedFloorIds Where f.frozen
 
                 For Each item2 In filterFloorItems
                     ' Floor ids are pushed with their building's id as the parent.

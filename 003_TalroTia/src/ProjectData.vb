@@ -10,17 +10,15 @@ Partial Public Class ProjectData
 
     Dim BuildingsAndFloorsToolBox As BuildingsAndFloors_ToolBox
 
-    Public Shared Property Instance As ProjectData
     Private WithEvents _RENTETORWebService As New RENTETORWebService.RENTETORSoapClient("RENTETORSoap")
 
     Private WithEvents bw_Download As BackgroundWorker
     Private WithEvents bw_Upload As BackgroundWorker
     Private _xmlDataStr As String = ""
 
-    Public Event ProjectLoaded(_ProjectData As ProjectData)
-    Public Event MergedFloorsProjectLoaded(_ProjectData As ProjectData)
-    Public Event UiUpdateRequested()
-    Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
+    Public Event ProjectLoaded As ProjectLoadedEventHandler
+    Public Event MergedFloorsProjectLoaded As MergedFloorsProjectLoadedEventHandler
+    Public Event UiUpdateRequested As UiUpdateRequestedEventHandler
 
     Public IsProjectLoaded As Boolean = False
     Public IsEmptyProject As Boolean = False
@@ -60,10 +58,10 @@ Partial Public Class ProjectData
     ''' changes.
     ''' </summary>
     Private Sub GroupsList_CollectionChanged(sender As Object, e As Specialized.NotifyCollectionChangedEventArgs) Handles _GroupsList.CollectionChanged
-        GroupsList = _GroupsList.OrderBy(Function(grp) grp.Dname).ToObservableCollection
+        GroupsList = _GroupsList.OrderBy(Function(grp) grp.Name).ToObservableCollection
     End Sub
     Private Sub DepartmentsList_CollectionChanged(sender As Object, e As Specialized.NotifyCollectionChangedEventArgs) Handles _DepartmentsList.CollectionChanged
-        DepartmentsList = _DepartmentsList.OrderBy(Function(grp) grp.Dname).ToObservableCollection
+        DepartmentsList = _DepartmentsList.OrderBy(Function(grp) grp.Name).ToObservableCollection
     End Sub
 
     Private _ProjectCategoryListName As String = ""
@@ -74,7 +72,7 @@ Partial Public Class ProjectData
         Private Set(value As String)
             _ProjectCategoryListName = value
             ' Runs once the chosen list has loaded, to announce the new active category list.
-            Dim onLoaded As Action = Sub() PoiListLoaded()
+            Dim onLoaded As System.Action = Sub() PoiListLoaded()
             ' A name that matches no list activates nothing here, so LoadPoiList then gets
             ' Nothing.
             If Not String.IsNullOrEmpty(value) Then
@@ -99,7 +97,6 @@ Partial Public Class ProjectData
         GlobalEventThingy.Raise_ActivePoiListChanged_Event()
     End Sub
 
-    Public Property OriginalSerializedDisplaySettings As String
     Public Property HasActiveCategoryListChanged As Boolean
 
     Public ReadOnly Property IsProjectSaved As Boolean

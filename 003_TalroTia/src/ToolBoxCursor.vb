@@ -78,24 +78,24 @@ Public Class ToolBoxCursor
                 If value Is Cursors.Arrow Then
                     NodeCursor = Cursors.Hand
                     ArcCursor = NodeCursor
-                ElseIf (ActiveTool() = "PathTool") Then
+                ElseIf (_ActiveTool = "PathTool") Then
                     NodeCursor = Pencil_Target_Anim
                     ArcCursor = NodeCursor
-                ElseIf ActiveTool() = "DestinationTool" Then
+                ElseIf _ActiveTool = "DestinationTool" Then
                     NodeCursor = starFinger
                     ' For this tool only nodes get a distinct hover cursor; arcs keep the tool
                     ' cursor.
                     ArcCursor = value
-                ElseIf ActiveTool() = "PoiTool" Then
+                ElseIf _ActiveTool = "PoiTool" Then
                     NodeCursor = pushpin_Target_Anim
                     ArcCursor = value
-                ElseIf ActiveTool() = "EraserTool" Then
+                ElseIf _ActiveTool = "EraserTool" Then
                     NodeCursor = eraser_Target_Anim
                     ArcCursor = NodeCursor
-                ElseIf ActiveTool() = "RouteTestTool" Then
+                ElseIf _ActiveTool = "RouteTestTool" Then
                     NodeCursor = routeHand
                     ArcCursor = value
-                ElseIf ActiveTool() = "NodeArcInfoTool" Then
+                ElseIf _ActiveTool = "NodeArcInfoTool" Then
                     NodeCursor = streetHand
                     ArcCursor = NodeCursor
                 Else : NodeCursor = Nothing
@@ -139,7 +139,7 @@ Public Class ToolBoxCursor
     ''' isFromToolBox marks a user pick in the toolbox. Other callers may pass "Revert" to return to
     ''' that last pick.
     ''' </summary>
-    Public Property ActiveTool(Optional isFromToolBox As Boolean = False) As String
+    Default Public Property ActiveTool(isFromToolBox As Boolean) As String
         Get
             Return _ActiveTool
         End Get

@@ -279,7 +279,7 @@ Public Class UndoRedo
                 ' A WPF element can have only one parent, so it is detached before
                 ' Children.Add, which would otherwise throw.
                 If IsNothing(ac.Parent) = False Then
-                    ac.Parent.Children.Remove(ac)
+                    CType(ac.Parent, Panel).Children.Remove(ac)
                 End If
 
                 dr.GraphPanel.ArcsPanel.Children.Add(ac)
@@ -291,7 +291,7 @@ Public Class UndoRedo
             Next
 
             If IsNothing(El.Parent) = False Then
-                El.Parent.Children.Remove(El)
+                CType(El.Parent, Panel).Children.Remove(El)
             End If
 
             dr.GraphPanel.NodesPanel.Children.Add(El)
@@ -309,7 +309,7 @@ Public Class UndoRedo
         ' and were restored above.
         For Each ac As ArcControl In dr.ArcControlList
             If IsNothing(ac.Parent) = False Then
-                ac.Parent.Children.Remove(ac)
+                CType(ac.Parent, Panel).Children.Remove(ac)
             End If
 
             dr.GraphPanel.ArcsPanel.Children.Add(ac)
@@ -428,7 +428,7 @@ Public Class UndoRedo
 
         For Each ac As ArcControl In ar.ArcControlList
             If IsNothing(ac.Parent) = False Then
-                ac.Parent.Children.Remove(ac)
+                CType(ac.Parent, Panel).Children.Remove(ac)
             End If
 
             ar.GraphPanel.ArcsPanel.Children.Add(ac)

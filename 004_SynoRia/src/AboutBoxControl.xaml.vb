@@ -13,6 +13,7 @@ Public Class AboutBoxControl
     Dim NewestVersion As PlotterVersion
     Dim IsFirstTime_DataChanged As Boolean = True
     Dim isUpdateAvailable As Boolean = False
+    Private WithEvents ApplicationInfo As XmlDataProvider
 
 #End Region
 
@@ -44,6 +45,7 @@ Public Class AboutBoxControl
 
         ' This call is required by the designer.
         InitializeComponent()
+        ApplicationInfo = CType(Resources("ApplicationInfo"), XmlDataProvider)
 
         ' Add any initialization after the InitializeComponent() call.
         Dim appinfo = Me.ApplicationInfo
@@ -96,7 +98,7 @@ Public Class AboutBoxControl
         Dim tryVersion As Version = Nothing
         ' TryParse leaves tryVersion as Nothing when the server string is not a version, so that
         ' case reports up to date.
-        Version.TryParse(NewestVersion.Version, tryVersion)
+        System.Version.TryParse(NewestVersion.Version, tryVersion)
         ' Versions compare part by part, so "2.10" is newer than "2.9".
         If Not IsNothing(tryVersion) AndAlso tryVersion > v Then
             ' Only Yes installs; No and Cancel both do nothing.

@@ -8,7 +8,7 @@ Imports System.Windows.Input
 Public Class ArcControlCollection
     Implements INotifyPropertyChanged
 #Region " Properties "
-    Public Property MyList As New List(Of Controls.ArcControl)
+    Public Property MyList As New List(Of ArcControl)
 
     Public Event DeleteRequested(ByVal sender As ArcControlCollection)
 
@@ -184,7 +184,7 @@ Public Class ArcControlCollection
     ''' Stores the caller's list rather than a copy, so later changes to that list change what the
     ''' aggregates report.
     ''' </summary>
-    Public Sub New(ByVal L As List(Of Controls.ArcControl))
+    Public Sub New(ByVal L As List(Of ArcControl))
         MyList = L
     End Sub
 #End Region

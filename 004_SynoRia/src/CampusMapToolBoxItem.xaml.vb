@@ -150,7 +150,7 @@ Public Class CampusMapToolBoxItem
     Private LastDir As String = ""
     Private Sub TextBox1_GotKeyboardFocus(sender As Object, e As KeyboardFocusChangedEventArgs) Handles TextBox1.GotKeyboardFocus
         ' The open dialog is shown only through the size-warning window's callback.
-        HomeWindow2.Instance.ShowChildWindow_ImgSizeWarn(New Action(AddressOf ShowOpenImageDialog))
+        HomeWindow2.Instance.ShowChildWindow_ImgSizeWarn(New System.Action(AddressOf ShowOpenImageDialog))
     End Sub
 
     Private Sub ShowOpenImageDialog()
@@ -187,7 +187,7 @@ Public Class CampusMapToolBoxItem
             Dim PathToImageFile As String = openFileDialog.FileName
             Me.MyGraphPanel.MapImagePath = PathToImageFile
             Dim bs As BitmapSource = Nothing
-            Dim img As BitmapImage = ImagePathToBitmapImage(PathToImageFile)
+            Dim img As BitmapImage = Imaging.ImagePathToBitmapImage(PathToImageFile)
 
             If Not IsNothing(img) Then
                 ' This re-encodes when the size in device-independent units differs from the pixel

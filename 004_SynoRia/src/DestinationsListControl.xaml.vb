@@ -34,7 +34,7 @@ Public Class DestinationsListControl
             cell.SetBinding(FrameworkElement.ToolTipProperty, tempBinding)
         End If
 
-        Dim expRow = FindAncestor(Of DataGridRow)(sender)
+        Dim expRow = VisualTreeHelperExtensions.FindAncestor(Of DataGridRow)(sender)
 
         If Not IsNothing(expRow) Then
             'On some computers, when an Expander (group) was collapsed and expanded again, 
@@ -95,9 +95,9 @@ Public Class DestinationsListControl
     End Sub
 
     Private Sub expRow_ParentCell_PreviewMouseLeftButtonDown(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
-        Dim clickedTGL = FindAncestor(Of Primitives.ToggleButton)(e.OriginalSource)
+        Dim clickedTGL = VisualTreeHelperExtensions.FindAncestor(Of Primitives.ToggleButton)(e.OriginalSource)
         If IsNothing(clickedTGL) Then
-            clickedTGL = FindDescendant(Of Primitives.ToggleButton)(e.OriginalSource)
+            clickedTGL = VisualTreeHelperExtensions.FindDescendant(Of Primitives.ToggleButton)(e.OriginalSource)
         End If
         If Not IsNothing(clickedTGL) Then
             If clickedTGL.IsEnabled Then

@@ -75,7 +75,7 @@ Public Class DownloadUpdateWindow
         'used to show banner message with effects once the window loaded
         'effect timer can be modified below (unit is millisecond)
 
-        Threading.Thread.Sleep(500)
+        System.Threading.Thread.Sleep(500)
     End Sub
 
     Private Sub bw_RunWorkerCompleted(ByVal sender As System.Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bw.RunWorkerCompleted

@@ -349,7 +349,7 @@ Module GlobalFunctions
     ''' The callback always runs through the dispatcher. It runs at once when the list is Nothing or
     ''' already has entries, and otherwise after the background load finishes.
     ''' </summary>
-    Public Sub LoadPoiList(PoiListToLoad As PoiList, Callback As Action)
+    Public Sub LoadPoiList(PoiListToLoad As PoiList, Callback As System.Action)
 
         If (IsNothing(PoiListToLoad)) Then
             MsgBox("GlobalFunctions.LoadPoiList.PoiListToLoad = NULL!")
@@ -437,6 +437,7 @@ Module GlobalFunctions
 
     End Sub
 
+    <Extension()>
     Public Function ToObservableCollection(Of T)(coll As System.Collections.Generic.IEnumerable(Of T)) As ObservableCollection(Of T)
         Dim c As ObservableCollection(Of T) = New ObservableCollection(Of T)
         For Each element As Object In coll
@@ -569,7 +570,7 @@ selector As Func(Of T, U)) As T
         End If
         IsDoingEvents = True
         Try
-            Application.Current.Dispatcher.Invoke(New Action(Sub()
+            Application.Current.Dispatcher.Invoke(New System.Action(Sub()
                                                                  Dim Dummy = Function() As Object
                                                                                  IsDoingEvents = False
                                                                                  Return Nothing

@@ -32,7 +32,6 @@ Partial Public Class GraphPanel
 
 #Region "Graph, Map, Path properties And fields"
 
-    Public UndoRedoManager As New UndoRedo
 
 #End Region
 
@@ -54,7 +53,7 @@ Partial Public Class GraphPanel
     Private selectedNodes As List(Of EllipseControl) = New List(Of EllipseControl)
     Private selectedArcs As List(Of ArcControl) = New List(Of ArcControl)
     Private MapImageSet As Boolean = False
-    Private MapImageUpdated As Boolean = False
+    Public MapImageUpdated As Boolean = False
 
 #End Region
 
@@ -683,6 +682,70 @@ SkipDeleteSelectedNodes:
         End If
     End Sub
 #End Region
+
+    Public Function AddNodeControl(ByVal Parent As Panel, ByVal N As Node, ByVal NodeColor As Color, Optional ByVal ShowStartFlag As Boolean = False, Optional ByVal ShowEndFlag As Boolean = False, Optional ByVal ShowBorder As Boolean = True) As EllipseControl
+        Dim spot As EllipseControl
+        If Parent Is TempPanel Then
+            spot = If(ShowEndFlag, tempSpot2, tempSpot1)
+            spot.Fill = New SolidColorBrush(NodeColor)
+            spot.Visibility = Visibility.Visible
+        Else
+            If Not Plotter.AddNode(N) Then Return Nothing
+            spot = New EllipseControl With {.Node = N, .Plotter = Plotter, .ParentGraphPanel = Me}
+            spot.SetBinding(Canvas.LeftProperty, New Binding("X") With {.Source = spot})
+            spot.SetBinding(Canvas.TopProperty, New Binding("Y") With {.Source = spot})
+            Parent.Children.Add(spot)
+        End If
+        spot.ShowStartFlag = ShowStartFlag
+        spot.ShowEndFlag = ShowEndFlag
+        spot.ShowBorder = ShowBorder
+        spot.X = N.X - GlobalDisplaySettings.NodeSize / 2
+        spot.Y = N.Y - GlobalDisplaySettings.NodeSize / 2
+        Return spot
+    End Function
+
+    Public Function AddArcControl(ByVal points As PointCollection, ByVal fillColor As Color, ByVal OutlineColor As Color, ByVal IsTwoWay As Boolean, ByVal EllipseEx_Start As EllipseControl, ByVal EllipseEx_End As EllipseControl, Optional ByVal DoAddToParent As Boolean = True, Optional ByVal IsSaved As Boolean = False) As ArcControl
+        Dim Node_1 As Node = Plotter.getNode(points(0).X, points(0).Y)
+        Dim Node_2 As Node = Plotter.getNode(points(1).X, points(1).Y)
+        If IsNothing(Node_1) OrElse IsNothing(Node_2) Then Return Nothing
+        Dim ac As New ArcControl With {.IsTwoWay = IsTwoWay, .Plotter = Plotter, .EllipseEx_Start = EllipseEx_Start, .EllipseEx_End = EllipseEx_End}
+        ac.SetBinding(ArcControl.ColorBrushProperty, "BindableDisplaySettings.PathColorBrush")
+        ac.SetBinding(ArcControl.ShadowColorBrushProperty, "BindableDisplaySettings.PathBorderColorBrush")
+        ac.SetBinding(ArcControl.StrokeThicknessProperty, "BindableDisplaySettings.PathWidth")
+        ac.SetBinding(ArcControl.Point1Property, New Binding("Point") With {.Source = EllipseEx_Start})
+        ac.SetBinding(ArcControl.Point2Property, New Binding("Point") With {.Source = EllipseEx_End})
+        If IsTwoWay Then
+            ac.Arcs.AddRange(Plotter.AddAndReturn2Arcs(Node_1, Node_2, ac.Weight))
+        Else
+            ac.Arcs.Add(Plotter.AddArc(Node_1, Node_2, ac.Weight))
+        End If
+        For Each a As Arc In ac.Arcs
+            a.ArcControl = ac
+        Next
+        ac.IsSaved = IsSaved
+        If DoAddToParent Then ArcsPanel.Children.Add(ac)
+        Return ac
+    End Function
+
+    Private Sub showDashLine(ByVal points As PointCollection)
+        dashLine.Points = points
+        dashLine.Stroke = Brushes.Black
+        dashLine.StrokeDashArray = New DoubleCollection({4, 2})
+        dashLine.Visibility = Visibility.Visible
+    End Sub
+
+    Private Sub hideDashLine()
+        dashLine.Visibility = Visibility.Hidden
+    End Sub
+
+    Private Function SnapToAngle(ByVal n1 As Node, ByVal n2 As Node, ByVal Angle As Double) As Node
+        Dim v As New Vector(n2.X - n1.X, n2.Y - n1.Y)
+        Dim stepRad As Double = Angle * Math.PI / 180
+        Dim a As Double = Math.Round(Math.Atan2(v.Y, v.X) / stepRad) * stepRad
+        Dim d As New Vector(Math.Cos(a), Math.Sin(a))
+        Return New Node(n1.X + d.X * (v * d), n1.Y + d.Y * (v * d), 0)
+    End Function
+
 #Region "Set Edge/Arc current Values"
 #End Region
 End Class

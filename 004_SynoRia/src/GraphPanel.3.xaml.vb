@@ -45,6 +45,28 @@ Partial Public Class GraphPanel
 
     End Sub
 
+    Private Sub TglBtnRouteTester(sender As Object, e As RoutedEventArgs)
+        GlobalDisplaySettings.Mode = If(TglBtnRouteTest.IsChecked, Action.Route, Action.Design)
+    End Sub
+
+    Private Sub GraphPanel_Unloaded(sender As Object, e As RoutedEventArgs)
+    End Sub
+
+    Private Sub MainWindow_GotFocus(sender As Object, e As RoutedEventArgs)
+    End Sub
+
+    Private Sub CanvasContextMenu_ContextMenuOpening(sender As Object, e As ContextMenuEventArgs)
+    End Sub
+
+    Private Sub MenuItem_BackgroundProperties_Click(sender As Object, e As RoutedEventArgs)
+    End Sub
+
+    Private Sub Button1_Click(sender As Object, e As RoutedEventArgs)
+    End Sub
+
+    Private Sub Button2_Click(sender As Object, e As RoutedEventArgs)
+    End Sub
+
     Private Sub GraphPanel_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles Me.MouseDown
 
         Dim o As DependencyObject = e.OriginalSource

@@ -217,7 +217,7 @@ Partial Public Class GraphPanel
                                         Plotter.RemoveArc(seg, True)
                                     Next
                                     ArcsPanel.Children.Remove(delimArc)
-                                    CType(delimArc, IObjectState).IsDeleted = True
+                                    delimArc.IsDeleted = True
                                     UndoRedoManager.SetStateForUndoRedo(New DeleteRecord(Me, delimArc, deletedArcs))
 
                                     Exit Sub
@@ -291,7 +291,7 @@ Partial Public Class GraphPanel
                                             Plotter.RemoveArc(delimSeg, True)
                                         Next
                                         ArcsPanel.Children.Remove(arcCon)
-                                        CType(arcCon, IObjectState).IsDeleted = True
+                                        arcCon.IsDeleted = True
                                     Next
 
                                     ' The node is removed from Plotter after its arcs. One
@@ -509,9 +509,9 @@ Partial Public Class GraphPanel
                                     ' preferring the start.
                                     If IsNothing(tempN1) OrElse IsNothing(tempN2) OrElse tempN1.Equals(tempN2) Then
                                         If Not IsNothing(tempE1) Then
-                                            UndoRedoManager.SetStateForUndoRedo(New AddRecord(Me, tempE1))
+                                            UndoRedoManager.SetStateForUndoRedo(New AddRecord(Me, tempE1, True))
                                         ElseIf Not IsNothing(tempE2) Then
-                                            UndoRedoManager.SetStateForUndoRedo(New AddRecord(Me, tempE2))
+                                            UndoRedoManager.SetStateForUndoRedo(New AddRecord(Me, tempE2, True))
                                         End If
                                     End If
 

@@ -11,13 +11,12 @@ Imports SynoRia.ObjectSerializer
 Imports SynoRia.Imaging
 Imports Odyssey
 
-<Microsoft.VisualBasic.CompilerServices.DesignerGenerated>
 Partial Public Class GraphPanel : Inherits UserControl : Implements IComponentConnector
 
 #Region "Undo/Redo"
 
 
-    Private WithEvents UndoRedoManager As UndoRedo
+    Public WithEvents UndoRedoManager As New UndoRedo
 
     Public Event EnableDisableUndoRedoFeature As EnableDisableUndoRedoFeatureEventHandler
 
@@ -77,6 +76,7 @@ Partial Public Class GraphPanel : Inherits UserControl : Implements IComponentCo
     ''' SplitArcsBW runs arc splitting off the UI thread. isSplittingArcs marks when it is running.
     ''' </summary>
     Private WithEvents SplitArcsBW As BackgroundWorker
+    Private ThreadLooper As New DispatcherTimer
     Public Event ZoomChanged As ZoomChangedEventHandler
     Property FloorNumber As Integer
 
@@ -115,40 +115,6 @@ Partial Public Class GraphPanel : Inherits UserControl : Implements IComponentCo
     Dim IsMouseClipped As Boolean
     Dim PrevClipCursorRect As RectStruct
 
-#Region "Controls"
-    ''' <summary>
-    ''' root is the UserControl itself, named in XAML. Bindings that use ElementName=root read
-    ''' MapImage and ActualHeight from this instance.
-    ''' </summary>
-    Friend WithEvents root As GraphPanel
-    Friend WithEvents GraphPanel_1 As Grid
-    Friend WithEvents ImageMap As Image
-    Friend WithEvents ScrollViewer1 As ScrollViewerEx
-    Friend WithEvents VertScrollGrid As Grid
-    Friend WithEvents ScrollViewer2 As ScrollViewerEx
-    Friend WithEvents HorScrollGrid As Grid
-    Friend WithEvents MyBusyIndicator As Xceed.Wpf.Toolkit.BusyIndicator
-    Friend WithEvents lblBusyIsects As TextBlock
-    Friend WithEvents lblBusyLoading As TextBlock
-    Friend WithEvents ZoomControl1 As WPFExtensions.Controls.ZoomControl
-    Friend WithEvents ImageBorder As Shapes.Rectangle
-    Friend WithEvents ZoomControlContentBase As Canvas
-    Friend WithEvents ArcsPanel As CanvasEx
-    Friend WithEvents NodesPanel As CanvasEx
-    Friend WithEvents NodeIconsPanel As Canvas
-    Friend WithEvents TempPanel As Canvas
-    Friend WithEvents PathPanel As Canvas
-    Friend WithEvents FlagsPanel As Canvas
-    Friend WithEvents imgStartFlag As Image
-    Friend WithEvents imgEndFlag As Image
-    Friend WithEvents Border_SelectBox As Border
-    Friend WithEvents Border_EraserBox As Border
-    Friend WithEvents TglBtnRouteTest As ToggleButton
-    Friend WithEvents Button1 As Button
-    Friend WithEvents Button2 As Button
-    Friend WithEvents btnTxtDirections As Xceed.Wpf.Toolkit.DropDownButton
-    Friend WithEvents txtDirections As TextBlock
-#End Region
 
     ''' <summary>
     ''' Call this only once. Plotter is disposed and then set to Nothing, so a second call would hit

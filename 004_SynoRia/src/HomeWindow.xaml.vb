@@ -21,7 +21,7 @@ Partial Public Class HomeWindow2
     ''' </summary>
     Private Sub ChangeProject()
         prevPID = PID
-        If UserInfo.UserType = UserType.Admin Then
+        If UserInfo.UserType = RENTETORWebService.UserTypes.Admin Then
             If ChildWindow_SelectClient.HasContent = False Then
                 Dim SelectClientControl1 As New SelectClientControl()
                 AddHandler SelectClientControl1.ClientSelected,

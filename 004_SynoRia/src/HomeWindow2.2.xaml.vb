@@ -251,7 +251,7 @@ Partial Public Class HomeWindow2
                                 ' the toolbox. Otherwise it stays pending for a later poll.
                                 If _curBuildingItem.BuildingId = _usedFloorNumber.ParentID Then
                                     _allUsedFloorNumbers.Add(_usedFloorNumber)
-                                    _curBuildingItem.AllowedFloorNumbers.Where(Function(FloorNumberInfo) FloorNumberInfo.FloorNumber = _usedFloorNumber.FloorNumber).ElementAtOrDefault(0).frozen = _usedFloorNumber.IsFrozen
+                                    _curBuildingItem.AllowedFloorNumbers.Where(Function(FloorNumberInfo) FloorNumberInfo.number = _usedFloorNumber.FloorNumber).ElementAtOrDefault(0).frozen = _usedFloorNumber.IsFrozen
                                 End If
                             End If
                         Next

@@ -75,7 +75,7 @@ Partial Public Class HomeWindow2
                         ' restored size is kept.
                         My.Settings.LastRectStruct = BeforeMaximizedBounds
                     Else
-                        My.Settings.LastRectStruct = GetWindowBounds(Me)
+                        My.Settings.LastRectStruct = ScreensClass.GetWindowBounds(Me)
                     End If
                     My.Settings.LastWindowState = WindowState
                     My.Settings.Save()
@@ -110,7 +110,7 @@ Partial Public Class HomeWindow2
                     For Each MyChildWindow In rootGrid.Children
                         If TypeOf MyChildWindow Is Xceed.Wpf.Toolkit.ChildWindow AndAlso DirectCast(MyChildWindow, Xceed.Wpf.Toolkit.ChildWindow).IsOpen Then
                             DidSomething = True
-                            SaveScreenShot(MyChildWindow, 96, 96)
+                            Imaging.SaveScreenShot(MyChildWindow, 96, 96)
                             Exit For
                         End If
                     Next
@@ -122,14 +122,14 @@ Partial Public Class HomeWindow2
                             For Each MyPopup In MyGraphPanel.GraphPanel_1.Children
                                 If TypeOf MyPopup Is Popup AndAlso DirectCast(MyPopup, Popup).IsOpen Then
                                     DidOpenPopup = True
-                                    SaveScreenShot(DirectCast(MyPopup, Popup).Child, 96, 96)
+                                    Imaging.SaveScreenShot(DirectCast(MyPopup, Popup).Child, 96, 96)
                                     Exit For
                                 End If
                             Next
                         End If
 
                         If Not DidOpenPopup Then
-                            SaveScreenShot(Me, 96, 96)
+                            Imaging.SaveScreenShot(Me, 96, 96)
                         End If
                     End If
                 End If
@@ -237,7 +237,7 @@ Partial Public Class HomeWindow2
                     If Keyboard.Modifiers = ModifierKeys.Control Then
                         ' The tool is assigned only when it differs, so auto-repeated key-down
                         ' events do not reassign the same tool.
-                        If ToolBoxCursorHelper.Item(False) <> "PanTool" Then ToolBoxCursorHelper.Item(False) = "PanTool"
+                        If ToolBoxCursorHelper.ActiveTool(False) <> "PanTool" Then ToolBoxCursorHelper.ActiveTool(False) = "PanTool"
                         If MyEntrancePanel.GridCampusContainer.Children.Count > 0 Then
                             ' Ctrl forces pan on both the campus and the floor view. Alt turns it
                             ' back off.
@@ -248,7 +248,7 @@ Partial Public Class HomeWindow2
                             DirectCast(MyEntrancePanel.GridFloorContainer.Children(0), GraphPanel).ZoomControl1.ForceZoomViewModifierModePan = True
                         End If
                     ElseIf Keyboard.Modifiers = ModifierKeys.Alt Then
-                        If ToolBoxCursorHelper.Item(False) <> "ZoomTool" Then ToolBoxCursorHelper.Item(False) = "ZoomTool"
+                        If ToolBoxCursorHelper.ActiveTool(False) <> "ZoomTool" Then ToolBoxCursorHelper.ActiveTool(False) = "ZoomTool"
                         If MyEntrancePanel.GridCampusContainer.Children.Count > 0 Then
                             DirectCast(MyEntrancePanel.GridCampusContainer.Children(0), GraphPanel).ZoomControl1.ForceZoomViewModifierModePan = False
                         End If
@@ -271,13 +271,13 @@ Partial Public Class HomeWindow2
 
                         ' Shift selects, Ctrl moves, and Alt zooms. Each of them clears forced
                         ' pan.
-                        If ToolBoxCursorHelper.Item(False) <> "SelectionTool" Then ToolBoxCursorHelper.Item(False) = "SelectionTool"
+                        If ToolBoxCursorHelper.ActiveTool(False) <> "SelectionTool" Then ToolBoxCursorHelper.ActiveTool(False) = "SelectionTool"
                         MyGraphPanel.ZoomControl1.ForceZoomViewModifierModePan = False
                     ElseIf Keyboard.Modifiers = ModifierKeys.Control Then
-                        If ToolBoxCursorHelper.Item(False) <> "MoveTool" Then ToolBoxCursorHelper.Item(False) = "MoveTool"
+                        If ToolBoxCursorHelper.ActiveTool(False) <> "MoveTool" Then ToolBoxCursorHelper.ActiveTool(False) = "MoveTool"
                         MyGraphPanel.ZoomControl1.ForceZoomViewModifierModePan = False
                     ElseIf Keyboard.Modifiers = ModifierKeys.Alt Then
-                        If ToolBoxCursorHelper.Item(False) <> "ZoomTool" Then ToolBoxCursorHelper.Item(False) = "ZoomTool"
+                        If ToolBoxCursorHelper.ActiveTool(False) <> "ZoomTool" Then ToolBoxCursorHelper.ActiveTool(False) = "ZoomTool"
                         MyGraphPanel.ZoomControl1.ForceZoomViewModifierModePan = False
                     End If
                 End If
@@ -286,12 +286,12 @@ Partial Public Class HomeWindow2
                 Dim MyMultiFloorGraphPanel As MultiFloorGraphPanel = GetElevatorGraphPanel()
                 If Not IsNothing(MyMultiFloorGraphPanel) Then 'bring alt control and pan tool interactions in line with multi floor graph panel
                     If Keyboard.Modifiers = ModifierKeys.Control Then
-                        If ToolBoxCursorHelper.Item(False) <> "PanTool" Then ToolBoxCursorHelper.Item(False) = "PanTool"
+                        If ToolBoxCursorHelper.ActiveTool(False) <> "PanTool" Then ToolBoxCursorHelper.ActiveTool(False) = "PanTool"
                         ' In the elevator editor, Ctrl pans as it does in the entrance editor,
                         ' instead of selecting the move tool.
                         MyMultiFloorGraphPanel.ZoomControl1.ForceZoomViewModifierModePan = True
                     ElseIf Keyboard.Modifiers = ModifierKeys.Alt Then
-                        If ToolBoxCursorHelper.Item(False) <> "ZoomTool" Then ToolBoxCursorHelper.Item(False) = "ZoomTool"
+                        If ToolBoxCursorHelper.ActiveTool(False) <> "ZoomTool" Then ToolBoxCursorHelper.ActiveTool(False) = "ZoomTool"
                         MyMultiFloorGraphPanel.ZoomControl1.ForceZoomViewModifierModePan = False
                     End If
                 End If
@@ -308,7 +308,7 @@ Partial Public Class HomeWindow2
             If GlobalDisplaySettings.Mode = Action.Entrance Then
                 ' In entrance mode the tool and pan state are restored even while key strokes are
                 ' ignored.
-                ToolBoxCursorHelper.Item(False) = "Revert"
+                ToolBoxCursorHelper.ActiveTool(False) = "Revert"
                 If GraphGrid.Children.Count > 0 AndAlso TypeOf GraphGrid.Children(0) Is CampusToBuildingEntrancePanel Then
                     Dim MyEntrancePanel As CampusToBuildingEntrancePanel = DirectCast(GraphGrid.Children(0), CampusToBuildingEntrancePanel)
                     If MyEntrancePanel.GridCampusContainer.Children.Count > 0 Then
@@ -327,7 +327,7 @@ Partial Public Class HomeWindow2
 
 
             ' Any key release restores the tool that was active before a modifier switched it.
-            ToolBoxCursorHelper.Item(False) = "Revert"
+            ToolBoxCursorHelper.ActiveTool(False) = "Revert"
             If GlobalDisplaySettings.Mode = Action.Pan Then
                 Dim MyGraphPanel As GraphPanel = GetGraphPanel()
                 If Not IsNothing(MyGraphPanel) Then
@@ -508,7 +508,7 @@ Partial Public Class HomeWindow2
 
         ' The editor grid is built on a separate thread, so this method returns before the grid
         ' exists and with the busy indicator still set.
-        Dim NewThread As New Threading.Thread(AddressOf MyBuilding.CreateEditorGrid)
+        Dim NewThread As New System.Threading.Thread(AddressOf MyBuilding.CreateEditorGrid)
         NewThread.Start()
 
     End Sub

@@ -50,7 +50,7 @@ Partial Public Class HomeWindow2
             ' A WPF element can belong to only one panel's Children at a time, so adding it while
             ' it still has a parent would throw.
             If Not IsNothing(sender.MyGraphPanel.Parent) Then
-                sender.MyGraphPanel.Parent.Children.Remove(sender.MyGraphPanel)
+                CType(sender.MyGraphPanel.Parent, Panel).Children.Remove(sender.MyGraphPanel)
             End If
             GraphGrid.Children.Add(sender.MyGraphPanel)
             Me.UpdateUndoRedoStatus()
@@ -99,7 +99,7 @@ Partial Public Class HomeWindow2
 
             sender.MyGraphPanel.AddNodeInfoPopUpControlHandlers()
             If Not IsNothing(sender.MyGraphPanel.Parent) Then
-                sender.MyGraphPanel.Parent.Children.Remove(sender.MyGraphPanel)
+                CType(sender.MyGraphPanel.Parent, Panel).Children.Remove(sender.MyGraphPanel)
             End If
             GraphGrid.Children.Add(sender.MyGraphPanel)
             Me.UpdateUndoRedoStatus()
@@ -290,7 +290,7 @@ Partial Public Class HomeWindow2
         ' heights from being divided again.
         If Not hasScaledChildWindows Then
             hasScaledChildWindows = True
-            Dim presentationSource = PresentationSource.FromVisual(Me)
+            Dim presentationSource = System.Windows.PresentationSource.FromVisual(Me)
             ' M11 and M22 are 1.0 at 96 DPI and 1.25 at 120 DPI, so this block runs only on scaled
             ' displays.
             Dim dpiScaleX = presentationSource.CompositionTarget.TransformToDevice.M11

@@ -241,7 +241,7 @@ RetrySave:
             '*****************
 
             Dim BmpSrc As BitmapSource = Nothing
-            Dim bmpImg As BitmapImage = ImagePathToBitmapImage(ofd.FileName)
+            Dim bmpImg As BitmapImage = Imaging.ImagePathToBitmapImage(ofd.FileName)
             If Not IsNothing(bmpImg) Then
                 ' Width and Height are in 1/96-inch units, and PixelWidth and PixelHeight are in
                 ' pixels. A non-96-dpi image makes them differ. For example, 3000 px at 300 dpi is

@@ -40,7 +40,7 @@ Partial Public Class HomeWindow2
 
         ' Administrators choose a client first. Other users go straight to project selection after
         ' their user ID is resolved.
-        If GlobalFunctions.UserInfo.UserType = UserType.SynoRiaAdmin Then
+        If GlobalFunctions.UserInfo.UserType = RENTETORWebService.UserTypes.SynoRiaAdmin Then
 
             client_ctrl = New SelectClientControl
             AddHandler client_ctrl.ClientSelected, AddressOf SelectClientControl1_ClientSelected

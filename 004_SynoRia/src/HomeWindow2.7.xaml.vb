@@ -293,7 +293,7 @@ Partial Public Class HomeWindow2
                         Dim BuildingToolBoxItem As BuildingToolBoxItem = CType(TBItem, BuildingToolBoxItem)
                         If BuildingToolBoxItem.BuildingId = Item.ParentID Then
                             ' Floor numbers are reserved per building, like floor ids.
-                            Dim FloorNumberInfoFrozen = (From ii In BuildingToolBoxItem.AllowedFloorNumbers Where ii.FloorNumber = Item.FloorNumber).ElementAtOrDefault(0)
+                            Dim FloorNumberInfoFrozen = (From ii In BuildingToolBoxItem.AllowedFloorNumbers Where ii.number = Item.FloorNumber).ElementAtOrDefault(0)
                             FloorNumberInfoFrozen.frozen = Item.IsFrozen
                             Exit For
                         End If

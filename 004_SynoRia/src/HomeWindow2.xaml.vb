@@ -73,57 +73,6 @@ Partial Public Class HomeWindow2
 
     Private IsProcessingMessage As Boolean
 
-#Region "Controls"
-
-    Friend WithEvents mnuDisplay As MenuItem
-    Friend WithEvents mnuDisplayDefaults As MenuItem
-    Friend WithEvents btnDisplayDefaults As Button
-    Friend WithEvents LineOptionsMenuControl1 As LineOptionsMenuControl
-    Friend WithEvents mnuManageUsers As MenuItem
-    Friend WithEvents mnuDestManager As MenuItem
-    Friend WithEvents mnuViewWeb As MenuItem
-    Friend WithEvents mnuViewDesk As MenuItem
-    Friend WithEvents mnuViewDesk2 As MenuItem
-    Friend WithEvents mnuHelp As MenuItem
-    Friend WithEvents mnuShowHelp As MenuItem
-    Friend WithEvents mnuShowAbout As MenuItem
-    Friend WithEvents lblCurZoom As TextBlock
-    Friend WithEvents OutlookBar1 As Global.Odyssey.Controls.OutlookBar
-    Friend WithEvents OutlookSection1 As Global.Odyssey.Controls.OutlookSection
-    Friend WithEvents rectDisableToolBox As System.Windows.Shapes.Rectangle
-    Friend WithEvents StatusBar1 As System.Windows.Controls.Primitives.StatusBar
-    Friend WithEvents txtActiveToolName As TextBlock
-    Friend WithEvents lblNoFloorSelected As TextBlock
-    Friend WithEvents InfoBarControl1 As InfoBarControl
-    Friend WithEvents ChildWindow_NewFloor As Xceed.Wpf.Toolkit.ChildWindow
-    Friend WithEvents nupFloorNum As Xceed.Wpf.Toolkit.IntegerUpDown
-    Friend WithEvents ErrorMsgFloorNum As ContentControlDerivedControl
-    Friend WithEvents txtFloorName As TextBox
-    Friend WithEvents btnOK As Button
-    Friend WithEvents btnCancel As Button
-    Friend WithEvents imgPreview As Image
-    Friend WithEvents btnBrowse As Button
-    Friend WithEvents ChildWindow_SelectClient As Xceed.Wpf.Toolkit.ChildWindow
-    Friend WithEvents ChildWindow_SelectProject As Xceed.Wpf.Toolkit.ChildWindow
-    Friend WithEvents ChildWindow_AboutBox As Xceed.Wpf.Toolkit.ChildWindow
-    Friend WithEvents MyAboutBoxControl As AboutBoxControl
-    Friend WithEvents ChildWindow_SplashScreen As Xceed.Wpf.Toolkit.ChildWindow
-    Friend WithEvents ChildWindow_PoiManager As Xceed.Wpf.Toolkit.ChildWindow
-    Friend WithEvents ChildWindow_NewCampusMap As Xceed.Wpf.Toolkit.ChildWindow
-    Friend WithEvents btnCampusOK As Button
-    Friend WithEvents btnCampusCancel As Button
-    Friend WithEvents imgCampusPreview As Image
-    Friend WithEvents btnCampusBrowse As Button
-    Friend WithEvents ChildWindow_NagScreen As Xceed.Wpf.Toolkit.ChildWindow
-    Friend WithEvents btnNewNameOK As Button
-    Friend WithEvents btnNewNameCancel As Button
-    Friend WithEvents NodeInfoPopUpControl1 As NodeInfoPopUpControl
-    Friend WithEvents gridImgSzWrnMsgBody As Grid
-    Friend WithEvents dpImgSzWrn As DockPanel
-    Friend WithEvents btnImgWarnOk As Button
-    Friend WithEvents txtImgSzWrnMsg As TextBlock
-
-#End Region
 
 #Region "Altmessage Queue"
 

@@ -268,7 +268,7 @@ Public Class Imaging
     ''' Unlike ImageToByteArray, open and decode errors reach the caller. The image is re-encoded
     ''' into a memory stream that becomes its StreamSource.
     ''' </summary>
-    <Diagnostics.DebuggerStepThrough()> Public Shared Function ImagePathToBitmapImage(ByVal ImgPath As String) As BitmapImage
+    <System.Diagnostics.DebuggerStepThrough()> Public Shared Function ImagePathToBitmapImage(ByVal ImgPath As String) As BitmapImage
         Using imageStream As New FileStream(ImgPath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             Dim imgDecoder As BitmapDecoder = BitmapDecoder.Create(imageStream, BitmapCreateOptions.PreservePixelFormat, BitmapCacheOption.OnLoad)
             Dim encoder As BitmapEncoder

@@ -22,69 +22,7 @@ Imports Microsoft.VisualBasic.ApplicationServices
 Partial Public Class HomeWindow2
     Inherits System.Windows.Window
 
-    Friend WithEvents mnuPoiManager As System.Windows.Controls.MenuItem
-
-    Friend WithEvents XPanderPanel1 As SynoRia.XPanderPanel
-
-    Friend WithEvents GraphGrid As System.Windows.Controls.Grid
-
-    Friend WithEvents UserLoginControl1 As SynoRia.UserLoginControl_v2
-
-    Friend WithEvents NagScreenControl1 As SynoRia.NagScreenControl
-
-    Friend WithEvents ChildWindow_Rename As Xceed.Wpf.Toolkit.ChildWindow
-
-    Friend WithEvents txtNewName As System.Windows.Controls.TextBox
-
-    Friend WithEvents ChildWindow_ImgSizeWarn As Xceed.Wpf.Toolkit.ChildWindow
-
-    Friend WithEvents cbxImgWarn As System.Windows.Controls.CheckBox
-
-    Friend WithEvents root As SynoRia.HomeWindow2
-
-    Friend WithEvents rootGrid As Grid
-
-    Friend WithEvents ImageNotFoundRenderSource As System.Windows.Controls.Grid
-
-    Friend WithEvents MyBusyIndicator As Xceed.Wpf.Toolkit.BusyIndicator
-
-    Friend WithEvents lblPleaseWait As TextBlock
-
-    Friend WithEvents lblLoadingProject As TextBlock
-
-    Friend WithEvents lblSavingProject As TextBlock
-
-    Friend WithEvents lblLoadingElevatorEditor As TextBlock
-
-    Friend WithEvents lblReloadingBuilding As TextBlock
-
-    Friend WithEvents baseGrid As Grid
-
-    Friend WithEvents ColDef_NavPanel As ColumnDefinition
-
-    Friend WithEvents ColDef_GraphPanel As ColumnDefinition
-
-    Friend WithEvents Menu1 As System.Windows.Controls.Menu
-
-    Friend WithEvents mnuFile As System.Windows.Controls.MenuItem
-
-    Friend WithEvents mnuOpenProject As System.Windows.Controls.MenuItem
-
-    Friend WithEvents mnuSaveProject As System.Windows.Controls.MenuItem
-
-    Friend WithEvents mnuExit As System.Windows.Controls.MenuItem
-
-    Friend WithEvents mnuEdit As System.Windows.Controls.MenuItem
-
-    Friend WithEvents mnuUndo As System.Windows.Controls.MenuItem
-
-    Friend WithEvents mnuRedo As System.Windows.Controls.MenuItem
-
-    Friend WithEvents mnuProject As System.Windows.Controls.MenuItem
-
-    Friend WithEvents mnuReloadProject As System.Windows.Controls.MenuItem
-
-    Private BuildingsAndFloors_ToolBox1 As BuildingsAndFloors_ToolBox
+    Friend BuildingsAndFloors_ToolBox1 As BuildingsAndFloors_ToolBox
     Private DestsWindow1 As DestsWindow
 
     Private Sub NagScreenControl_BtnFreeClicked()

@@ -101,10 +101,10 @@ Public Class MergedFloorsToolBoxItem
         OpenImageDialog.InitialDirectory = DefaultMapImagesDir
         OpenImageDialog.RestoreDirectory = True
         OpenImageDialog.SetPlaces("c:\",
-                                  Fix(Places.MyComputer),
-                                  Fix(Places.Favorites),
-                                  Fix(Places.CommonDesktopDirectory),
-                                  Fix(Places.MyPictures))
+                                  Fix(SpecialFolders.MyComputer),
+                                  Fix(SpecialFolders.Favorites),
+                                  Fix(SpecialFolders.CommonDesktopDirectory),
+                                  Fix(SpecialFolders.MyPictures))
         Dim result As System.Nullable(Of Boolean) = OpenImageDialog.ShowDialog
         IsOpenFileDialogOpen = False
 

@@ -1650,10 +1650,10 @@ RestartSearch:
             NDepart = Nothing
             NArrivee = Nothing
             HidePath()
-            GlobalFunctions.ToolBoxCursorHelper.ToolCursor = "Revert"
+            GlobalFunctions.ToolBoxCursorHelper(False) = "Revert"
             btnTxtDirections.Visibility = Visibility.Collapsed
         Else
-            GlobalFunctions.ToolBoxCursorHelper.ToolCursor = "RouteTestTool"
+            GlobalFunctions.ToolBoxCursorHelper(False) = "RouteTestTool"
             btnTxtDirections.Visibility = Visibility.Visible
         End If
     End Sub

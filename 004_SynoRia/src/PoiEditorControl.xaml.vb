@@ -100,7 +100,7 @@ Public Class PoiEditorControl
             HasOpenFileDialogOpenedAtLeastOnce = True
 
             CurPOI.ImageFilePath = ofd.FileName
-            CurPOI.Image = ImagePathToBitmapImage(ofd.FileName)
+            CurPOI.Image = Imaging.ImagePathToBitmapImage(ofd.FileName)
         End If
     End Sub
 

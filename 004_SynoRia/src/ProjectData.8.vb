@@ -381,11 +381,11 @@ Partial Public Class ProjectData
 
 
     Private _DeletedCampus As CampusMapToolBoxItem
-    Public Property DeletedCampus() As CampusMap.CampusMapToolBoxItem
+    Public Property DeletedCampus() As CampusMapToolBoxItem
         Get
             Return _DeletedCampus
         End Get
-        Set(ByVal value As CampusMap.CampusMapToolBoxItem)
+        Set(ByVal value As CampusMapToolBoxItem)
             _DeletedCampus = value
         End Set
     End Property

@@ -107,8 +107,8 @@ Partial Public Class ProjectData
                             ' Message service failures are swallowed so the save carries on. The
                             ' item is still marked as no longer new below.
                             Try
-                                HomeWindow2.Instance.AltMsgService.InsertAddedItem(GlobalFunctions.PID, Nothing, -1, AddedItemType.Campus, "Campus Map", UserInfo.id, UserInfo.firstname)
-                                HomeWindow2.Instance.AltMsgService.DeleteFrozenId(UserInfo.id, PID, Nothing, -1, AddedItemType.Campus)
+                                HomeWindow2.Instance.AltMsgService.InsertAddedItem(GlobalFunctions.PID, Nothing, -1, LockedItemType.CampusMap, "Campus Map", UserInfo.id, UserInfo.firstname)
+                                HomeWindow2.Instance.AltMsgService.DeleteFrozenId(UserInfo.id, PID, Nothing, -1, LockedItemType.CampusMap)
                             Catch ex As Exception
 
                             End Try
@@ -167,8 +167,8 @@ Partial Public Class ProjectData
                                 ' A new building is registered with -1 as its parent.
                                 PushItemIdUsed(LockedItemType.Building, -1, CInt(btbi.BuildingId), False)
                                 Try
-                                    HomeWindow2.Instance.AltMsgService.InsertAddedItem(GlobalFunctions.PID, Nothing, btbi.BuildingId, AddedItemType.Building, btbi.BuildingName, UserInfo.id, UserInfo.firstname)
-                                    HomeWindow2.Instance.AltMsgService.DeleteFrozenId(UserInfo.id, PID, Nothing, btbi.BuildingId, AddedItemType.Building)
+                                    HomeWindow2.Instance.AltMsgService.InsertAddedItem(GlobalFunctions.PID, Nothing, btbi.BuildingId, LockedItemType.Building, btbi.BuildingName, UserInfo.id, UserInfo.firstname)
+                                    HomeWindow2.Instance.AltMsgService.DeleteFrozenId(UserInfo.id, PID, Nothing, btbi.BuildingId, LockedItemType.Building)
                                 Catch ex As Exception
 
                                 End Try
@@ -209,8 +209,8 @@ Partial Public Class ProjectData
                                         PushItemIdUsed(LockedItemType.Building, CInt(btbi.BuildingId), ftbi.MapID, False)
 
                                         Try
-                                            HomeWindow2.Instance.AltMsgService.InsertAddedItem(GlobalFunctions.PID, ftbi.ParentBuilding.BuildingId, ftbi.MapID, AddedItemType.Floor, ftbi.FloorName, UserInfo.id, UserInfo.firstname)
-                                            HomeWindow2.Instance.AltMsgService.DeleteFrozenId(UserInfo.id, PID, ftbi.ParentBuilding.BuildingId, ftbi.MapID, AddedItemType.Floor)
+                                            HomeWindow2.Instance.AltMsgService.InsertAddedItem(GlobalFunctions.PID, ftbi.ParentBuilding.BuildingId, ftbi.MapID, LockedItemType.Floor, ftbi.FloorName, UserInfo.id, UserInfo.firstname)
+                                            HomeWindow2.Instance.AltMsgService.DeleteFrozenId(UserInfo.id, PID, ftbi.ParentBuilding.BuildingId, ftbi.MapID, LockedItemType.Floor)
                                         Catch ex As Exception
 
                                         End Try
@@ -220,9 +220,9 @@ Partial Public Class ProjectData
                                     ' Index 0 requires an AllowedFloorNumbers entry with this
                                     ' floor number; without one the indexer throws and the rest of
                                     ' the save is abandoned.
-                                    btbi.AllowedFloorNumbers.Where(Function(p) p.Value = ftbi.FloorNumber)(0).used = True
+                                    btbi.AllowedFloorNumbers.Where(Function(p) p.number = ftbi.FloorNumber)(0).used = True
 
-                                    If btbi.AllowedFloorNumbers.Where(Function(p) p.Value = ftbi.FloorNumber)(0).frozen Then
+                                    If btbi.AllowedFloorNumbers.Where(Function(p) p.number = ftbi.FloorNumber)(0).frozen Then
                                         ' This requires the floor number to have a value.
                                         CurrentProjectData.PushFloorNumberUsed(CInt(btbi.BuildingId), ftbi.FloorNumber.Value, False)
                                     End If

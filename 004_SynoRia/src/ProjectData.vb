@@ -70,7 +70,7 @@ Partial Public Class ProjectData
         Private Set(ByVal value As String)
 
             _ProjectCategoryListName = value
-            Dim a As Action =
+            Dim a As System.Action =
                 Sub()
 
                     PoiListLoaded()

@@ -311,7 +311,6 @@ End Structure
 <Serializable, StructLayout(LayoutKind.Sequential)> _
 Public Structure RectStruct
     Public Sub New(left_ As Integer, top_ As Integer, right_ As Integer, bottom_ As Integer)
-        Me = New RectStruct()
         Me.Left = left_
         Me.Top = top_
         Me.Right = right_

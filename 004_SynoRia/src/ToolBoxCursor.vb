@@ -54,24 +54,24 @@ Public Class ToolBoxCursor : Implements INotifyPropertyChanged
                     ' in this branch.
                     Me.NodeCursor = Cursors.Hand
                     Me.ArcCursor = Me.NodeCursor
-                ElseIf ActiveTool = "PathTool" Then
+                ElseIf _ActiveTool = "PathTool" Then
                     Me.NodeCursor = Pencil_Target_Anim
                     Me.ArcCursor = Me.NodeCursor
-                ElseIf ActiveTool = "DestinationTool" Then
+                ElseIf _ActiveTool = "DestinationTool" Then
                     Me.NodeCursor = starFinger
                     ' The arc cursor follows the tool cursor, so only nodes show a target
                     ' cursor for this tool.
                     Me.ArcCursor = value
-                ElseIf ActiveTool = "PoiTool" Then
+                ElseIf _ActiveTool = "PoiTool" Then
                     Me.NodeCursor = pushpin_Target_Anim
                     Me.ArcCursor = value
-                ElseIf ActiveTool = "EraserTool" Then
+                ElseIf _ActiveTool = "EraserTool" Then
                     Me.NodeCursor = eraser_Target_Anim
                     Me.ArcCursor = Me.NodeCursor
-                ElseIf ActiveTool = "RouteTestTool" Then
+                ElseIf _ActiveTool = "RouteTestTool" Then
                     Me.NodeCursor = routeHand
                     Me.ArcCursor = value
-                ElseIf ActiveTool = "NodeArcInfoTool" Then
+                ElseIf _ActiveTool = "NodeArcInfoTool" Then
                     Me.NodeCursor = streetHand
                     Me.ArcCursor = Me.NodeCursor
                 Else
@@ -115,7 +115,7 @@ Public Class ToolBoxCursor : Implements INotifyPropertyChanged
     ''' Assigning with isFromToolBox True also records the tool that a later "Revert" returns
     ''' to.
     ''' </summary>
-    Public Property ActiveTool(Optional isFromToolBox As Boolean = False) As String
+    Default Public Property ActiveTool(isFromToolBox As Boolean) As String
         Set(ByVal value As String)
 
             ' Recorded even when the tool is unchanged.

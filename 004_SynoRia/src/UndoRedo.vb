@@ -237,14 +237,14 @@ Public Class UndoRedo
             For Each arc In ellipse.ArcControls
                 ' A WPF element can have only one parent, so it is taken off any current parent
                 ' before being added to the panel.
-                If Not IsNothing(arc.Parent) Then arc.Parent.Children.Remove(arc)
+                If Not IsNothing(arc.Parent) Then CType(arc.Parent, Panel).Children.Remove(arc)
                 dr.GraphPanel.ArcsPanel.Children.Add(arc)
                 arc.IsDeleted = False
                 arc.Selected = False
                 arc.SetBinding(ArcControl.ColorBrushProperty, "BindableDisplaySettings.PathColorBrush")
             Next
 
-            If Not IsNothing(ellipse.Parent) Then ellipse.Parent.Children.Remove(ellipse)
+            If Not IsNothing(ellipse.Parent) Then CType(ellipse.Parent, Panel).Children.Remove(ellipse)
             dr.GraphPanel.NodesPanel.Children.Add(ellipse)
             ellipse.Selected = False
             ' Selection is cleared and the fill binding is restored when the node returns to the
@@ -258,7 +258,7 @@ Public Class UndoRedo
         ' Arcs deleted on their own have to be registered again with both end nodes. Arcs of
         ' deleted nodes never left their node's ArcControls list.
         For Each arc In dr.ArcControlList
-            If Not IsNothing(arc.Parent) Then arc.Parent.Children.Remove(arc)
+            If Not IsNothing(arc.Parent) Then CType(arc.Parent, Panel).Children.Remove(arc)
             dr.GraphPanel.ArcsPanel.Children.Add(arc)
             arc.IsDeleted = False
             arc.Selected = False
@@ -362,7 +362,7 @@ Public Class UndoRedo
             Next
 
             For Each arc In ar.ArcControlList
-                If Not IsNothing(arc.Parent) Then arc.Parent.Children.Remove(arc)
+                If Not IsNothing(arc.Parent) Then CType(arc.Parent, Panel).Children.Remove(arc)
                 ar.GraphPanel.ArcsPanel.Children.Add(arc)
                 arc.IsDeleted = False
                 arc.Selected = False

@@ -4,12 +4,11 @@ Imports System.Windows.Media
 ''' <summary>
 ''' Shared helpers for walking WPF visual and logical trees.
 ''' </summary>
-Public NotInheritable Class VisualTreeHelperExtensions
-    Private Sub New()
-    End Sub
+Public Module VisualTreeHelperExtensions
 
     'Straight from MSDN
-    Public Shared Function FindAncestor(Of T As Class)(ByVal dependencyObject As DependencyObject) As T
+    <Runtime.CompilerServices.Extension()>
+    Public Function FindAncestor(Of T As Class)(ByVal dependencyObject As DependencyObject) As T
         Dim target As DependencyObject = dependencyObject
 
         Do
@@ -24,7 +23,8 @@ Public NotInheritable Class VisualTreeHelperExtensions
     End Function
 
     'From MSDN
-    Public Shared Function FindDescendant(Of T As DependencyObject)(ByVal obj As DependencyObject) As T
+    <Runtime.CompilerServices.Extension()>
+    Public Function FindDescendant(Of T As DependencyObject)(ByVal obj As DependencyObject) As T
         ' Unlike FindAncestor, the object passed in is returned if it already is a T.
         If TypeOf obj Is T Then
             Return TryCast(obj, T)
@@ -53,4 +53,4 @@ Public NotInheritable Class VisualTreeHelperExtensions
 
         Return Nothing
     End Function
-End Class
+End Module

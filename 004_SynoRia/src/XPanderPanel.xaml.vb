@@ -524,7 +524,7 @@ Public Class XPanderPanel
         ' subscription per ScrollViewer.
         For Each row In baseGrid.Children
             If TypeOf (row) Is Expander Then
-                Dim myscrollviewer = FindDescendant(Of ScrollViewer)(row)
+                Dim myscrollviewer = VisualTreeHelperExtensions.FindDescendant(Of ScrollViewer)(row)
                 ' Only a ScrollViewer named ExpanderContentScrollView is hooked; the ScrollViewers
                 ' declared in this file under other names are not.
                 If Not IsNothing(myscrollviewer) AndAlso myscrollviewer.Name = "ExpanderContentScrollView" Then
@@ -537,7 +537,7 @@ Public Class XPanderPanel
     End Sub
 
     Private Sub ScrollViewer_SizeChanged(ByVal sender As Object, ByVal e As System.Windows.SizeChangedEventArgs)
-        Dim myexpander As Expander = FindAncestor(Of Expander)(sender)
+        Dim myexpander As Expander = VisualTreeHelperExtensions.FindAncestor(Of Expander)(sender)
         ' A size change in any section other than the tracked one expands the tracked section
         ' again. After a failed elevator or entrance check points ExpandedExpander at
         ' ExpanderBuildings, this is what brings the Maps List back.

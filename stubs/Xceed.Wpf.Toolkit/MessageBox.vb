@@ -11,14 +11,14 @@ Namespace Xceed.Wpf.Toolkit
 
     Public NotInheritable Class MessageBox
 
-        Public Shared Function Show(messageText As String, Optional caption As String = "", Optional button As MessageBoxButton = MessageBoxButton.OK, Optional icon As MessageBoxImage = MessageBoxImage.None) As MessageBoxResult
-            Return System.Windows.MessageBox.Show(messageText, caption, button, icon)
+        Public Shared Function Show(messageText As String, Optional caption As String = "", Optional button As MessageBoxButton = MessageBoxButton.OK, Optional icon As MessageBoxImage = MessageBoxImage.None, Optional defaultResult As MessageBoxResult = MessageBoxResult.None) As MessageBoxResult
+            Return System.Windows.MessageBox.Show(messageText, caption, button, icon, defaultResult)
         End Function
 
-        Public Shared Function Show(messageText As String, caption As String, button As MessageBoxButtonEx, Optional icon As MessageBoxImage = MessageBoxImage.None) As MessageBoxResult
+        Public Shared Function Show(messageText As String, caption As String, button As MessageBoxButtonEx, Optional icon As MessageBoxImage = MessageBoxImage.None, Optional defaultResult As MessageBoxResult = MessageBoxResult.None) As MessageBoxResult
             If button = MessageBoxButtonEx.UpdateExit Then messageText &= vbCrLf & vbCrLf & "Yes: update now.  No: exit."
             If button = MessageBoxButtonEx.UpdateLater Then messageText &= vbCrLf & vbCrLf & "Yes: update now.  No: later."
-            Return Show(messageText, caption, If(button > MessageBoxButtonEx.YesNo, MessageBoxButton.YesNo, CType(button, MessageBoxButton)), icon)
+            Return Show(messageText, caption, If(button > MessageBoxButtonEx.YesNo, MessageBoxButton.YesNo, CType(button, MessageBoxButton)), icon, defaultResult)
         End Function
 
     End Class

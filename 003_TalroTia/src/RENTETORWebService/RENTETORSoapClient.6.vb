@@ -13,7 +13,7 @@ Namespace RENTETORWebService
         ''' anywhere in this client. The caller must supply the string already in the form the
         ''' server expects. The same holds for every operation below that takes UrlEncodedXml.
         ''' </summary>
-        Public Sub SaveDataAsync(ByVal UrlEncodedXml As String, ByVal userState As Object)
+        Public Overloads Sub SaveDataAsync(ByVal UrlEncodedXml As String, ByVal userState As Object)
             If (Me.onBeginSaveDataDelegate Is Nothing) Then
                 ' The three delegates are created on the first asynchronous SaveData call. Every
                 ' later call on this client instance reuses them.

@@ -9,7 +9,7 @@ Namespace RENTETORWebService
         ''' handlers, and reports through the completed handler. The three delegates are created on
         ''' the first call and reused by every later call on this client instance.
         ''' </summary>
-        Public Sub RequestFrozenIdListAsync(ByVal UID As Integer, ByVal PID As Integer, ByVal ItemType As TalroTia.RENTETORWebService.LockedItemType, ByVal userState As Object)
+        Public Overloads Sub RequestFrozenIdListAsync(ByVal UID As Integer, ByVal PID As Integer, ByVal ItemType As TalroTia.RENTETORWebService.LockedItemType, ByVal userState As Object)
             If (Me.onBeginRequestFrozenIdListDelegate Is Nothing) Then
                 Me.onBeginRequestFrozenIdListDelegate = AddressOf Me.OnBeginRequestFrozenIdList
             End If

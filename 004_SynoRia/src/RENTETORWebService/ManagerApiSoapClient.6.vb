@@ -119,7 +119,7 @@ Namespace RENTETORWebService
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function BeginSaveMapImage(ByVal request As SynoRia.RENTETORWebService.SaveMapImageRequest, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult
+        Public Function BeginSaveMapImage(ByVal request As SynoRia.RENTETORWebService.SaveMapImageRequest, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SynoRia.RENTETORWebService.ManagerApiSoap.BeginSaveMapImage
             ' Goes straight to the channel with the caller's request object; nothing is copied or
             ' checked here.
             Return MyBase.Channel.BeginSaveMapImage(request, callback, asyncState)
@@ -216,7 +216,7 @@ Namespace RENTETORWebService
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function BeginSaveZippedImages(ByVal request As SynoRia.RENTETORWebService.SaveZippedImagesRequest, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult
+        Public Function BeginSaveZippedImages(ByVal request As SynoRia.RENTETORWebService.SaveZippedImagesRequest, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SynoRia.RENTETORWebService.ManagerApiSoap.BeginSaveZippedImages
             ' Passes the caller's request object to the channel unchanged.
             Return MyBase.Channel.BeginSaveZippedImages(request, callback, asyncState)
         End Function
@@ -294,19 +294,19 @@ Namespace RENTETORWebService
         ''' Returns Object because that is the type the contract gives this result. Callers must
         ''' cast it themselves, and the Async form delivers it the same way in the event args.
         ''' </summary>
-        Public Function DeletePoiList(ByVal UID As Integer, ByVal ListName As String) As Object
+        Public Function DeletePoiList(ByVal UID As Integer, ByVal ListName As String) As Object Implements SynoRia.RENTETORWebService.ManagerApiSoap.DeletePoiList
             Return MyBase.Channel.DeletePoiList(UID, ListName)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function BeginDeletePoiList(ByVal UID As Integer, ByVal ListName As String, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult
+        Public Function BeginDeletePoiList(ByVal UID As Integer, ByVal ListName As String, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SynoRia.RENTETORWebService.ManagerApiSoap.BeginDeletePoiList
             ' There is no request wrapper for this operation; UID and ListName go to the channel
             ' as separate arguments.
             Return MyBase.Channel.BeginDeletePoiList(UID, ListName, callback, asyncState)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function EndDeletePoiList(ByVal result As System.IAsyncResult) As Object
+        Public Function EndDeletePoiList(ByVal result As System.IAsyncResult) As Object Implements SynoRia.RENTETORWebService.ManagerApiSoap.EndDeletePoiList
             Return MyBase.Channel.EndDeletePoiList(result)
         End Function
         
@@ -355,17 +355,17 @@ Namespace RENTETORWebService
         ''' Takes no user or project id, so nothing on the client side selects which list is
         ''' returned.
         ''' </summary>
-        Public Function GetDefaultPoiImageListOneEx() As SynoRia.RENTETORWebService.PoiImageListData
+        Public Function GetDefaultPoiImageListOneEx() As SynoRia.RENTETORWebService.PoiImageListData Implements SynoRia.RENTETORWebService.ManagerApiSoap.GetDefaultPoiImageListOneEx
             Return MyBase.Channel.GetDefaultPoiImageListOneEx
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function BeginGetDefaultPoiImageListOneEx(ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult
+        Public Function BeginGetDefaultPoiImageListOneEx(ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SynoRia.RENTETORWebService.ManagerApiSoap.BeginGetDefaultPoiImageListOneEx
             Return MyBase.Channel.BeginGetDefaultPoiImageListOneEx(callback, asyncState)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function EndGetDefaultPoiImageListOneEx(ByVal result As System.IAsyncResult) As SynoRia.RENTETORWebService.PoiImageListData
+        Public Function EndGetDefaultPoiImageListOneEx(ByVal result As System.IAsyncResult) As SynoRia.RENTETORWebService.PoiImageListData Implements SynoRia.RENTETORWebService.ManagerApiSoap.EndGetDefaultPoiImageListOneEx
             Return MyBase.Channel.EndGetDefaultPoiImageListOneEx(result)
         End Function
         
@@ -408,19 +408,19 @@ Namespace RENTETORWebService
             MyBase.InvokeAsync(Me.onBeginGetDefaultPoiImageListOneExDelegate, CType(Nothing,Object()), Me.onEndGetDefaultPoiImageListOneExDelegate, Me.onGetDefaultPoiImageListOneExCompletedDelegate, userState)
         End Sub
         
-        Public Function GetDefaultPoiImageListTwoEx() As SynoRia.RENTETORWebService.PoiImageListData
+        Public Function GetDefaultPoiImageListTwoEx() As SynoRia.RENTETORWebService.PoiImageListData Implements SynoRia.RENTETORWebService.ManagerApiSoap.GetDefaultPoiImageListTwoEx
             ' Same shape as GetDefaultPoiImageListOneEx: no arguments, and PoiImageListData comes
             ' straight from the channel.
             Return MyBase.Channel.GetDefaultPoiImageListTwoEx
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function BeginGetDefaultPoiImageListTwoEx(ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult
+        Public Function BeginGetDefaultPoiImageListTwoEx(ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SynoRia.RENTETORWebService.ManagerApiSoap.BeginGetDefaultPoiImageListTwoEx
             Return MyBase.Channel.BeginGetDefaultPoiImageListTwoEx(callback, asyncState)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function EndGetDefaultPoiImageListTwoEx(ByVal result As System.IAsyncResult) As SynoRia.RENTETORWebService.PoiImageListData
+        Public Function EndGetDefaultPoiImageListTwoEx(ByVal result As System.IAsyncResult) As SynoRia.RENTETORWebService.PoiImageListData Implements SynoRia.RENTETORWebService.ManagerApiSoap.EndGetDefaultPoiImageListTwoEx
             Return MyBase.Channel.EndGetDefaultPoiImageListTwoEx(result)
         End Function
         
@@ -459,19 +459,19 @@ Namespace RENTETORWebService
             MyBase.InvokeAsync(Me.onBeginGetDefaultPoiImageListTwoExDelegate, CType(Nothing,Object()), Me.onEndGetDefaultPoiImageListTwoExDelegate, Me.onGetDefaultPoiImageListTwoExCompletedDelegate, userState)
         End Sub
         
-        Public Function GetDefaultPoiImageListThreeEx() As SynoRia.RENTETORWebService.PoiImageListData
+        Public Function GetDefaultPoiImageListThreeEx() As SynoRia.RENTETORWebService.PoiImageListData Implements SynoRia.RENTETORWebService.ManagerApiSoap.GetDefaultPoiImageListThreeEx
             ' Same shape as the One and Two variants: no arguments, and the result type is
             ' PoiImageListData.
             Return MyBase.Channel.GetDefaultPoiImageListThreeEx
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function BeginGetDefaultPoiImageListThreeEx(ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult
+        Public Function BeginGetDefaultPoiImageListThreeEx(ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SynoRia.RENTETORWebService.ManagerApiSoap.BeginGetDefaultPoiImageListThreeEx
             Return MyBase.Channel.BeginGetDefaultPoiImageListThreeEx(callback, asyncState)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function EndGetDefaultPoiImageListThreeEx(ByVal result As System.IAsyncResult) As SynoRia.RENTETORWebService.PoiImageListData
+        Public Function EndGetDefaultPoiImageListThreeEx(ByVal result As System.IAsyncResult) As SynoRia.RENTETORWebService.PoiImageListData Implements SynoRia.RENTETORWebService.ManagerApiSoap.EndGetDefaultPoiImageListThreeEx
             Return MyBase.Channel.EndGetDefaultPoiImageListThreeEx(result)
         End Function
         
@@ -514,17 +514,17 @@ Namespace RENTETORWebService
         ''' UID is an Integer here. The String array comes straight from the channel, with no
         ''' response wrapper to unwrap as in the thumbnail and save calls.
         ''' </summary>
-        Public Function GetAllPoiImageListNames(ByVal UID As Integer) As String()
+        Public Function GetAllPoiImageListNames(ByVal UID As Integer) As String() Implements SynoRia.RENTETORWebService.ManagerApiSoap.GetAllPoiImageListNames
             Return MyBase.Channel.GetAllPoiImageListNames(UID)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function BeginGetAllPoiImageListNames(ByVal UID As Integer, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult
+        Public Function BeginGetAllPoiImageListNames(ByVal UID As Integer, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SynoRia.RENTETORWebService.ManagerApiSoap.BeginGetAllPoiImageListNames
             Return MyBase.Channel.BeginGetAllPoiImageListNames(UID, callback, asyncState)
         End Function
         
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
-        Public Function EndGetAllPoiImageListNames(ByVal result As System.IAsyncResult) As String()
+        Public Function EndGetAllPoiImageListNames(ByVal result As System.IAsyncResult) As String() Implements SynoRia.RENTETORWebService.ManagerApiSoap.EndGetAllPoiImageListNames
             Return MyBase.Channel.EndGetAllPoiImageListNames(result)
         End Function
         

@@ -11,7 +11,7 @@ Namespace RENTETORWebService
         ''' <summary>
         ''' The argument array for this operation holds only the user id.
         ''' </summary>
-        Public Sub GetAllPoiImageListNamesAsync(ByVal UID As Integer, ByVal userState As Object)
+        Public Overloads Sub GetAllPoiImageListNamesAsync(ByVal UID As Integer, ByVal userState As Object)
             If (Me.onBeginGetAllPoiImageListNamesDelegate Is Nothing) Then
                 Me.onBeginGetAllPoiImageListNamesDelegate = AddressOf Me.OnBeginGetAllPoiImageListNames
             End If

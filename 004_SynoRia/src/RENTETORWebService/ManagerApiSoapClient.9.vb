@@ -13,7 +13,7 @@ Namespace RENTETORWebService
         ''' OnPushFloorNumberUsedCompleted, and userState is handed back with it so the caller can
         ''' match the reply to this request.
         ''' </summary>
-        Public Sub PushFloorNumberUsedAsync(ByVal PID As Integer, ByVal ParentID As Integer, ByVal FloorNumber As Integer, ByVal IsFrozen As Boolean, ByVal userState As Object)
+        Public Overloads Sub PushFloorNumberUsedAsync(ByVal PID As Integer, ByVal ParentID As Integer, ByVal FloorNumber As Integer, ByVal IsFrozen As Boolean, ByVal userState As Object)
             ' Each of the three delegates is built the first time it is needed and kept in a
             ' field, so later calls reuse it instead of allocating a new one.
             If (Me.onBeginPushFloorNumberUsedDelegate Is Nothing) Then
@@ -595,6 +595,89 @@ Namespace RENTETORWebService
         Public Sub GetProjectsExAsync(ByVal UID As String)
             Me.GetProjectsExAsync(UID, Nothing)
         End Sub
+        
+        Public Sub GetProjectsExAsync(ByVal UID As String, ByVal userState As Object)
+            If (Me.onBeginGetProjectsExDelegate Is Nothing) Then
+                Me.onBeginGetProjectsExDelegate = AddressOf Me.OnBeginGetProjectsEx
+            End If
+            If (Me.onEndGetProjectsExDelegate Is Nothing) Then
+                Me.onEndGetProjectsExDelegate = AddressOf Me.OnEndGetProjectsEx
+            End If
+            If (Me.onGetProjectsExCompletedDelegate Is Nothing) Then
+                Me.onGetProjectsExCompletedDelegate = AddressOf Me.OnGetProjectsExCompleted
+            End If
+            MyBase.InvokeAsync(Me.onBeginGetProjectsExDelegate, New Object() {UID}, Me.onEndGetProjectsExDelegate, Me.onGetProjectsExCompletedDelegate, userState)
+        End Sub
+
+        Public Function GetProjectsByUser(ByVal UserID As String, ByVal uPIDList As String) As String() Implements SynoRia.RENTETORWebService.ManagerApiSoap.GetProjectsByUser
+            Return MyBase.Channel.GetProjectsByUser(UserID, uPIDList)
+        End Function
+        
+        <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Public Function BeginGetProjectsByUser(ByVal UserID As String, ByVal uPIDList As String, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SynoRia.RENTETORWebService.ManagerApiSoap.BeginGetProjectsByUser
+            Return MyBase.Channel.BeginGetProjectsByUser(UserID, uPIDList, callback, asyncState)
+        End Function
+        
+        <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Public Function EndGetProjectsByUser(ByVal result As System.IAsyncResult) As String() Implements SynoRia.RENTETORWebService.ManagerApiSoap.EndGetProjectsByUser
+            Return MyBase.Channel.EndGetProjectsByUser(result)
+        End Function
+
+        Public Function GetAllProjectsByUser(ByVal UserID As String) As String() Implements SynoRia.RENTETORWebService.ManagerApiSoap.GetAllProjectsByUser
+            Return MyBase.Channel.GetAllProjectsByUser(UserID)
+        End Function
+        
+        <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Public Function BeginGetAllProjectsByUser(ByVal UserID As String, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SynoRia.RENTETORWebService.ManagerApiSoap.BeginGetAllProjectsByUser
+            Return MyBase.Channel.BeginGetAllProjectsByUser(UserID, callback, asyncState)
+        End Function
+        
+        <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Public Function EndGetAllProjectsByUser(ByVal result As System.IAsyncResult) As String() Implements SynoRia.RENTETORWebService.ManagerApiSoap.EndGetAllProjectsByUser
+            Return MyBase.Channel.EndGetAllProjectsByUser(result)
+        End Function
+
+        Public Function GetSharedProjectsByUser(ByVal UserID As String) As String() Implements SynoRia.RENTETORWebService.ManagerApiSoap.GetSharedProjectsByUser
+            Return MyBase.Channel.GetSharedProjectsByUser(UserID)
+        End Function
+        
+        <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Public Function BeginGetSharedProjectsByUser(ByVal UserID As String, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SynoRia.RENTETORWebService.ManagerApiSoap.BeginGetSharedProjectsByUser
+            Return MyBase.Channel.BeginGetSharedProjectsByUser(UserID, callback, asyncState)
+        End Function
+        
+        <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Public Function EndGetSharedProjectsByUser(ByVal result As System.IAsyncResult) As String() Implements SynoRia.RENTETORWebService.ManagerApiSoap.EndGetSharedProjectsByUser
+            Return MyBase.Channel.EndGetSharedProjectsByUser(result)
+        End Function
+
+        Public Function UpdateProjectLockedStatus(ByVal PID As String, ByVal LockedBy As String, ByVal DoLock As Boolean) As Boolean Implements SynoRia.RENTETORWebService.ManagerApiSoap.UpdateProjectLockedStatus
+            Return MyBase.Channel.UpdateProjectLockedStatus(PID, LockedBy, DoLock)
+        End Function
+        
+        <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Public Function BeginUpdateProjectLockedStatus(ByVal PID As String, ByVal LockedBy As String, ByVal DoLock As Boolean, ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SynoRia.RENTETORWebService.ManagerApiSoap.BeginUpdateProjectLockedStatus
+            Return MyBase.Channel.BeginUpdateProjectLockedStatus(PID, LockedBy, DoLock, callback, asyncState)
+        End Function
+        
+        <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Public Function EndUpdateProjectLockedStatus(ByVal result As System.IAsyncResult) As Boolean Implements SynoRia.RENTETORWebService.ManagerApiSoap.EndUpdateProjectLockedStatus
+            Return MyBase.Channel.EndUpdateProjectLockedStatus(result)
+        End Function
+
+        Public Function GetAllUsers() As String() Implements SynoRia.RENTETORWebService.ManagerApiSoap.GetAllUsers
+            Return MyBase.Channel.GetAllUsers()
+        End Function
+        
+        <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Public Function BeginGetAllUsers(ByVal callback As System.AsyncCallback, ByVal asyncState As Object) As System.IAsyncResult Implements SynoRia.RENTETORWebService.ManagerApiSoap.BeginGetAllUsers
+            Return MyBase.Channel.BeginGetAllUsers(callback, asyncState)
+        End Function
+        
+        <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Public Function EndGetAllUsers(ByVal result As System.IAsyncResult) As String() Implements SynoRia.RENTETORWebService.ManagerApiSoap.EndGetAllUsers
+            Return MyBase.Channel.EndGetAllUsers(result)
+        End Function
         
     End Class
     
