@@ -189,7 +189,7 @@ Partial Public Class ArcControl
 
         ' Drops Arcs(0) from both the graph and the list. The former Arcs(1), which SetToTwoWay
         ' adds running End to Start, becomes the only arc.
-        Dim Success As Boolean = Plotter.RemoveArc(Arcs(0))
+        Dim Success As Boolean = Plotter.RemoveArc(Arcs(0), False)
 
         Arcs.RemoveAt(0)
     End Sub

@@ -78,7 +78,7 @@ Public Class DisplaySettings
         End Set
     End Property
 
-    Dim _FlagSizes As ObservableCollection(Of FlagSize)
+    Dim _FlagSizes As New ObservableCollection(Of FlagSize)
     <JsonIgnore>
     Public Property FlagSizes As ObservableCollection(Of FlagSize)
         Get
@@ -134,7 +134,7 @@ Public Class DisplaySettings
             Return _RouteColor
         End Get
         Set(ByVal value As Brush)
-            If _RouteColor.Equals(value) = False Then
+            If Equals(_RouteColor, value) = False Then
                 _RouteColor = value
                 Me.OnPropertyChanged("RouteColor")
             End If
@@ -161,9 +161,7 @@ Public Class DisplaySettings
             Return _NodeFillColorBrush
         End Get
         Set(ByVal value As Brush)
-            ' Equals is called on the stored brush, so it must be set before the first assignment
-            ' through this setter.
-            If _NodeFillColorBrush.Equals(value) = False Then
+            If Equals(_NodeFillColorBrush, value) = False Then
                 _NodeFillColorBrush = value
                 Me.OnPropertyChanged("NodeFillColorBrush")
             End If
@@ -175,8 +173,7 @@ Public Class DisplaySettings
             Return _NodeHighlightFillColorBrush
         End Get
         Set(ByVal value As Brush)
-            ' Same precondition as NodeFillColorBrush: the stored brush must not be Nothing.
-            If _NodeHighlightFillColorBrush.Equals(value) = False Then
+            If Equals(_NodeHighlightFillColorBrush, value) = False Then
                 _NodeHighlightFillColorBrush = value
                 Me.OnPropertyChanged("NodeHighlightFillColorBrush")
             End If

@@ -519,6 +519,8 @@ Partial Public Class EllipseControl
     End Sub
 
     Public Function UpdateNodePos() As Boolean
+        If IsNothing(Node) Then Return False
+        Node.ChangeXYZ(Point.X, Point.Y, Node.Z)
         Return True
     End Function
 

@@ -773,10 +773,10 @@ Partial Class GraphPanel
         Else
             If Not Plotter.AddNode(N) Then Return Nothing
             spot = New EllipseControl With {.Node = N, .Plotter = Plotter, .ParentGraphPanel = Me}
-            spot.SetBinding(Canvas.LeftProperty, New Binding("X") With {.Source = spot})
-            spot.SetBinding(Canvas.TopProperty, New Binding("Y") With {.Source = spot})
             Parent.Children.Add(spot)
         End If
+        spot.SetBinding(Canvas.LeftProperty, New Binding("X") With {.Source = spot})
+        spot.SetBinding(Canvas.TopProperty, New Binding("Y") With {.Source = spot})
         spot.ShowStartFlag = ShowStartFlag
         spot.ShowEndFlag = ShowEndFlag
         spot.ShowBorder = ShowBorder

@@ -35,8 +35,8 @@ Partial Public Class GraphPanel
         End Select
 
         ' In NodeSelector mode, a press on empty space clears the selected node and rebinds its
-        ' fill to the display-settings brush. A press on a node does nothing here. Both paths exit
-        ' before normal handling.
+        ' fill to the display-settings brush. A press on a node makes it the selected node. Both
+        ' paths exit before normal handling.
         If GraphMode = GraphPanelMode.NodeSelector Then
             Dim fcannode = CType(e.OriginalSource, DependencyObject).FindAncestor(Of EllipseControl)()
             If IsNothing(fcannode) Then
@@ -47,6 +47,8 @@ Partial Public Class GraphPanel
                 End If
                 Exit Sub
             End If
+            ClearSelectedNode()
+            SelectedNode = fcannode : fcannode.Fill = Brushes.Red : fcannode.Selected = True
             Exit Sub
         ElseIf Not GraphMode = GraphPanelMode.Normal Then
             Exit Sub 'if not normal (and not NodeSelector), let the window handle mouse clicks
@@ -199,6 +201,7 @@ Partial Public Class GraphPanel
                 PathPanel.Children.Clear()
                 Exit Sub
             End If
+            SetRouteEnd(ellipseEditLabelEx, e.ChangedButton = MouseButton.Left)
             Exit Sub
         End If
 

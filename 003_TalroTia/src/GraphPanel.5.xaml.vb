@@ -92,7 +92,7 @@ ByVal bPnt1 As Point, ByVal bPnt2 As Point) As Point
     ''' SplitPoint. isSplittingArcs stays True only while this runs and is cleared on every exit
     ''' path.
     ''' </summary>
-    Private Sub SplitPolyLineAtPoint(ByVal AC As ArcControl, ByVal EC As EllipseControl, ByVal SplitPoint As Point)
+    Private Sub SplitPolyLineAtPoint(ByVal AC As ArcControl, ByVal EC As EllipseControl, ByVal SplitPoint As Point, Optional ByVal Records As List(Of Object) = Nothing)
         isSplittingArcs = True
         Dim UndoList = New List(Of Object)
         Dim NewArcControl1 As ArcControl
@@ -212,7 +212,7 @@ ByVal bPnt1 As Point, ByVal bPnt2 As Point) As Point
         Next
 
         ' The undo state is registered only after the whole split succeeds.
-        UndoRedoManager.SetStateForUndoRedo(New SplitArcsRecord(UndoList))
+        If IsNothing(Records) Then UndoRedoManager.SetStateForUndoRedo(New SplitArcsRecord(UndoList)) Else Records.AddRange(UndoList)
         isSplittingArcs = False
 
 
@@ -353,6 +353,146 @@ ByVal bPnt1 As Point, ByVal bPnt2 As Point) As Point
 
     End Sub
 
+    ''' <summary>
+    ''' Splits AC and the first other path it crosses at a new node there, then goes on with the
+    ''' pieces; crossings at or next to an end point are left alone.
+    ''' </summary>
+    Private Sub SplitCrossingArcs(ByVal AC As ArcControl, ByVal Records As List(Of Object))
+        If AC.IsDeleted OrElse Not ArcsPanel.Children.Contains(AC) Then Exit Sub
+        For Each other As ArcControl In ArcsPanel.Children.OfType(Of ArcControl).ToList
+            Dim ip As Point = GetIntersectingPoint(AC.Points(0), AC.Points(1), other.Points(0), other.Points(1))
+            If other Is AC OrElse Double.IsNaN(ip.X) OrElse {AC.Points(0), AC.Points(1), other.Points(0), other.Points(1)}.Any(Function(p) (p - ip).Length < 1) Then Continue For
+            Dim EC As EllipseControl = AddNodeControl(NodesPanel, New Node(ip.X, ip.Y, 0), Colors.Black, False, False, True)
+            If IsNothing(EC) Then Continue For
+            Records.Add(New AddRecord(Me, EC, True))
+            SplitPolyLineAtPoint(AC, EC, ip, Records)
+            SplitPolyLineAtPoint(other, EC, ip, Records)
+            For Each piece In EC.ArcControls.ToList
+                SplitCrossingArcs(piece, Records)
+            Next
+            Exit Sub
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Runs on the UI thread through the Dispatcher, since it reads and changes the panels. The
+    ''' argument is the moved node, the moved nodes, the new path or Nothing (the last path).
+    ''' </summary>
+    Private Sub SplitArcsBW_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles SplitArcsBW.DoWork
+        Dim found As Boolean, arg As Object = e.Argument, records As New List(Of Object)
+        isSplittingArcs = True
+        Dispatcher.Invoke(Sub()
+                              Dim arcs As New List(Of ArcControl)
+                              If TypeOf arg Is EllipseControl Then
+                                  IsThereALineToSplit(found, CType(arg, EllipseControl))
+                                  arcs.AddRange(arg.ArcControls)
+                              ElseIf TypeOf arg Is List(Of EllipseControl) Then
+                                  IsThereALineToSplit(found, CType(arg, List(Of EllipseControl)))
+                                  CType(arg, List(Of EllipseControl)).ForEach(Sub(ec) arcs.AddRange(ec.ArcControls))
+                              Else
+                                  IsThereALineToSplit(found, CType(arg, ArcControl))
+                                  arcs.AddRange(If(IsNothing(arg), ArcsPanel.Children.OfType(Of ArcControl), {CType(arg, ArcControl)}))
+                              End If
+                              If found Then arcs.ForEach(Sub(ac) SplitCrossingArcs(ac, records))
+                          End Sub)
+        e.Result = records
+    End Sub
+
+    ''' <summary>
+    ''' One undo step covers every split made; clearing SplitArcsBW lets MouseUp raise
+    ''' NodeMovingStopped itself again.
+    ''' </summary>
+    Private Sub SplitArcsBW_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles SplitArcsBW.RunWorkerCompleted
+        If IsNothing(e.Error) AndAlso CType(e.Result, List(Of Object)).Count > 0 Then UndoRedoManager.SetStateForUndoRedo(New SplitArcsRecord(e.Result))
+        SplitArcsBW = Nothing
+        MyBusyIndicator.IsBusy = False
+        isSplittingArcs = False
+        GlobalEventThingy.Raise_NodeMovingStopped_Event()
+    End Sub
+
+#End Region
+
+#Region "Route test, zoom and scroll"
+    Private Sub TglBtnRouteTest_Checked(sender As Object, e As RoutedEventArgs) Handles TglBtnRouteTest.Checked
+        GlobalDisplaySettings.Mode = Action.Route
+    End Sub
+
+    ''' <summary>
+    ''' Only a click on the button itself leaves Route mode; an uncheck made by another mode change
+    ''' leaves the mode as it is.
+    ''' </summary>
+    Private Sub TglBtnRouteTest_Unchecked(sender As Object, e As RoutedEventArgs) Handles TglBtnRouteTest.Unchecked
+        If TglBtnRouteTest.IsMouseOver Then GlobalDisplaySettings.Mode = Action.Design
+    End Sub
+
+    ''' <summary>
+    ''' A left click makes the node the start, any other button the end; once both are set the A*
+    ''' route between them is drawn on PathPanel.
+    ''' </summary>
+    Private Sub SetRouteEnd(ByVal ec As EllipseControl, ByVal isStart As Boolean)
+        Dim old As EllipseControl = If(isStart, PathStartEllipse, PathEndEllipse)
+        If Not IsNothing(old) Then old.ShowStartFlag = False : old.ShowEndFlag = False
+        If isStart Then
+            PathStartEllipse = ec : NDepart = ec.Node : ec.ShowStartFlag = True : StartFlagPosition = ec.Point : imgStartFlag.Visibility = Visibility.Visible
+        Else
+            PathEndEllipse = ec : NArrivee = ec.Node : ec.ShowEndFlag = True : EndFlagPosition = ec.Point : imgEndFlag.Visibility = Visibility.Visible
+        End If
+        PathPanel.Children.Clear()
+        If IsNothing(NDepart) OrElse IsNothing(NArrivee) Then Exit Sub
+        Dim Chemin() As Node = GetPath(AE, NDepart, NArrivee)
+        If IsNothing(Chemin) Then
+            Xceed.Wpf.Toolkit.MessageBox.Show("No Possible Route Was Found!", "Route Not Found", MessageBoxButton.OK, MessageBoxImage.Exclamation)
+            Exit Sub
+        End If
+        Dim route As New Polyline With {.Points = New PointCollection(Chemin.Select(Function(n) n.ToPoint)), .StrokeLineJoin = PenLineJoin.Round}
+        route.SetBinding(Shape.StrokeProperty, "BindableDisplaySettings.RouteColor")
+        route.SetBinding(Shape.StrokeThicknessProperty, "BindableDisplaySettings.RouteWidth")
+        PathPanel.Children.Add(route)
+    End Sub
+
+    Private Sub ZoomControl1_Loaded(sender As Object, e As RoutedEventArgs) Handles ZoomControl1.Loaded
+        If Not HasLoaded Then ZoomControl1.ZoomToFill()
+        HasLoaded = True
+    End Sub
+
+    Private Sub ImageMap_SizeChanged(sender As Object, e As SizeChangedEventArgs) Handles ImageMap.SizeChanged
+        ZoomControlContentBase.HorizontalAlignment = HorizontalAlignment.Center
+        ZoomControlContentBase.VerticalAlignment = VerticalAlignment.Center
+    End Sub
+
+    ''' <summary>
+    ''' The plain wheel scrolls vertically and Shift+wheel horizontally; Ctrl+wheel is left to the
+    ''' ZoomControl, and wheels over the scroll bars to them.
+    ''' </summary>
+    Private Sub ZoomControl1_PreviewMouseWheel(sender As Object, e As MouseWheelEventArgs) Handles Me.PreviewMouseWheel
+        If Not IsNothing(CType(e.OriginalSource, DependencyObject).FindAncestor(Of ScrollViewer)()) Then Exit Sub
+        If Keyboard.Modifiers = ModifierKeys.Shift Then ScrollViewer2.SendMouseWheel(e) Else If Keyboard.Modifiers = ModifierKeys.None Then ScrollViewer1.SendMouseWheel(e)
+    End Sub
+
+    ''' <summary>
+    ''' The scroll grids take the zoomed map's size and the offsets follow the pan, so offset =
+    ''' -Translate; ZoomChanged is raised when the zoom itself changed.
+    ''' </summary>
+    Private Sub ZoomControl1_myevent() Handles ZoomControl1.myevent
+        VertScrollGrid.Height = ZoomControl1.ZContentPresenter.ContentSize.Height * ZoomControl1.Zoom
+        HorScrollGrid.Width = ZoomControl1.ZContentPresenter.ContentSize.Width * ZoomControl1.Zoom
+        ScrollViewer1.ScrollToVerticalOffset(-ZoomControl1.TranslateY)
+        ScrollViewer2.ScrollToHorizontalOffset(-ZoomControl1.TranslateX)
+        If ZoomControl1.Zoom <> PrevZoom Then RaiseEvent ZoomChanged(ZoomControl1.Zoom)
+        PrevZoom = ZoomControl1.Zoom
+    End Sub
+
+    ''' <summary>
+    ''' Only a scroll the view did not ask for (the offset differs from -Translate as the bar can
+    ''' show it) pans the map; size changes never do.
+    ''' </summary>
+    Private Sub ScrollViewer1_ScrollChanged(sender As Object, e As ScrollChangedEventArgs) Handles ScrollViewer1.ScrollChanged
+        If e.ExtentHeightChange = 0 AndAlso e.VerticalOffset <> Math.Max(0, Math.Min(-ZoomControl1.TranslateY, ScrollViewer1.ScrollableHeight)) Then ZoomControl1.TranslateY = -e.VerticalOffset
+    End Sub
+
+    Private Sub ScrollViewer2_ScrollChanged(sender As Object, e As ScrollChangedEventArgs) Handles ScrollViewer2.ScrollChanged
+        If e.ExtentWidthChange = 0 AndAlso e.HorizontalOffset <> Math.Max(0, Math.Min(-ZoomControl1.TranslateX, ScrollViewer2.ScrollableWidth)) Then ZoomControl1.TranslateX = -e.HorizontalOffset
+    End Sub
 #End Region
 
 End Class

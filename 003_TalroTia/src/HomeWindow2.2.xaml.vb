@@ -461,10 +461,10 @@ Partial Public Class HomeWindow2
 
             Dim CrashData() As String = My.Settings.CrashAutoSaveData.Split(";"c)
 
-            ' The sixth field of the crash data names a file under AppDirectory, which is deleted
-            ' once the project has loaded. Fewer than six fields throws here.
-            If File.Exists(AppDirectory & "\" & CrashData(5)) = True Then
-                File.Delete(AppDirectory & "\" & CrashData(5))
+            ' The fifth field of the crash data names a file under AppDirectory, which is deleted
+            ' once the project has loaded. Fewer than five fields throws here.
+            If File.Exists(AppDirectory & "\" & CrashData(4)) = True Then
+                File.Delete(AppDirectory & "\" & CrashData(4))
             End If
 
             IsRestoringFromCrash = False

@@ -574,4 +574,11 @@ Partial Public Class HomeWindow2
         GlobalDisplaySettings.IsAChildWindowOpen = True
     End Sub
 
+    Private Sub ChildWindow_NewFloor_Opened(sender As Object, e As EventArgs) Handles ChildWindow_NewFloor.Opened
+        GlobalDisplaySettings.IsAChildWindowOpen = True
+        FloorNumbers = CType(ChildWindow_NewFloor.Tag, BuildingToolBoxItem).AllowedFloorNumbers.Where(Function(fni) Not fni.frozen AndAlso Not fni.used AndAlso fni.number >= 0).OrderBy(Function(fni) fni.number)
+        nupFloorNum.Value = FloorNumbers(0).number
+        txtFloorName.Text = "Floor " & FloorNumbers(0).number
+    End Sub
+
 End Class

@@ -244,7 +244,7 @@ Partial Public Class HomeWindow2
                 IsRestoringFromCrash = True
                 My.Settings.CrashAutoSaveDate = DateTime.MinValue
                 'load project data
-                UserID = settings(0)
+                UserID = settings(1)
                 PID = settings(2)
                 Dim SProxy = New RENTETORWebService.RENTETORSoapClient("RENTETORSoap")
                 ' If this service call fails, the exception reaches the caller's catch and the

@@ -287,7 +287,7 @@ Partial Public Class HomeWindow2
             frozenDataRqst = Newtonsoft.Json.JsonConvert.DeserializeObject(Of FrozenIdListRequest)(message)
 
             ' Only sessions of other users answer. Each answers by pushing every id it holds as
-            ' not frozen.
+            ' frozen.
             If frozenDataRqst.PID = PID AndAlso _
                frozenDataRqst.UID <> UserInfo.id Then
                 ' Note:
@@ -297,7 +297,7 @@ Partial Public Class HomeWindow2
 
                 If frozenDataRqst.ItemType = LockedItemType.Building Then
                     Dim list As IEnumerable(Of IdInfo) = XPanderPanel1.Campus_ToolBox1.BuildingsAndFloors_ToolBox1.AllowedBuildingIds.Where(Function(Id)
-                                                                                                                                                  Return Id.frozen = False
+                                                                                                                                                  Return Id.frozen = True
                                                                                                                                               End Function)
 
                     For Each building In list
@@ -310,7 +310,7 @@ Partial Public Class HomeWindow2
                         If TypeOf child Is BuildingToolBoxItem Then
                             Dim building As BuildingToolBoxItem = child
                             Dim list As IEnumerable(Of IdInfo) = building.AllowedFloorIds.Where(Function(Id)
-                                                                                                    Return Id.frozen = False
+                                                                                                    Return Id.frozen = True
                                                                                                 End Function)
 
                             For Each floor In list

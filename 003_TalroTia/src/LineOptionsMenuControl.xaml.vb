@@ -132,3 +132,18 @@ Public Class LineOptionsMenuControl
   End Sub
 
 End Class
+
+''' <summary>
+''' Shows a SolidColorBrush setting as the picker's colour and gives a new brush back.
+''' </summary>
+Public Class BrushColorConverter
+  Implements IValueConverter
+
+  Public Function Convert(value As Object, targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object Implements IValueConverter.Convert
+    Return If(TypeOf value Is SolidColorBrush, CType(value, SolidColorBrush).Color, Colors.Transparent)
+  End Function
+
+  Public Function ConvertBack(value As Object, targetType As Type, parameter As Object, culture As Globalization.CultureInfo) As Object Implements IValueConverter.ConvertBack
+    Return New SolidColorBrush(value)
+  End Function
+End Class

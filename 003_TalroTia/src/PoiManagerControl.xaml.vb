@@ -20,6 +20,7 @@ Public Class PoiManagerControl
         btnListBox.ItemsSource = SelectedList
         If IsNothing(SelectedList) OrElse SelectedList.IsActive Then Exit Sub
         SelectedList.IsActive = True
+        CurrentProjectData.HasActiveCategoryListChanged = True
         LoadPoiList(SelectedList, Sub() GlobalEventThingy.Raise_ActivePoiListChanged_Event())
     End Sub
 

@@ -13,6 +13,7 @@ Partial Public Class ProjectData
 	Public Shared Property Instance As ProjectData
 
 	Private Sub bw_Download_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bw_Download.RunWorkerCompleted
+		ApplyDisplaySettingsDefaults()
 		Dim xmlDoc As New XmlDocument
 		' Stops XmlDocument from resolving external DTDs or entities while the saved project is
 		' parsed.

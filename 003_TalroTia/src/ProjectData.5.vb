@@ -382,11 +382,7 @@ Partial Public Class ProjectData
         RaiseEvent PropertyChanged(Me, New System.ComponentModel.PropertyChangedEventArgs(propertyName))
     End Sub
 
-    ''' <summary>
-    ''' DeletedBuildings and DeletedFloors are read with .Count in SaveProject, so both must be
-    ''' assigned before saving.
-    ''' </summary>
-    Private _DeletedBuildings As List(Of BuildingToolBoxItem)
+    Private _DeletedBuildings As New List(Of BuildingToolBoxItem)
     Public Property DeletedBuildings As List(Of BuildingToolBoxItem)
         Get
             Return _DeletedBuildings
@@ -396,7 +392,7 @@ Partial Public Class ProjectData
         End Set
     End Property
 
-    Private _DeletedFloors As List(Of FloorToolBoxItem)
+    Private _DeletedFloors As New List(Of FloorToolBoxItem)
     Public Property DeletedFloors As List(Of FloorToolBoxItem)
         Get
             Return _DeletedFloors
@@ -480,6 +476,7 @@ Partial Public Class ProjectData
                 ' save keeps comparing against the old settings.
                 If PojectUpdatedResult Then
                     OriginalSerializedDisplaySettings = NewSerializedDisplaySettings
+                    HasActiveCategoryListChanged = False
                 End If
 
             Else
@@ -600,7 +597,7 @@ Partial Public Class ProjectData
                                         LuiList.Add(ftbi) 'floor is part of the buildnigtoolboxitem . push the bulidingtoolboxitem to unlock the building and all it floors
                                     End If
                                     If ftbi.IsNew Then
-                                        Me.PushItemIdUsed(LockedItemType.Building, btbi.BuildingId, ftbi.MapID, False)
+                                        Me.PushItemIdUsed(LockedItemType.Floor, btbi.BuildingId, ftbi.MapID, False)
                                     End If
                                     ' The floor number has to be present in AllowedFloorNumbers.
                                     ' When it is frozen, the used number is also pushed to the

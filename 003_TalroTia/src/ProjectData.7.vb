@@ -334,7 +334,7 @@ Partial Public Class ProjectData
             ' Entry format is "userId,PID,BuildingId", e.g. "12,3,7"; the stored list joins
             ' entries with ';', e.g. "12,3,7;12,3,9". Matching is by whole-entry string equality.
             Dim user As String = GlobalFunctions.UserInfo.id & "," & GlobalFunctions.PID & "," & btbi.BuildingId
-            If Not String.IsNullOrEmpty(My.Settings.LockedBuildings) AndAlso My.Settings.LockedBuildings.Contains(";") Then
+            If Not String.IsNullOrEmpty(My.Settings.LockedBuildings) Then
                 Dim found As Boolean = False
                 For Each s As String In My.Settings.LockedBuildings.Split(";")
 
@@ -351,9 +351,7 @@ Partial Public Class ProjectData
                     My.Settings.Save()
                 End If
             Else
-                ' A list with no ';' (empty or holding one entry) is overwritten by this entry
-                ' rather than appended to, so only a list that already holds two or more entries
-                ' grows here.
+                ' An empty list starts with this entry.
                 My.Settings.LockedBuildings = user
                 My.Settings.Save()
 
@@ -439,7 +437,7 @@ Partial Public Class ProjectData
 
             ' A campus entry is "userId,PID", e.g. "12,3", one per project.
             Dim user As String = GlobalFunctions.UserInfo.id & "," & GlobalFunctions.PID
-            If Not String.IsNullOrEmpty(My.Settings.LockedCampusMaps) AndAlso My.Settings.LockedCampusMaps.Contains(";") Then
+            If Not String.IsNullOrEmpty(My.Settings.LockedCampusMaps) Then
                 Dim found As Boolean = False
                 For Each s As String In My.Settings.LockedCampusMaps.Split(";")
 
@@ -526,7 +524,7 @@ Partial Public Class ProjectData
             ' A floor entry is "userId,PID,BuildingId,MapID", e.g. "12,3,7,2". A Nothing
             ' ParentBuilding throws here, and False is returned after the timer has started.
             Dim user As String = GlobalFunctions.UserInfo.id & "," & GlobalFunctions.PID & "," & ftbi.ParentBuilding.BuildingId & "," & ftbi.MapID
-            If Not String.IsNullOrEmpty(My.Settings.LockedFloors) AndAlso My.Settings.LockedFloors.Contains(";") Then
+            If Not String.IsNullOrEmpty(My.Settings.LockedFloors) Then
                 Dim found As Boolean = False
                 For Each s As String In My.Settings.LockedFloors.Split(";")
 

@@ -146,11 +146,11 @@ Partial Public Class ProjectData
     End Sub
 
     Private Sub UnFreezeIds()
-        ' Only updateable ids are pushed back. Buildings pass -1 as the parent id.
+        ' Frozen ids are pushed back as released. Buildings pass -1 as the parent id.
         Dim filterItems = From f As IdInfo In HomeWindow2.Instance.XPanderPanel1.Campus_ToolBox1.BuildingsAndFloors_ToolBox1.AllowedBuildingIds Where f.frozen
 
         For Each item As IdInfo In filterItems
-            GlobalFunctions.CurrentProjectData.PushItemIdUsed(LockedItemType.Building, -1, item.id, True)
+            GlobalFunctions.CurrentProjectData.PushItemIdUsed(LockedItemType.Building, -1, item.id, False)
         Next
 
 
@@ -163,7 +163,7 @@ Partial Public Class ProjectData
 
                 For Each item2 In filterFloorItems
                     ' Floor ids are pushed with their building's id as the parent.
-                    GlobalFunctions.CurrentProjectData.PushItemIdUsed(LockedItemType.Floor, CInt(btbi.BuildingId), item2.id, True)
+                    GlobalFunctions.CurrentProjectData.PushItemIdUsed(LockedItemType.Floor, CInt(btbi.BuildingId), item2.id, False)
 
                 Next
 

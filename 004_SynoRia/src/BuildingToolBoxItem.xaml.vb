@@ -138,7 +138,7 @@ Public Class BuildingToolBoxItem
                                                     "CanExpand",
                                                     GetType(Boolean),
                                                     GetType(BuildingToolBoxItem),
-                                                    New PropertyMetadata(True))
+                                                    New PropertyMetadata(True, AddressOf CanExpand_Changed))
 
 
     Public Property CanExpand As Boolean

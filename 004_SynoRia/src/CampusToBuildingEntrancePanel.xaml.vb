@@ -192,14 +192,6 @@ Public Class CampusToBuildingEntrancePanel
 
       FillBuildingsDropDown()
 
-      Dim nodesPanel = HomeWindow2.Instance.XPanderPanel1.Campus_ToolBox1.CampusMap.MyGraphPanel.NodesPanel
-      Dim len = nodesPanel.Children.Count
-      Dim x = CType(nodesPanel.Children(0), EllipseControl)
-      Dim v = x.Visibility
-      Dim f = x.Fill
-      Dim o = x.Opacity
-      Dim b = x.BorderBrush
-
 
     End If
 

@@ -43,6 +43,7 @@ Public Class Directions
         Dim indent As String = ""
         Dim TotalIntersectionsPassed As Integer = 0
         Dim SpecialLandMark As String = ""
+        Dim walked As Double = 0
 
         angleNext = 0.0
         angleBefore = 0.0
@@ -94,6 +95,7 @@ Public Class Directions
             pointBefore = _PathList(i)
             pointCurr = _PathList(i + 1)
             pointNext = _PathList(i + 2)
+            walked += getDistance(pointBefore, pointCurr)
             indent = ""
             angleBefore = getOrientation(pointBefore, pointCurr)
             angleNext = getOrientation(pointCurr, pointNext)
@@ -148,10 +150,11 @@ Public Class Directions
                 Instruction = Instruction & ", and travel to " & NxtStreet
             End If
             If pathUseDirScale Then
-                ' Only the leg into pointCurr is measured, and the text is appended before the
-                ' line break so it closes the previous line. Example: a 12.4 leg at scale 2 gives
-                ' 24.8, shown as 25.
-                Dim distanceInt As Integer = CType(Math.Round(getDistance(pointBefore, pointCurr) * pathAfterDirScale, 0), Integer)
+                ' The legs walked since the last line (merged steps included) are measured, and the
+                ' text is appended before the line break so it closes the previous line. Example:
+                ' 12.4 at scale 2 gives 24.8, shown as 25.
+                Dim distanceInt As Integer = CType(Math.Round(walked * pathAfterDirScale, 0), Integer)
+                walked = 0
                 distance = " (" & CType(distanceInt, String) & " " & ScaleUnit.Unit(DirectionsScaleUnit, distanceInt) & ")"
             End If
             nextStreet = currStreet
@@ -162,9 +165,8 @@ Public Class Directions
         Next
 
         If pathUseDirScale Then
-            ' After the loop, pointCurr and pointNext hold the final leg, measured for the arrival
-            ' line.
-            Dim distanceInt As Integer = CType(Math.Round(getDistance(pointCurr, pointNext) * pathBeforeDirScale, 0), Integer)
+            ' The arrival line adds the final leg (the whole path when it has fewer than three nodes).
+            Dim distanceInt As Integer = CType(Math.Round((walked + getDistance(If(pointCurr, _PathList(0)), _PathList(_PathList.Length - 1))) * pathBeforeDirScale, 0), Integer)
             distance = " (" & CType(distanceInt, String) & " " & ScaleUnit.Unit(DirectionsScaleUnit, distanceInt) & ")"
         End If
 

@@ -50,6 +50,13 @@ Public Class Entrance_ToolBox
         End If
     End Sub
 
+    Private Sub btnClearSelection_Click(sender As Object, e As RoutedEventArgs) Handles btnClearSelection.Click
+        Dim CampusEntrancePanel As CampusToBuildingEntrancePanel = HomeWindow2.Instance.GraphGrid.Children(0)
+        For Each gp In CampusEntrancePanel.GridCampusContainer.Children.OfType(Of GraphPanel).Concat(CampusEntrancePanel.GridFloorContainer.Children.OfType(Of GraphPanel))
+            gp.ClearSelectedNode()
+        Next
+    End Sub
+
     Private Sub btnDeleteGroup_Click(sender As Object, e As RoutedEventArgs) Handles btnDeleteGroup.Click
         If Not IsNothing(ListView1.SelectedItem) Then
             ' Only a BuildingEntrance marks its building unsaved, but the selected item is removed

@@ -188,6 +188,9 @@ Module GlobalFunctions
         If Not IsNothing(UserInfo) AndAlso UserInfo.id > 0 Then
             ' Nothing is sent without user info or with an id of 0 or less. PID is sent only while
             ' logged in and only when positive, and otherwise an empty string is sent.
+            Dim bwPushUser As New BackgroundWorker()
+            AddHandler bwPushUser.DoWork, AddressOf bwPushUser_DoWork
+            bwPushUser.RunWorkerAsync(New Object() {UserInfo.id, IsLoggedIn})
             HomeWindow2.Instance.AltMsgService.UpdateLoggedInUserRecord(CStr(UserInfo.id), CStr(IsLoggedIn), CStr(IIf(IsLoggedIn, IIf(PID > 0, PID, ""), "")))
         End If
     End Sub

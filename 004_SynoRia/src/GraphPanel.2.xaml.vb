@@ -228,10 +228,12 @@ Partial Public Class GraphPanel
 
     Private Sub GraphPanel_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles Me.PreviewKeyDown
 
-        ' Delete is handled on key up. Nothing happens here on key down.
-        If GraphMode = Action.Design AndAlso Not isSplittingArcs Then
+        ' Delete is handled on key up. Holding Shift turns node and arc context menus on.
+        If GraphMode = GraphPanelMode.Normal AndAlso Not isSplittingArcs Then
             If e.Key = Key.Delete Then
 
+            ElseIf e.Key = Key.LeftShift OrElse e.Key = Key.RightShift Then
+                NodeArcContextMenusEnabled = True
             End If
         End If
 
@@ -308,7 +310,7 @@ Partial Public Class GraphPanel
             End Select
         End If
 
-        If GraphMode = Action.Design AndAlso Not isSplittingArcs Then
+        If GraphMode = GraphPanelMode.Normal AndAlso Not isSplittingArcs Then
             If e.Key = Key.Delete Then
                 If Not GlobalDisplaySettings.IsNodePopupOpen Then
                     If selectedNodes.Count > 0 Then
@@ -691,7 +693,8 @@ SkipDeleteSelectedNodes:
             spot.Visibility = Visibility.Visible
         Else
             If Not Plotter.AddNode(N) Then Return Nothing
-            spot = New EllipseControl With {.Node = N, .Plotter = Plotter, .ParentGraphPanel = Me}
+            spot = New EllipseControl With {.Node = N, .Plotter = Plotter, .ParentGraphPanel = Me, .FloorNumber = If(ParentFloor?.FloorNumber, FloorNumber), .ChildID = NextChildID}
+            NextChildID += 1
             spot.SetBinding(Canvas.LeftProperty, New Binding("X") With {.Source = spot})
             spot.SetBinding(Canvas.TopProperty, New Binding("Y") With {.Source = spot})
             Parent.Children.Add(spot)

@@ -46,7 +46,7 @@ Partial Public Class GraphPanel
     End Sub
 
     Private Sub TglBtnRouteTester(sender As Object, e As RoutedEventArgs)
-        GlobalDisplaySettings.Mode = If(TglBtnRouteTest.IsChecked, Action.Route, Action.Design)
+        ToolBoxCursorHelper(False) = If(TglBtnRouteTest.IsChecked, "RouteTestTool", "Revert")
     End Sub
 
     Private Sub GraphPanel_Unloaded(sender As Object, e As RoutedEventArgs)
@@ -56,9 +56,12 @@ Partial Public Class GraphPanel
     End Sub
 
     Private Sub CanvasContextMenu_ContextMenuOpening(sender As Object, e As ContextMenuEventArgs)
+        If Not NodeArcContextMenusEnabled Then e.Handled = True
     End Sub
 
     Private Sub MenuItem_BackgroundProperties_Click(sender As Object, e As RoutedEventArgs)
+        If Not IsNothing(ParentFloor) Then ParentFloor.btnShowFloorOpts.IsChecked = True
+        If Not IsNothing(ParentCampus) Then ParentCampus.btnShowFloorOpts.IsChecked = True
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As RoutedEventArgs)
@@ -80,16 +83,21 @@ Partial Public Class GraphPanel
         End If
 
         ' In NodeSelector mode a press outside any node clears the selection and re-binds the
-        ' default fill. A press on a node leaves the selection as it is here.
+        ' default fill. A press on a node makes it the selected node, shown red.
         If Me.GraphMode = GraphPanelMode.NodeSelector Then
             Dim ee As EllipseControl = o.FindAncestor(Of EllipseControl)()
             If IsNothing(ee) AndAlso Not IsNothing(SelectedNode) Then
                 SelectedNode.Selected = False
                 SelectedNode.SetBinding(EllipseControl.FillProperty, "BindableDisplaySettings.NodeFillColorBrush")
                 SelectedNode = Nothing
+            ElseIf Not IsNothing(ee) Then
+                ClearSelectedNode()
+                ee.Fill = Brushes.Red
+                ee.Selected = True
+                SelectedNode = ee
             End If
             Exit Sub
-        ElseIf Me.GraphMode <> GraphPanelMode.Design Then
+        ElseIf Me.GraphMode <> GraphPanelMode.Normal Then
             Exit Sub
         End If
 
@@ -124,9 +132,10 @@ Partial Public Class GraphPanel
 
         End If
 
-        ' Info edit, POI and Rotate modes set no selection, drag or drawing state.
+        ' Info edit, POI, destination and Rotate modes set no selection, drag or drawing state;
+        ' a left press there opens the info popup or toggles the destination.
         If GlobalDisplaySettings.Mode <> Action.NodeArcInfoEdit AndAlso
-            GlobalDisplaySettings.Mode <> Action.POI AndAlso
+            GlobalDisplaySettings.Mode <> Action.POI AndAlso GlobalDisplaySettings.Mode <> Action.ToggleNodeWayPoint AndAlso
             GlobalDisplaySettings.Mode <> Action.Rotate Then
 
 
@@ -219,7 +228,8 @@ Partial Public Class GraphPanel
 
                 ' In route-test mode a press never draws or drags. On empty space the left button
                 ' clears the start flag and any other button clears the end flag, and the drawn
-                ' route is removed. A press on a node does nothing more in this handler.
+                ' route is removed. A press on a node makes it the start (left) or end and finds the
+                ' route.
                 If TglBtnRouteTest.IsChecked = True Then
 
                     doIgnoreMouseMove = True
@@ -252,6 +262,17 @@ Partial Public Class GraphPanel
 
                         Exit Sub
                     End If
+
+                    Dim isStart As Boolean = (e.ChangedButton = MouseButton.Left)
+                    Dim flg As Image = If(isStart, imgStartFlag, imgEndFlag)
+                    Dim prevEl As EllipseControl = If(isStart, PathStartEllipse, PathEndEllipse)
+                    If Not IsNothing(prevEl) Then prevEl.ShowStartFlag = False : prevEl.ShowEndFlag = False
+                    If isStart Then PathStartEllipse = node : NDepart = node.Node Else PathEndEllipse = node : NArrivee = node.Node
+                    node.ShowStartFlag = isStart : node.ShowEndFlag = Not isStart
+                    Canvas.SetLeft(flg, node.Point.X - flg.Width / 2) : Canvas.SetTop(flg, node.Point.Y - flg.Height)
+                    flg.Visibility = Windows.Visibility.Visible
+                    ShowRoute()
+                    Exit Sub
 
                 Else
 
@@ -365,17 +386,26 @@ Partial Public Class GraphPanel
 
             End If
 
+        ElseIf e.ChangedButton = MouseButton.Left AndAlso GlobalDisplaySettings.Mode <> Action.Rotate Then
+            Dim ec As EllipseControl = o.FindAncestor(Of EllipseControl)()
+            If GlobalDisplaySettings.Mode = Action.ToggleNodeWayPoint Then
+                If Not IsNothing(ec) Then ec.IsWayPoint = Not ec.IsWayPoint
+            ElseIf Not IsNothing(ec) Then
+                ShowNodeInfoPopUpControl(ec)
+            ElseIf GlobalDisplaySettings.Mode = Action.NodeArcInfoEdit AndAlso Not IsNothing(o.FindAncestor(Of ArcControl)()) Then
+                ShowNodeInfoPopUpControl(o.FindAncestor(Of ArcControl)())
+            End If
         End If
 
     End Sub
 
     ''' <summary>
-    ''' The handler works only in Design mode and only while a button is held.
+    ''' The handler works only in Normal mode and only while a button is held.
     ''' </summary>
     Private Sub GraphPanel_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Input.MouseEventArgs) Handles Me.MouseMove
         If Me.GraphMode = GraphPanelMode.NodeSelector Then
             Exit Sub
-        ElseIf Me.GraphMode <> GraphPanelMode.Design Then
+        ElseIf Me.GraphMode <> GraphPanelMode.Normal Then
             Exit Sub
         End If
 

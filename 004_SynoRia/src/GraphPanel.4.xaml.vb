@@ -22,9 +22,9 @@ Partial Public Class GraphPanel
     ''' cleared here.
     ''' </summary>
     Private Sub GraphPanel_MouseUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles Me.MouseUp
-        ' The handler does anything only when GraphMode is Pan. For any other GraphMode it returns
-        ' before any state is touched.
-        If GraphMode <> Action.Pan Then
+        ' Only a panel in Normal mode edits; in any other GraphMode the handler returns before any
+        ' state is touched.
+        If GraphMode <> GraphPanelMode.Normal Then
             Return
         End If
 
@@ -589,14 +589,14 @@ Partial Public Class GraphPanel
                                                 UndoRedoManager.SetStateForUndoRedo(New AddRecord(Me, newArcCon, {tempE2}, newArcCon.Arcs))
                                             End If
 
-                                            ' The path started on an existing arc and ended at a
-                                            ' new node. The new segment is extended by three path
-                                            ' widths past its end and intersected with the first
-                                            ' segment of the pressed arc. For example, length 40
-                                            ' and PathWidth 4 give 52. The second block below does
-                                            ' the same from tempN2 back through tempN1.
+                                            ' A path started on an existing arc gets its new start
+                                            ' node joined to that arc: the new segment is extended
+                                            ' by three path widths past its start and intersected
+                                            ' with the pressed arc. For example, length 40 and
+                                            ' PathWidth 4 give 52. The second block joins a new end
+                                            ' node to the arc the path was released on.
                                             If GlobalFunctions.GlobalToolSettings.PathAutoIsect = True Then
-                                                If Not IsNothing(MouseDownArcControl) AndAlso Not IsNothing(tempE2) Then
+                                                If Not IsNothing(MouseDownArcControl) AndAlso Not IsNothing(tempE1) Then
                                                     Dim distance = DistanceBetween(tempN1.ToPoint(), tempN2.ToPoint())
                                                     If Not Double.IsNaN(distance) AndAlso Not Double.IsInfinity(distance) Then
                                                         Dim endPoint = GetExtendedPoint(New Vector2(tempN1.X, tempN1.Y), New Vector2(tempN2.X, tempN2.Y), distance + GlobalFunctions.GlobalDisplaySettings.PathWidth * 3)
@@ -608,21 +608,21 @@ Partial Public Class GraphPanel
                                                             isSplittingArcs = True
                                                             DoEvents()
 
-                                                            SplitPolyLineAtPoint(MouseDownArcControl, tempE2, ip)
+                                                            SplitPolyLineAtPoint(MouseDownArcControl, tempE1, ip)
                                                         End If
                                                     End If
                                                 End If
 
-                                                If Not IsNothing(MouseDownArcControl) AndAlso Not IsNothing(tempE2) Then
+                                                If Not IsNothing(delimArc) AndAlso Not IsNothing(tempE2) Then
                                                     Dim distance = DistanceBetween(tempN1.ToPoint(), tempN2.ToPoint())
                                                     If Not Double.IsNaN(distance) AndAlso Not Double.IsInfinity(distance) Then
                                                         Dim endPoint = GetExtendedPoint(New Vector2(tempN2.X, tempN2.Y), New Vector2(tempN1.X, tempN1.Y), distance + GlobalFunctions.GlobalDisplaySettings.PathWidth * 3)
-                                                        Dim ip = GetIntersectingPoint(tempN2.ToPoint(), New Point(endPoint.X, endPoint.Y), MouseDownArcControl.Points(0), MouseDownArcControl.Points(1))
+                                                        Dim ip = GetIntersectingPoint(tempN2.ToPoint(), New Point(endPoint.X, endPoint.Y), delimArc.Points(0), delimArc.Points(1))
                                                         If Not IsNothing(ip) AndAlso Not Double.IsNaN(ip.X) AndAlso Not Double.IsNaN(ip.Y) Then
                                                             isSplittingArcs = True
                                                             DoEvents()
 
-                                                            SplitPolyLineAtPoint(MouseDownArcControl, tempE2, ip)
+                                                            SplitPolyLineAtPoint(delimArc, tempE2, ip)
                                                         End If
                                                     End If
                                                 End If

@@ -23,6 +23,93 @@ Partial Public Class GraphPanel
         End If
     End Sub
 
+    Private Sub TglBtnRouteTest_Checked(sender As Object, e As System.Windows.RoutedEventArgs) Handles TglBtnRouteTest.Checked
+        If TglBtnRouteTest.IsMouseOver Then GlobalDisplaySettings.Mode = Action.Route
+    End Sub
+
+    Private Function RouteNodes() As Node()
+        If IsNothing(NDepart) OrElse IsNothing(NArrivee) Then Return Nothing
+        Return GetPath(AE, NDepart, NArrivee)
+    End Function
+
+    Private Sub ShowRoute()
+        PathPanel.Children.Clear()
+        Dim Chemin As Node() = RouteNodes()
+        If IsNothing(Chemin) Then
+            If Not IsNothing(NDepart) AndAlso Not IsNothing(NArrivee) Then Xceed.Wpf.Toolkit.MessageBox.Show("No Possible Route Was Found!", "Route Not Found", Xceed.Wpf.Toolkit.MessageBoxButtonEx.OK, MessageBoxImage.Exclamation)
+            Exit Sub
+        End If
+        Dim pl As New Shapes.Polyline With {.Points = New Media.PointCollection(Chemin.Select(Function(n) n.ToPoint)), .StrokeLineJoin = Media.PenLineJoin.Round}
+        pl.SetBinding(Shapes.Shape.StrokeProperty, "BindableDisplaySettings.RouteColor")
+        pl.SetBinding(Shapes.Shape.StrokeThicknessProperty, "BindableDisplaySettings.RouteWidth")
+        PathPanel.Children.Add(pl)
+    End Sub
+
+    Private Sub ImageMap_SizeChanged(sender As Object, e As SizeChangedEventArgs) Handles ImageMap.SizeChanged
+        ImageBorder.Width = e.NewSize.Width
+        ImageBorder.Height = e.NewSize.Height
+    End Sub
+
+    Private Sub ZoomControl1_Loaded(sender As Object, e As RoutedEventArgs) Handles ZoomControl1.Loaded
+        If Not HasZoomAnimated Then ZoomControl1.ZoomToFill()
+    End Sub
+
+    Private Sub ZoomControl1_PreviewMouseWheel(sender As Object, e As Input.MouseWheelEventArgs) Handles Me.PreviewMouseWheel
+        If Input.Keyboard.Modifiers = Input.ModifierKeys.Control Then
+            ZoomDir = If(e.Delta < 0, "Out", "In")
+        ElseIf Not e.Source Is ScrollViewer1 AndAlso Not e.Source Is ScrollViewer2 Then
+            If Input.Keyboard.Modifiers = Input.ModifierKeys.Shift Then
+                ScrollViewer2.SendMouseWheel(e)
+            ElseIf Input.Keyboard.Modifiers = Input.ModifierKeys.None Then
+                ScrollViewer1.SendMouseWheel(e)
+            End If
+        End If
+    End Sub
+
+    Private Sub ZoomControl1_myevent() Handles ZoomControl1.myevent
+        HorScrollGrid.Width = ZoomControl1.ZContentPresenter.ContentSize.Width * ZoomControl1.Zoom
+        VertScrollGrid.Height = ZoomControl1.ZContentPresenter.ContentSize.Height * ZoomControl1.Zoom
+        If ZoomControl1.Zoom <> PrevZoom Then
+            PrevZoom = ZoomControl1.Zoom
+            RaiseEvent ZoomChanged(PrevZoom)
+        End If
+        Dim v As Double() = getVertScrollVals(), h As Double() = getHorScrollVals()
+        Dim yOffset As Double = (1 - (ZoomControl1.TranslateY - v(0)) / (v(1) - v(0))) * (ScrollViewer1.ExtentHeight - ScrollViewer1.ViewportHeight)
+        Dim xOffset As Double = (1 - (ZoomControl1.TranslateX - h(0)) / (h(1) - h(0))) * (ScrollViewer2.ExtentWidth - ScrollViewer2.ViewportWidth)
+        If Not Double.IsNaN(yOffset) AndAlso Not Double.IsInfinity(yOffset) AndAlso yOffset <> ScrollViewer1.VerticalOffset Then
+            ScrollViewer1_ScrollChanged_Ignore = True
+            ScrollViewer1.ScrollToVerticalOffset(yOffset)
+        End If
+        If Not Double.IsNaN(xOffset) AndAlso Not Double.IsInfinity(xOffset) AndAlso xOffset <> ScrollViewer2.HorizontalOffset Then
+            ScrollViewer2_ScrollChanged_Ignore = True
+            ScrollViewer2.ScrollToHorizontalOffset(xOffset)
+        End If
+    End Sub
+
+    Private Sub ScrollViewer1_ScrollChanged(sender As Object, e As ScrollChangedEventArgs) Handles ScrollViewer1.ScrollChanged
+        ScrollViewer1.Width = If(e.ExtentHeight > e.ViewportHeight + ScrollViewer1.Margin.Bottom, Double.NaN, 0)
+        If ScrollViewer1_ScrollChanged_Ignore Then
+            ScrollViewer1_ScrollChanged_Ignore = False
+        ElseIf String.IsNullOrEmpty(ZoomDir) AndAlso e.VerticalChange <> 0 AndAlso prevVertScrollGridHeight = VertScrollGrid.Height Then
+            Dim v As Double() = getVertScrollVals()
+            prevVertScrollPerc = e.VerticalOffset / (e.ExtentHeight - e.ViewportHeight)
+            ZoomControl1.TranslateY = v(0) + (v(1) - v(0)) * (1 - prevVertScrollPerc)
+        End If
+        prevVertScrollGridHeight = VertScrollGrid.Height
+    End Sub
+
+    Private Sub ScrollViewer2_ScrollChanged(sender As Object, e As ScrollChangedEventArgs) Handles ScrollViewer2.ScrollChanged
+        ScrollViewer2.Height = If(e.ExtentWidth > e.ViewportWidth, Double.NaN, 0)
+        If ScrollViewer2_ScrollChanged_Ignore Then
+            ScrollViewer2_ScrollChanged_Ignore = False
+        ElseIf String.IsNullOrEmpty(ZoomDir) AndAlso e.HorizontalChange <> 0 AndAlso prevHorScrollGridWidth = HorScrollGrid.Width Then
+            Dim h As Double() = getHorScrollVals()
+            prevHorScrollPerc = e.HorizontalOffset / (e.ExtentWidth - e.ViewportWidth)
+            ZoomControl1.TranslateX = h(0) + (h(1) - h(0)) * (1 - prevHorScrollPerc)
+        End If
+        prevHorScrollGridWidth = HorScrollGrid.Width
+    End Sub
+
     ''' <summary>
     ''' Returns {min, max} horizontal scroll offsets. When the zoomed content is wider than the
     ''' control, the sign flips and the bounds swap. For example, width 1000, desired 800, content
@@ -93,6 +180,7 @@ Partial Public Class GraphPanel
             Dim ip As Point = GetIntersectingPoint(AC.Point1, AC.Point2, other.Point1, other.Point2)
             If Double.IsNaN(ip.X) OrElse Not IsNothing(Plotter.getNode(ip.X, ip.Y)) Then Continue For
             If {AC.Point1, AC.Point2, other.Point1, other.Point2}.Any(Function(p) (p - ip).Length < 1) Then Continue For
+            If IsNothing(AddDeleteRecords) Then SplitFound = True : Exit Sub
             Dim EC As EllipseControl = AddNodeControl(NodesPanel, New Node(ip.X, ip.Y, 0), Colors.Black)
             If IsNothing(EC) Then Continue For
             AddDeleteRecords.Add(New AddRecord(Me, EC, True))
@@ -134,7 +222,8 @@ Partial Public Class GraphPanel
                     made.Arcs.ForEach(Sub(a) Plotter.RemoveArc(a))
                     made.EllipseEx_Start.ArcControls.Remove(made) : made.EllipseEx_End.ArcControls.Remove(made)
                 Next
-                isSplittingArcs = False
+                If Diff.Length > 0 Then UndoList.RemoveAt(UndoList.Count - 1) : EC.X -= Diff.X : EC.Y -= Diff.Y : EC.UpdateNodePos()
+                isSplittingArcs = Not IsNothing(Records)
                 Exit Sub
             End If
             NewAC.Weight = AC.Weight
@@ -155,21 +244,20 @@ Partial Public Class GraphPanel
         Next
         UndoList.Add(New DeleteRecord(Me, AC, OldArcs))
         If IsNothing(Records) Then UndoRedoManager.SetStateForUndoRedo(New SplitArcsRecord(UndoList))
-        isSplittingArcs = False
+        isSplittingArcs = Not IsNothing(Records)
     End Sub
 
     Private Class SplitArcsArgs
         Public Owner As GraphPanel
         Public CntPolyLines As Integer
-        Public AddDeleteRecords As New List(Of Object)
-        Private _RefreshEllipseSelection As Boolean
+        Public AddDeleteRecords As List(Of Object)
 
         Public Property RefreshEllipseSelection As Boolean
             Get
-                Return _RefreshEllipseSelection OrElse AddDeleteRecords.Count > 0
+                Return Owner.SplitFound
             End Get
             Set(value As Boolean)
-                _RefreshEllipseSelection = value
+                Owner.SplitFound = value
             End Set
         End Property
 

@@ -54,6 +54,7 @@ Partial Public Class GraphPanel
     End Sub
 
     Private Sub btnTxtDirections_PreviewMouseDown(sender As Object, e As MouseButtonEventArgs) Handles btnTxtDirections.PreviewMouseDown
+        txtDirections.Text = New Directions().TextDirections(RouteNodes())
     End Sub
 
     Private Sub btnTxtDirections_PreviewMouseUp(sender As Object, e As MouseButtonEventArgs) Handles btnTxtDirections.PreviewMouseUp

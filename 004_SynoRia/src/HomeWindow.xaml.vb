@@ -474,9 +474,9 @@ TrySaving:
     End Sub
 
     ''' <summary>
-    ''' The crash record is a semicolon-separated string: field 0 is the user id, 2 the project id,
-    ''' 3 the project name and 4 a file name under AppDirectory. Returns True only when the user
-    ''' accepts the restore. Settings are saved on every path.
+    ''' The crash record is a semicolon-separated string: field 0 is the user id, 1 the project
+    ''' owner, 2 the project id, 3 the project name and 4 a file name under AppDirectory. Returns
+    ''' True only when the user accepts the restore. Settings are saved on every path.
     ''' </summary>
     Private Function OfferToRecoverFromCrash() As Boolean
         Dim IsRestoringFromCrash As Boolean = False
@@ -511,7 +511,7 @@ TrySaving:
                     ' Only the date is reset here. CrashAutoSaveData is left in place on this
                     ' path.
                     My.Settings.CrashAutoSaveDate = DateTime.MinValue
-                    UserID = CType(CrashSaveDataParts(0), Integer)
+                    UserID = CType(CrashSaveDataParts(1), Integer)
                     PID = CType(CrashSaveDataParts(2), Integer)
                     Dim svc = New ManagerApiSoapClient("ManagerApiSoap")
                     CurrentProjectData.MaxMaps = svc.GetMaxMapsEx(PID)

@@ -128,11 +128,11 @@ RetrySave:
     Private Sub ProjectData_ProjectLoaded() Handles MyProjectData.ProjectLoaded
         Menu1.IsEnabled = True
         If IsRestoringFromCrash Then
-            ' CrashAutoSaveData is a semicolon-separated list, and its sixth field (index 5) names
-            ' a file under AppDirectory. The setting must hold at least six fields.
+            ' CrashAutoSaveData is a semicolon-separated list, and its fifth field (index 4) names
+            ' a file under AppDirectory. The setting must hold at least five fields.
             Dim CrashData As String() = My.Settings.CrashAutoSaveData.Split(";"c)
-            If File.Exists(AppDirectory & "\" & CrashData(5)) Then
-                File.Delete(AppDirectory & "\" & CrashData(5))
+            If File.Exists(AppDirectory & "\" & CrashData(4)) Then
+                File.Delete(AppDirectory & "\" & CrashData(4))
             End If
             ' The flag is cleared so that later project loads do not delete the file again.
             IsRestoringFromCrash = False

@@ -480,6 +480,10 @@ Partial Public Class HomeWindow2
     End Sub
 
     Public Sub StartTrialTimer(ByRef Interval As TimeSpan)
+        TrialStatusUpdateTimer.Stop()
+        If Interval.TotalSeconds = 0 Then Exit Sub
+        TrialStatusUpdateTimer.Interval = Interval
+        TrialStatusUpdateTimer.Start()
     End Sub
 
     Public Sub StopTrialTimer()

@@ -8,6 +8,8 @@ Public Class MessengerServices
 
     Public Sub New()
         IsMessengerServiceWorking = False
+        _Listener = New Listener()
+        _Listener.Open()
     End Sub
 
     ''' <summary>

@@ -127,6 +127,7 @@ Public Class MultiFloorGraphPanel
             _Elevator_ToolBox_ByRef = value
 
             AddHandler _Elevator_ToolBox_ByRef.CreateGroupRequested, AddressOf Elevator_ToolBox_ByRef_CreateGroupRequested
+            AddHandler _Elevator_ToolBox_ByRef.ClearSelection, AddressOf Elevator_ToolBox_ByRef_ClearSelection
             AddHandler _Elevator_ToolBox_ByRef.DeleteGroupRequested, AddressOf Elevator_ToolBox_ByRef_DeleteGroupRequested
             AddHandler _Elevator_ToolBox_ByRef.TestPathCheckedChanged, AddressOf Elevator_ToolBox_ByRef_TestPathCheckedChanged
             AddHandler _Elevator_ToolBox_ByRef.TreeViewSelectedItemChanged, AddressOf Elevator_ToolBox_ByRef_TreeViewSelectedItemChanged
@@ -201,6 +202,7 @@ Public Class MultiFloorGraphPanel
             ' Elevator_ToolBox_ByRef must be set before the panel is first hidden, because reading
             ' an event of Nothing throws.
             RemoveHandler _Elevator_ToolBox_ByRef.CreateGroupRequested, AddressOf Elevator_ToolBox_ByRef_CreateGroupRequested
+            RemoveHandler _Elevator_ToolBox_ByRef.ClearSelection, AddressOf Elevator_ToolBox_ByRef_ClearSelection
             RemoveHandler _Elevator_ToolBox_ByRef.DeleteGroupRequested, AddressOf Elevator_ToolBox_ByRef_DeleteGroupRequested
             RemoveHandler _Elevator_ToolBox_ByRef.TestPathCheckedChanged, AddressOf Elevator_ToolBox_ByRef_TestPathCheckedChanged
             RemoveHandler _Elevator_ToolBox_ByRef.TreeViewSelectedItemChanged, AddressOf Elevator_ToolBox_ByRef_TreeViewSelectedItemChanged
@@ -839,6 +841,7 @@ RestartSearch:
     End Sub
 
     Private Sub ImageMap_SizeChanged(sender As Object, e As SizeChangedEventArgs) Handles ImageMap.SizeChanged
+        ZoomControlContentBase.Width = e.NewSize.Width : ZoomControlContentBase.Height = e.NewSize.Height
         ZoomControlContentBase.HorizontalAlignment = HorizontalAlignment.Center
         ZoomControlContentBase.VerticalAlignment = VerticalAlignment.Center
     End Sub
@@ -1213,6 +1216,10 @@ RestartSearch:
         End If
 
         ' The selection is used up by the new group.
+        Elevator_ToolBox_ByRef_ClearSelection()
+    End Sub
+
+    Private Sub Elevator_ToolBox_ByRef_ClearSelection()
         For i As Integer = selectedNodes.Count - 1 To 0 Step -1
             Dim dEC As EllipseControl = selectedNodes(i)
             dEC.Selected = False

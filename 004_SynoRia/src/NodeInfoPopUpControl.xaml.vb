@@ -511,6 +511,7 @@ Public Class NodeInfoPopUpControl
     ''' </summary>
     Private Sub mainChildWindow_Closed(sender As Object, e As EventArgs) Handles mainChildWindow.Closed
         IsClosing = True
+        GlobalDisplaySettings.IsNodePopupOpen = False
         Me.ecc = Nothing
         Me.acc = Nothing
         Me.nacc = Nothing
@@ -522,6 +523,7 @@ Public Class NodeInfoPopUpControl
     End Sub
 
     Private Sub mainChildWindow_Opened(sender As Object, e As EventArgs) Handles mainChildWindow.Opened
+        GlobalDisplaySettings.IsNodePopupOpen = True
         RaiseEvent Opened(sender, e)
     End Sub
 

@@ -206,7 +206,7 @@ Partial Public Class ProjectData
                                     If ftbi.IsNew Then
                                         ' A new floor is registered with its building id as the
                                         ' parent.
-                                        PushItemIdUsed(LockedItemType.Building, CInt(btbi.BuildingId), ftbi.MapID, False)
+                                        PushItemIdUsed(LockedItemType.Floor, CInt(btbi.BuildingId), ftbi.MapID, False)
 
                                         Try
                                             HomeWindow2.Instance.AltMsgService.InsertAddedItem(GlobalFunctions.PID, ftbi.ParentBuilding.BuildingId, ftbi.MapID, LockedItemType.Floor, ftbi.FloorName, UserInfo.id, UserInfo.firstname)

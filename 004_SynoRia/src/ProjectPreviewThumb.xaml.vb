@@ -99,7 +99,7 @@ Public Class ProjectPreviewThumb
         Do
             Try
                 callcount += 1
-                Dim imgByte As Byte() = _RENTETORWebService.GetProjectThumbnail(UserID, PID, imgThumb.ActualWidth, imgThumb.ActualHeight)
+                Dim imgByte As Byte() = _RENTETORWebService.GetProjectThumbnail(UserID, PID, e.Argument(0), e.Argument(1))
                 If Not IsNothing(imgByte) Then
                     If imgByte.Length > 0 Then
                         imgS = New System.IO.MemoryStream(imgByte)
@@ -145,7 +145,7 @@ Public Class ProjectPreviewThumb
         ' Loaded can fire again when the control is re-added to the tree, and each time the
         ' thumbnail is fetched again.
         bw = New BackgroundWorker()
-        bw.RunWorkerAsync()
+        bw.RunWorkerAsync(New Double() {imgThumb.ActualWidth, imgThumb.ActualHeight})
     End Sub
     Public Function CanLoadProject() As Boolean
         ' Only IsDisabled blocks opening here. Locked or expired projects still return True.

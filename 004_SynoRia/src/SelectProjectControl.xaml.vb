@@ -59,6 +59,17 @@ Public Class SelectProjectControl
                 CurrentProjectData.MaxMaps = SelectedCtrl.MaxMaps
                 CurrentProjectData.MaxDests = SelectedCtrl.MaxDests
 
+                If UserInfo.Status.IsFreeUser = 0 AndAlso UserInfo.Status.IsCcValid = 0 AndAlso UserInfo.Status.IsTrial = 1 Then
+                    Dim TimeLeft As TimeSpan = TimeSpan.FromTicks(TrialEndDate.Ticks - Now.Ticks)
+                    If UserID <> UserInfo.id Then
+                        HomeWindow2.Instance.StopTrialTimer()
+                    ElseIf TimeLeft.Hours > 1 Then
+                        HomeWindow2.Instance.StartTrialTimer(TimeSpan.FromMinutes(30))
+                    Else
+                        HomeWindow2.Instance.StartTrialTimer(TimeSpan.FromMinutes(If(TimeLeft.Minutes > 15, 15, If(TimeLeft.Minutes >= 5, 5, Math.Max(1, TimeLeft.Minutes)))))
+                    End If
+                End If
+
                 HomeWindow2.Instance.UpdateUserLoginStatus()
                 RaiseEvent ProjectSelected()
             End If

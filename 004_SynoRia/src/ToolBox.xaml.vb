@@ -68,6 +68,7 @@ Public Class ToolBox
     Public Sub New()
         Me.InitializeComponent()
         Me.DataContext = System.Windows.Application.Current
+        Me.cboCatLists.ItemsSource = PoiLists
         ' The startup selection is made without raising an event, so SelectedToolName keeps
         ' its "PanTool" default. This also moves SelectedBorder out of tlp_Path, where the
         ' XAML puts it.
@@ -319,6 +320,7 @@ Public Class ToolBox
             If Me.btnShowCatLists.IsChecked Then
                 ' Unchecking closes the popup through the TwoWay IsOpen binding.
                 Me.btnShowCatLists.IsChecked = False
+                CType(e.AddedItems(0), PoiList).IsActive = True
                 ' The first list flagged IsActive is loaded, or Nothing if none is. The change
                 ' is announced only from the load callback, after loading has finished.
                 GlobalFunctions.LoadPoiList(PoiLists.Where(Function (p) p.IsActive).ElementAtOrDefault(0), Sub() PoiListLoaded())
@@ -334,6 +336,7 @@ Public Class ToolBox
 
     Private Sub btnShowCatListsPopup_Opened(sender As Object, e As EventArgs) Handles btnShowCatListsPopup.Opened
         ' The dropdown opens with the popup, so one click on the toggle shows the lists.
+        If IsNothing(Me.cboCatLists.SelectedItem) Then Me.cboCatLists.SelectedItem = PoiLists.FirstOrDefault(Function(p) p.IsActive)
         Me.cboCatLists.IsDropDownOpen = True
     End Sub
 

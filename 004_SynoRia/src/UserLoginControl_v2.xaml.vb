@@ -61,6 +61,21 @@ Public Class UserLoginControl_v2
 
         End Try
 
+        With GlobalFunctions.UserInfo.Status
+            If .IsFreeUser = 0 AndAlso .IsCcValid = 0 AndAlso .IsTrial = 1 Then
+                GlobalFunctions.TrialEndDate = .TrialStartDate.AddHours(TimeZoneInfo.FindSystemTimeZoneById("Eastern Standard Time").GetUtcOffset(Now).Hours + .TrialDurationHours)
+                Dim TimeRemaining As TimeSpan = TimeSpan.FromTicks(GlobalFunctions.TrialEndDate.Ticks - Now.Ticks)
+                If TimeRemaining.TotalMinutes <= 1 Then .HasTrialEnded = 1
+                If TimeRemaining.TotalMinutes > 1 OrElse GlobalFunctions.UserInfo.ownedprojectscount > 0 Then
+                    AddHandler HomeWindow2.Instance.NagScreenControl1.BtnFreeClicked, New NagScreenControl.BtnFreeClickedEventHandler(AddressOf NagScreenControl_BtnFreeClicked)
+                    AddHandler HomeWindow2.Instance.NagScreenControl1.BtnPayClicked, New NagScreenControl.BtnPayClickedEventHandler(AddressOf NagScreenControl_BtnPayClicked)
+                    HomeWindow2.Instance.NagScreenControl1.TimeRemaining = TimeRemaining
+                    HomeWindow2.Instance.ChildWindow_NagScreen.Show()
+                    Return
+                End If
+            End If
+        End With
+
         HomeWindow2.Instance.UpdateUserLoginStatus()
 
         Dim client As New RENTETORWebService.ManagerApiSoapClient("ManagerApiSoap")

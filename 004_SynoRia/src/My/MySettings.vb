@@ -1,4 +1,4 @@
-' The program's settings (My.Settings): user choices, window placement, locks, crash auto-save data and the password-reset page.
+' The program's settings (My.Settings): user choices, window placement, locks, crash auto-save data, the crash-report address and the password-reset page.
 Partial Friend NotInheritable Class MySettings
     Inherits Global.System.Configuration.ApplicationSettingsBase
 
@@ -108,6 +108,13 @@ Partial Friend NotInheritable Class MySettings
         Set(ByVal value As Date)
             Me("CrashAutoSaveDate") = value
         End Set
+    End Property
+
+    <Global.System.Configuration.ApplicationScopedSettingAttribute(), Global.System.Configuration.DefaultSettingValueAttribute("http://service.example/crashreporter/report.php")>
+    Public ReadOnly Property CrashReporterWebReportDestination() As String
+        Get
+            Return CType(Me("CrashReporterWebReportDestination"), String)
+        End Get
     End Property
 
     <Global.System.Configuration.ApplicationScopedSettingAttribute(), Global.System.Configuration.DefaultSettingValueAttribute("http://www.service.example/users/reset_pass")>
