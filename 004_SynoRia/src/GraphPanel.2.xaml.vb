@@ -228,12 +228,10 @@ Partial Public Class GraphPanel
 
     Private Sub GraphPanel_PreviewKeyDown(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles Me.PreviewKeyDown
 
-        ' Delete is handled on key up. Holding Shift turns node and arc context menus on.
+        ' Delete is handled on key up. Nothing happens here on key down.
         If GraphMode = GraphPanelMode.Normal AndAlso Not isSplittingArcs Then
             If e.Key = Key.Delete Then
 
-            ElseIf e.Key = Key.LeftShift OrElse e.Key = Key.RightShift Then
-                NodeArcContextMenusEnabled = True
             End If
         End If
 

@@ -46,7 +46,7 @@ Partial Public Class GraphPanel
     End Sub
 
     Private Sub TglBtnRouteTester(sender As Object, e As RoutedEventArgs)
-        ToolBoxCursorHelper(False) = If(TglBtnRouteTest.IsChecked, "RouteTestTool", "Revert")
+        ToolBoxCursorHelper(False) = If(TglBtnRouteTest.IsChecked, "RouteTestTool", "PathTool")
     End Sub
 
     Private Sub GraphPanel_Unloaded(sender As Object, e As RoutedEventArgs)

@@ -69,6 +69,8 @@ Public Class ToolBox
         Me.InitializeComponent()
         Me.DataContext = System.Windows.Application.Current
         Me.cboCatLists.ItemsSource = PoiLists
+        Me.cbxDiagEdge.SetBinding(CheckBox.IsCheckedProperty, New Data.Binding("PathAllowDiagEdge") With {.Source = GlobalToolSettings})
+        Me.cbxAutoIsect.SetBinding(CheckBox.IsCheckedProperty, New Data.Binding("PathAutoIsect") With {.Source = GlobalToolSettings})
         ' The startup selection is made without raising an event, so SelectedToolName keeps
         ' its "PanTool" default. This also moves SelectedBorder out of tlp_Path, where the
         ' XAML puts it.
