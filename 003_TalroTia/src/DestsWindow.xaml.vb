@@ -23,6 +23,7 @@ Public Class DestsWindow
 
     Private Sub DestsWindow_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         DestinationsListControl1.ClearToggleEllipseControlPairs()
+        NodeInfoPopUpControl1.Close()
         Me.Instance = Nothing
         HomeWindow2.Instance.rectDisableToolBox.Visibility = Windows.Visibility.Collapsed
         HomeWindow2.Instance.mnuPoiManager.IsEnabled = True

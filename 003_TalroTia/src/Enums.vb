@@ -132,21 +132,22 @@ Public Enum MapPathType
     ElevatorToElevator
 End Enum
 
+' Lock type 0 is the campus (map); campus locks are recorded as Project; floors are 2.
 Public Enum LockedItemType
-    Project
-    Campus
-    CampusMap
-    Building
-    Floor
+    CampusMap = 0
+    Building = 1
+    Floor = 2
+    Project = 0
+    Campus = 0
 End Enum
 
 Namespace RENTETORWebService
     Public Enum LockedItemType
-        Project
-        Campus
         CampusMap
         Building
         Floor
+        Project
+        Campus
     End Enum
 
     Public Enum UserTypes

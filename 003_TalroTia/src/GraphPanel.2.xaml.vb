@@ -764,61 +764,6 @@ Partial Class GraphPanel
         DoEvents()
     End Sub
 
-    Public Function AddNodeControl(ByVal Parent As Panel, ByVal N As Node, ByVal NodeColor As Color, ByVal ShowStartFlag As Boolean, ByVal ShowEndFlag As Boolean, ByVal ShowBorder As Boolean) As EllipseControl
-        Dim spot As EllipseControl
-        If Parent Is TempPanel Then
-            spot = If(ShowEndFlag, tempSpot2, tempSpot1)
-            spot.Fill = New SolidColorBrush(NodeColor)
-            spot.Visibility = Visibility.Visible
-        Else
-            If Not Plotter.AddNode(N) Then Return Nothing
-            spot = New EllipseControl With {.Node = N, .Plotter = Plotter, .ParentGraphPanel = Me}
-            Parent.Children.Add(spot)
-        End If
-        spot.SetBinding(Canvas.LeftProperty, New Binding("X") With {.Source = spot})
-        spot.SetBinding(Canvas.TopProperty, New Binding("Y") With {.Source = spot})
-        spot.ShowStartFlag = ShowStartFlag
-        spot.ShowEndFlag = ShowEndFlag
-        spot.ShowBorder = ShowBorder
-        spot.X = N.X - GlobalDisplaySettings.NodeSize / 2
-        spot.Y = N.Y - GlobalDisplaySettings.NodeSize / 2
-        Return spot
-    End Function
-
-    Public Function AddArcControl(ByVal points As PointCollection, ByVal fillColor As Color, ByVal OutlineColor As Color, ByVal IsTwoWay As Boolean, ByVal EllipseEx_Start As EllipseControl, ByVal EllipseEx_End As EllipseControl, Optional ByVal DoAddToParent As Boolean = True, Optional ByVal IsSaved As Boolean = False) As ArcControl
-        Dim Node_1 As Node = Plotter.getNode(points(0).X, points(0).Y)
-        Dim Node_2 As Node = Plotter.getNode(points(1).X, points(1).Y)
-        If IsNothing(Node_1) OrElse IsNothing(Node_2) Then Return Nothing
-        Dim ac As New ArcControl With {.IsTwoWay = IsTwoWay, .Plotter = Plotter, .EllipseEx_Start = EllipseEx_Start, .EllipseEx_End = EllipseEx_End}
-        ac.SetBinding(ArcControl.ColorBrushProperty, "BindableDisplaySettings.PathColorBrush")
-        ac.SetBinding(ArcControl.ShadowColorBrushProperty, "BindableDisplaySettings.PathBorderColorBrush")
-        ac.SetBinding(ArcControl.StrokeThicknessProperty, "BindableDisplaySettings.PathWidth")
-        ac.SetBinding(ArcControl.Point1Property, New Binding("Point") With {.Source = EllipseEx_Start})
-        ac.SetBinding(ArcControl.Point2Property, New Binding("Point") With {.Source = EllipseEx_End})
-        If IsTwoWay Then
-            ac.Arcs.AddRange(Plotter.AddAndReturn2Arcs(Node_1, Node_2, ac.Weight))
-        Else
-            ac.Arcs.Add(Plotter.AddArc(Node_1, Node_2, ac.Weight))
-        End If
-        For Each a As Arc In ac.Arcs
-            a.ArcControl = ac
-        Next
-        ac.IsSaved = IsSaved
-        If DoAddToParent Then ArcsPanel.Children.Add(ac)
-        Return ac
-    End Function
-
-    Private Sub showDashLine(ByVal points As PointCollection)
-        dashLine.Points = points
-        dashLine.Stroke = Brushes.Black
-        dashLine.StrokeDashArray = New DoubleCollection({4, 2})
-        dashLine.Visibility = Visibility.Visible
-    End Sub
-
-    Private Sub hideDashLine()
-        dashLine.Visibility = Visibility.Hidden
-    End Sub
-
     Private Function NoeudSousJacent(ByVal X As Double, ByVal Y As Double, ByVal Tolerance As Double) As Node
         Dim Distance As Double
         Dim N As Node = Plotter.ClosestNode(X, Y, 0, Distance, True)

@@ -70,6 +70,12 @@ Partial Public Class GraphPanel
 
         If NodeArcContextMenusEnabled AndAlso e.ChangedButton = MouseButton.Right Then Exit Sub
 
+        Dim clickedEc As EllipseControl = CType(e.OriginalSource, DependencyObject).FindAncestor(Of EllipseControl)(), clickedAc As ArcControl = CType(e.OriginalSource, DependencyObject).FindAncestor(Of ArcControl)()
+        If e.ChangedButton = MouseButton.Left AndAlso GlobalDisplaySettings.Mode = Action.ToggleNodeWayPoint AndAlso Not IsNothing(clickedEc) Then
+            clickedEc.IsWayPoint = Not clickedEc.IsWayPoint
+        ElseIf e.ChangedButton = MouseButton.Left AndAlso (GlobalDisplaySettings.Mode = Action.NodeArcInfoEdit OrElse GlobalDisplaySettings.Mode = Action.POI) Then
+            If Not IsNothing(clickedEc) Then ShowNodeInfoPopUpControl(clickedEc) Else If GlobalDisplaySettings.Mode = Action.NodeArcInfoEdit AndAlso Not IsNothing(clickedAc) Then ShowNodeInfoPopUpControl(clickedAc)
+        End If
         If GlobalDisplaySettings.Mode = Action.NodeArcInfoEdit Then
             Exit Sub
         End If

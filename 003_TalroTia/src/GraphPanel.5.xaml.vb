@@ -63,28 +63,6 @@ ByVal bPnt1 As Point, ByVal bPnt2 As Point) As Point
     End Function
 #End Region
 
-#Region "Snapping"
-
-
-    'Angle is in degrees
-    Private Function SnapToAngle(ByVal n1 As Node, ByVal n2 As Node, ByVal Angle As Double) As Node
-        Dim p1 = New CAD.UnitPoint(n1.X, n1.Y)
-        Dim p2 = New CAD.UnitPoint(n2.X, n2.Y)
-
-        ' Any failure in the snap calculation returns Nothing, so callers must handle a missing
-        ' node.
-        Try
-            Dim OP = CAD.HitUtil.OrthoPointD(p1, p2, Angle)
-            Dim n As Node = New Node(OP.X, OP.Y, 0)
-            Return n
-        Catch ex As Exception
-            Return Nothing
-        End Try
-    End Function
-
-
-#End Region
-
 #Region "Splitting"
 
     ''' <summary>

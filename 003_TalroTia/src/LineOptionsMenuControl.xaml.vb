@@ -12,7 +12,7 @@ Imports Xceed.Wpf.Toolkit
 ''' </summary>
 Public Class LineOptionsMenuControl
 
-  Public Shared ShowHideButtonProperty As DependencyProperty = DependencyProperty.Register("ShowHideButton", GetType(Boolean), GetType(LineOptionsMenuControl), New UIPropertyMetadata(True))
+  Public Shared ShowHideButtonProperty As DependencyProperty = DependencyProperty.Register("ShowHideButton", GetType(Boolean), GetType(LineOptionsMenuControl), New UIPropertyMetadata(True, AddressOf ShowHideButton_Changed))
   ''' <summary>
   ''' Raised on mouse-up over btnHide; the control does not hide itself, so the host must handle
   ''' this.
@@ -51,6 +51,7 @@ Public Class LineOptionsMenuControl
   ''' </summary>
   Private ColorPickerList As New List(Of ColorPicker)
   Public Sub New()
+    Resources.Add("BrushColor", New BrushColorConverter())
     InitializeComponent()
     ' Bindings without an explicit source resolve against the Application object.
     Me.DataContext = System.Windows.Application.Current

@@ -411,6 +411,7 @@ Public Class NodeInfoPopUpControl
 
     Private Sub mainChildWindow_Closed(sender As Object, e As System.EventArgs) Handles mainChildWindow.Closed
         IsClosing = True
+        GlobalDisplaySettings.IsNodePopupOpen = False
         ' Setting the WithEvents fields to Nothing detaches their DeleteRequested handlers, so a
         ' closed editor no longer forwards deletes.
         ecc = Nothing
@@ -427,6 +428,7 @@ Public Class NodeInfoPopUpControl
     End Sub
 
     Private Sub mainChildWindow_Opened(sender As Object, e As System.EventArgs) Handles mainChildWindow.Opened
+        GlobalDisplaySettings.IsNodePopupOpen = True
         RaiseEvent Opened(sender, e)
     End Sub
 

@@ -2,6 +2,7 @@
 Public Class PoiManagerControl
     Public Event CloseWindow_Requested()
     Public _UserID As Double = GlobalFunctions.UserID
+    Private WithEvents PoiEditorControl1 As New PoiEditorControl With {.Visibility = Visibility.Collapsed}
 
     Public ReadOnly Property AllowClose As Boolean
         Get
@@ -11,6 +12,7 @@ Public Class PoiManagerControl
 
     Public Sub New()
         InitializeComponent()
+        PoiEditorHost.Content = PoiEditorControl1
         cboCatLists.ItemsSource = PoiLists
         cboCatLists.SelectedItem = PoiLists.Where(Function(pl) pl.IsActive).FirstOrDefault
     End Sub
@@ -36,6 +38,10 @@ Public Class PoiManagerControl
 
     Private Sub PoiEditorControl1_Closed() Handles PoiEditorControl1.btnSave_Clicked, PoiEditorControl1.btnCancel_Clicked
         PoiEditorControl1.Visibility = Visibility.Collapsed
+    End Sub
+
+    Private Sub PoiEditorControl1_btnSave_Clicked() Handles PoiEditorControl1.btnSave_Clicked
+        CType(cboCatLists.SelectedItem, PoiList).IsListSaved = False
     End Sub
 
     Public Sub DelayedClose()

@@ -113,7 +113,6 @@ Partial Public Class GraphPanel : Inherits UserControl : Implements IComponentCo
     Dim sw1 As Stopwatch
     Dim isSplittingArcs As Boolean
     Dim SplitFound As Boolean
-    Dim NextChildID As Integer
     Dim IsMouseClipped As Boolean
     Dim PrevClipCursorRect As RectStruct
 

@@ -242,6 +242,7 @@ Partial Public Class HomeWindow2
             parGP.ZoomControl1.ZoomToFill()
             parGP.ZoomControl1.ZoomTo(newrect)
             bwZoomToAgain = New BackgroundWorker
+            If IsNothing(parGP.ParentCampus) Then bwZoomToAgain.RunWorkerAsync(ec)
 
         End If
     End Sub

@@ -427,7 +427,7 @@ Partial Public Class ProjectData
                 lockstatus.LockedById = GlobalFunctions.UserInfo.id
                 lockstatus.LockedByName = GlobalFunctions.UserInfo.firstname
                 lockstatus.LockedAsOf = Now
-                lockstatus.LastUpdated = HomeWindow2.Instance.AltMsgService.GetItemLastSavedDate(GlobalFunctions.PID, Nothing, Nothing, LockedItemType.Floor)
+                lockstatus.LastUpdated = HomeWindow2.Instance.AltMsgService.GetItemLastSavedDate(GlobalFunctions.PID, Nothing, Nothing, LockedItemType.Project)
                 cmtbi.RefreshLockedStatus(lockstatus)
             Catch ex As Exception
             End Try

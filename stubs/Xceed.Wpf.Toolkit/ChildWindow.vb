@@ -1,4 +1,4 @@
-' Stand-in for the Extended WPF Toolkit's ChildWindow: a framed panel with caption bar and close button, shown over its owner's content by Show() (a modal one shades and blocks the area around it) and hidden by Close() or DialogResult.
+' Stand-in for the Extended WPF Toolkit's ChildWindow: a framed panel with caption bar and close button, shown over its owner's content by Show() (a modal one shades and blocks the area around it) and hidden by Close() or DialogResult (the close button answers False).
 Imports System.Windows.Threading
 
 Namespace Xceed.Wpf.Toolkit
@@ -51,7 +51,7 @@ Namespace Xceed.Wpf.Toolkit
             Dim caption As New TextBlock With {.Foreground = Brushes.White, .Margin = New Thickness(4, 2, 4, 2), .VerticalAlignment = VerticalAlignment.Center}
             Bind(caption, TextBlock.TextProperty, "Caption")
             DockPanel.SetDock(_closeButton, Dock.Right)
-            AddHandler _closeButton.Click, Sub() Close()
+            AddHandler _closeButton.Click, Sub() DialogResult = False
             _titleBar.Children.Add(_closeButton)
             _titleBar.Children.Add(icon)
             _titleBar.Children.Add(caption)

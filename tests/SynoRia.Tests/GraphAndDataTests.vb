@@ -89,7 +89,7 @@ Public Class GraphAndDataTests
     <Fact>
     Public Sub LockAndIdJsonReadsBackAsSent()
         Dim used As New UsedId(7, LockedItemType.Building, -1, 12, True)
-        Assert.Equal("{""PID"":""7"",""ItemType"":""3"",""ParentID"":""-1"",""ItemID"":""12"",""IsFrozen"":""True""}", used.ToJson)
+        Assert.Equal("{""PID"":""7"",""ItemType"":""1"",""ParentID"":""-1"",""ItemID"":""12"",""IsFrozen"":""True""}", used.ToJson)
         used = JsonConvert.DeserializeObject(Of UsedId)(used.ToJson)
         Assert.Equal({7, LockedItemType.Building, -1, 12, True}, {used.PID, used.ItemType, used.ParentID, used.ItemID, used.IsFrozen})
         Dim num = JsonConvert.DeserializeObject(Of UsedFloorNumber)(New UsedFloorNumber(7, 4, -2, False).ToJson)

@@ -8,8 +8,8 @@ Namespace MessageService
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0"),  _
      System.Diagnostics.DebuggerStepThroughAttribute()>  _
     Partial Public Class MessageClient
-        Inherits System.ServiceModel.DuplexClientBase(Of TalroTia.MessageService.IMessage)
-        Implements TalroTia.MessageService.IMessage
+        Inherits System.ServiceModel.DuplexClientBase(Of MessageService.IMessage)
+        Implements MessageService.IMessage
 
         '''<remarks/>
         Public Sub New(ByVal callbackInstance As System.ServiceModel.InstanceContext)
@@ -37,17 +37,17 @@ Namespace MessageService
         End Sub
 
         '''<remarks/>
-        Public Sub AddMessage(ByVal message As String) Implements TalroTia.MessageService.IMessage.AddMessage
+        Public Sub AddMessage(ByVal message As String) Implements MessageService.IMessage.AddMessage
             MyBase.Channel.AddMessage(message)
         End Sub
 
         '''<remarks/>
-        Public Function Subscribe() As Boolean Implements TalroTia.MessageService.IMessage.Subscribe
+        Public Function Subscribe() As Boolean Implements MessageService.IMessage.Subscribe
             Return MyBase.Channel.Subscribe
         End Function
 
         '''<remarks/>
-        Public Function Unsubscribe() As Boolean Implements TalroTia.MessageService.IMessage.Unsubscribe
+        Public Function Unsubscribe() As Boolean Implements MessageService.IMessage.Unsubscribe
             Return MyBase.Channel.Unsubscribe
         End Function
     End Class

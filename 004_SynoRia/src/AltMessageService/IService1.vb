@@ -3,11 +3,11 @@ Namespace AltMessageService
 
     <System.Runtime.Serialization.DataContractAttribute(Name:="LockedItemType", [Namespace]:="http://schemas.datacontract.org/2004/07/WfpPlotterStatusService")>
     Public Enum LockedItemType As Integer
-        <System.Runtime.Serialization.EnumMemberAttribute()> Project = 0
-        <System.Runtime.Serialization.EnumMemberAttribute()> Campus = 1
-        <System.Runtime.Serialization.EnumMemberAttribute()> CampusMap = 2
-        <System.Runtime.Serialization.EnumMemberAttribute()> Building = 3
-        <System.Runtime.Serialization.EnumMemberAttribute()> Floor = 4
+        <System.Runtime.Serialization.EnumMemberAttribute()> CampusMap = 0
+        <System.Runtime.Serialization.EnumMemberAttribute()> Building = 1
+        <System.Runtime.Serialization.EnumMemberAttribute()> Floor = 2
+        <System.Runtime.Serialization.EnumMemberAttribute()> Project = 3
+        <System.Runtime.Serialization.EnumMemberAttribute()> Campus = 4
     End Enum
 
     <System.ServiceModel.ServiceContractAttribute(ConfigurationName:="AltMessageService.IService1")>
