@@ -239,6 +239,7 @@ Partial Public Class HomeWindow2
             gp.ZoomControl1.ZoomToFill()
             gp.ZoomControl1.ZoomTo(zoomRect)
             bwZoomToAgain = New BackgroundWorker
+            If IsNothing(gp.ParentCampus) Then bwZoomToAgain.RunWorkerAsync(ec)
         End If
 
     End Sub
