@@ -312,18 +312,13 @@ Public Class TreeViewLineConverter
     End Function
 End Class
 
-Public NotInheritable Class VisualTreeHelperExtensions
-    ''' <summary>
-    ''' Holds only shared helpers, so no instances are created.
-    ''' </summary>
-    Private Sub New()
-    End Sub
-
+Public Module VisualTreeHelperExtensions
     ''' <summary>
     ''' Returns the nearest ancestor of type T, or Nothing at the root. The search starts at the
     ''' parent, so the object itself is never returned.
     ''' </summary>
-    Public Shared Function FindAncestor(Of T As Class)(ByVal dependencyObject As DependencyObject) As T
+    <Runtime.CompilerServices.Extension()>
+    Public Function FindAncestor(Of T As Class)(ByVal dependencyObject As DependencyObject) As T
         Dim current As DependencyObject = dependencyObject
 
         Do
@@ -344,7 +339,8 @@ Public NotInheritable Class VisualTreeHelperExtensions
     ''' Returns obj itself if it is a T. Otherwise all direct children are tested before any subtree
     ''' is searched, so a match one level down wins over a deeper one.
     ''' </summary>
-    Public Shared Function FindDescendant(Of T As DependencyObject)(ByVal obj As DependencyObject) As T
+    <Runtime.CompilerServices.Extension()>
+    Public Function FindDescendant(Of T As DependencyObject)(ByVal obj As DependencyObject) As T
         If TypeOf obj Is T Then
             Return TryCast(obj, T)
         End If
@@ -371,4 +367,4 @@ Public NotInheritable Class VisualTreeHelperExtensions
 
         Return Nothing
     End Function
-End Class
+End Module

@@ -70,11 +70,12 @@ Partial Public Class GraphPanel
 
         If NodeArcContextMenusEnabled AndAlso e.ChangedButton = MouseButton.Right Then Exit Sub
 
-        Dim clickedEc As EllipseControl = CType(e.OriginalSource, DependencyObject).FindAncestor(Of EllipseControl)(), clickedAc As ArcControl = CType(e.OriginalSource, DependencyObject).FindAncestor(Of ArcControl)()
-        If e.ChangedButton = MouseButton.Left AndAlso GlobalDisplaySettings.Mode = Action.ToggleNodeWayPoint AndAlso Not IsNothing(clickedEc) Then
-            clickedEc.IsWayPoint = Not clickedEc.IsWayPoint
+        Dim ellipseEditLabelEx = CType(e.OriginalSource, DependencyObject).FindAncestor(Of EllipseControl)()
+        Dim arcEditLabelEx = CType(e.OriginalSource, DependencyObject).FindAncestor(Of ArcControl)()
+        If e.ChangedButton = MouseButton.Left AndAlso GlobalDisplaySettings.Mode = Action.ToggleNodeWayPoint AndAlso Not IsNothing(ellipseEditLabelEx) Then
+            ellipseEditLabelEx.IsWayPoint = Not ellipseEditLabelEx.IsWayPoint
         ElseIf e.ChangedButton = MouseButton.Left AndAlso (GlobalDisplaySettings.Mode = Action.NodeArcInfoEdit OrElse GlobalDisplaySettings.Mode = Action.POI) Then
-            If Not IsNothing(clickedEc) Then ShowNodeInfoPopUpControl(clickedEc) Else If GlobalDisplaySettings.Mode = Action.NodeArcInfoEdit AndAlso Not IsNothing(clickedAc) Then ShowNodeInfoPopUpControl(clickedAc)
+            If Not IsNothing(ellipseEditLabelEx) Then ShowNodeInfoPopUpControl(ellipseEditLabelEx) Else If GlobalDisplaySettings.Mode = Action.NodeArcInfoEdit AndAlso Not IsNothing(arcEditLabelEx) Then ShowNodeInfoPopUpControl(arcEditLabelEx)
         End If
         If GlobalDisplaySettings.Mode = Action.NodeArcInfoEdit Then
             Exit Sub
@@ -91,8 +92,6 @@ Partial Public Class GraphPanel
         _OrigMouseDownPos = e.GetPosition(ZoomControlContentBase)
         isDragging = False
 
-        Dim ellipseEditLabelEx = CType(e.OriginalSource, DependencyObject).FindAncestor(Of EllipseControl)()
-        Dim arcEditLabelEx = CType(e.OriginalSource, DependencyObject).FindAncestor(Of ArcControl)()
         If IsNothing(ellipseEditLabelEx) AndAlso IsNothing(arcEditLabelEx) Then
             If NodeArcContextMenusEnabled AndAlso e.ChangedButton = MouseButton.Right Then Exit Sub
 

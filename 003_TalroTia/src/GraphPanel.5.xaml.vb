@@ -340,7 +340,7 @@ ByVal bPnt1 As Point, ByVal bPnt2 As Point) As Point
         For Each other As ArcControl In ArcsPanel.Children.OfType(Of ArcControl).ToList
             Dim ip As Point = GetIntersectingPoint(AC.Points(0), AC.Points(1), other.Points(0), other.Points(1))
             If other Is AC OrElse Double.IsNaN(ip.X) OrElse {AC.Points(0), AC.Points(1), other.Points(0), other.Points(1)}.Any(Function(p) (p - ip).Length < 1) Then Continue For
-            Dim EC As EllipseControl = AddNodeControl(NodesPanel, New Node(ip.X, ip.Y, 0), Colors.Black, False, False, True)
+            Dim EC As EllipseControl = AddNodeControl(NodesPanel, New Node(ip.X, ip.Y, 0), Colors.Black)
             If IsNothing(EC) Then Continue For
             Records.Add(New AddRecord(Me, EC, True))
             SplitPolyLineAtPoint(AC, EC, ip, Records)

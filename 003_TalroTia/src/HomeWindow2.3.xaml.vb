@@ -509,7 +509,7 @@ Partial Public Class HomeWindow2
                     ActivePoiListChanged = False
                     With CType(ChildWindow_PoiManager.Content, PoiManagerControl)
                         .cboCatLists.IsDropDownOpen = True '<~~ allows comboBox to load first
-                        ' Where(...)(0) throws if no list has SelectedPoiListId. IndexOf gives -1
+                        ' Where(...)(0) gives Nothing when no list is active. IndexOf gives -1
                         ' when that list is not in Items, which clears the selection.
                         .cboCatLists.SelectedIndex = .cboCatLists.Items.IndexOf(PoiLists.Where(Function(pl) pl.IsActive)(0))
                         .cboCatLists.IsDropDownOpen = False '<~~ once loaded we close it

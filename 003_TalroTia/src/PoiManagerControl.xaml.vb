@@ -27,14 +27,10 @@ Public Class PoiManagerControl
     End Sub
 
     Private Sub btnListBox_MouseDoubleClick(sender As Object, e As MouseButtonEventArgs) Handles btnListBox.MouseDoubleClick
-        If IsNothing(btnListBox.SelectedItem) OrElse SelectedListIsReadOnly() Then Exit Sub
+        If IsNothing(btnListBox.SelectedItem) OrElse CType(cboCatLists.SelectedItem, PoiList).IsReadOnly Then Exit Sub
         PoiEditorControl1.DataContext = btnListBox.SelectedItem
         PoiEditorControl1.Visibility = Visibility.Visible
     End Sub
-
-    Private Function SelectedListIsReadOnly() As Boolean
-        Return CType(cboCatLists.SelectedItem, PoiList).IsReadOnly
-    End Function
 
     Private Sub PoiEditorControl1_Closed() Handles PoiEditorControl1.btnSave_Clicked, PoiEditorControl1.btnCancel_Clicked
         PoiEditorControl1.Visibility = Visibility.Collapsed

@@ -959,29 +959,7 @@ Public Class BuildingToolBoxItem
         Dispatcher.Invoke(
             Sub()
                 Dim offsets As List(Of FloorOffset) = CurrentProjectData.GetOffsetsListAndImagesList(Me)(0)
-                Dim doc As New Xml.XmlDocument
-                Dim bldg As Xml.XmlElement = doc.AppendChild(doc.CreateElement("Wayfinding")).AppendChild(doc.CreateElement("buildings")).AppendChild(doc.CreateElement("building"))
-                bldg.SetAttribute("name", BuildingName)
-                Dim merged As Xml.XmlElement = bldg.AppendChild(doc.CreateElement("floor"))
-                merged.SetAttribute("name", BuildingName)
-                merged.SetAttribute("floorNum", "0")
-                Dim nodes = merged.AppendChild(doc.CreateElement("nodes")), edges = merged.AppendChild(doc.CreateElement("edges"))
-                For Each ftbi In FloorsStackPanel.Children.OfType(Of FloorToolBoxItem)
-                    Dim fo As FloorOffset = offsets.FirstOrDefault(Function(o) o.FloorNumber = ftbi.FloorNumber)
-                    If IsNothing(fo) Then Continue For
-                    Dim floorEl As Xml.XmlElement = CurrentProjectData.FloorToXmlNode(doc, ftbi)
-                    For Each n As Xml.XmlElement In floorEl("nodes").ChildNodes.Cast(Of Xml.XmlElement).ToList
-                        n.SetAttribute("y", (CDbl(n.GetAttribute("y")) + fo.offset).ToString)
-                        n.SetAttribute("floorNumber", fo.FloorNumber.ToString)
-                        nodes.AppendChild(n)
-                    Next
-                    For Each ed As Xml.XmlElement In floorEl("edges").ChildNodes.Cast(Of Xml.XmlElement).ToList
-                        ed.SetAttribute("y", (CDbl(ed.GetAttribute("y")) + fo.offset).ToString)
-                        ed.SetAttribute("endy", (CDbl(ed.GetAttribute("endy")) + fo.offset).ToString)
-                        edges.AppendChild(ed)
-                    Next
-                Next
-                CurrentProjectData.LoadMergedFloorsProject(HomeWindow2.Instance.BuildingsAndFloors_ToolBox1, doc.OuterXml, offsets)
+                CurrentProjectData.LoadMergedFloorsProject(HomeWindow2.Instance.BuildingsAndFloors_ToolBox1, CurrentProjectData.GetMergedMapsXml_Integers(CurrentProjectData.ProjectToXmlDoc.OuterXml, offsets), offsets)
             End Sub)
     End Sub
 
