@@ -32,19 +32,6 @@ Partial Public Class GraphPanel
         Return GetPath(AE, NDepart, NArrivee)
     End Function
 
-    Private Sub ShowRoute()
-        PathPanel.Children.Clear()
-        Dim Chemin As Node() = RouteNodes()
-        If IsNothing(Chemin) Then
-            If Not IsNothing(NDepart) AndAlso Not IsNothing(NArrivee) Then Xceed.Wpf.Toolkit.MessageBox.Show("No Possible Route Was Found!", "Route Not Found", Xceed.Wpf.Toolkit.MessageBoxButtonEx.OK, MessageBoxImage.Exclamation)
-            Exit Sub
-        End If
-        Dim pl As New Shapes.Polyline With {.Points = New Media.PointCollection(Chemin.Select(Function(n) n.ToPoint)), .StrokeLineJoin = Media.PenLineJoin.Round}
-        pl.SetBinding(Shapes.Shape.StrokeProperty, "BindableDisplaySettings.RouteColor")
-        pl.SetBinding(Shapes.Shape.StrokeThicknessProperty, "BindableDisplaySettings.RouteWidth")
-        PathPanel.Children.Add(pl)
-    End Sub
-
     Private Sub ImageMap_SizeChanged(sender As Object, e As SizeChangedEventArgs) Handles ImageMap.SizeChanged
         ImageBorder.Width = e.NewSize.Width
         ImageBorder.Height = e.NewSize.Height
@@ -171,80 +158,6 @@ Partial Public Class GraphPanel
 
     Private Sub GetArcControlCount(ByRef cnt As Integer)
         cnt = ArcsPanel.Children.Count
-    End Sub
-
-    Private Sub SplitPolyLines(ByRef AddDeleteRecords As List(Of Object), AC As ArcControl)
-        If AC.IsDeleted OrElse Not ArcsPanel.Children.Contains(AC) Then Exit Sub
-        For Each other As ArcControl In ArcsPanel.Children.OfType(Of ArcControl).ToList
-            If other Is AC OrElse other.IsDeleted Then Continue For
-            Dim ip As Point = GetIntersectingPoint(AC.Point1, AC.Point2, other.Point1, other.Point2)
-            If Double.IsNaN(ip.X) OrElse Not IsNothing(Plotter.getNode(ip.X, ip.Y)) Then Continue For
-            If {AC.Point1, AC.Point2, other.Point1, other.Point2}.Any(Function(p) (p - ip).Length < 1) Then Continue For
-            If IsNothing(AddDeleteRecords) Then SplitFound = True : Exit Sub
-            Dim EC As EllipseControl = AddNodeControl(NodesPanel, New Node(ip.X, ip.Y, 0), Colors.Black)
-            If IsNothing(EC) Then Continue For
-            AddDeleteRecords.Add(New AddRecord(Me, EC, True))
-            SplitPolyLineAtPoint(AC, EC, ip, AddDeleteRecords)
-            SplitPolyLineAtPoint(other, EC, ip, AddDeleteRecords)
-            For Each piece In EC.ArcControls.ToList
-                SplitPolyLines(AddDeleteRecords, piece)
-            Next
-            Exit Sub
-        Next
-    End Sub
-
-    Private Function GetIntersectingPoint(ByVal Pt1 As Point, ByVal Pt2 As Point, ByVal Pt3 As Point, ByVal Pt4 As Point) As Point
-        Dim denom As Double = (Pt4.Y - Pt3.Y) * (Pt2.X - Pt1.X) - (Pt4.X - Pt3.X) * (Pt2.Y - Pt1.Y)
-        Dim mua As Double = ((Pt4.X - Pt3.X) * (Pt1.Y - Pt3.Y) - (Pt4.Y - Pt3.Y) * (Pt1.X - Pt3.X)) / denom
-        Dim mub As Double = ((Pt2.X - Pt1.X) * (Pt1.Y - Pt3.Y) - (Pt2.Y - Pt1.Y) * (Pt1.X - Pt3.X)) / denom
-        If mua >= 0 AndAlso mua <= 1 AndAlso mub >= 0 AndAlso mub <= 1 Then Return New Point(Pt1.X + mua * (Pt2.X - Pt1.X), Pt1.Y + mua * (Pt2.Y - Pt1.Y))
-        Return New Point(Double.NaN, Double.NaN)
-    End Function
-
-    Private Function GetExtendedPoint(a As Vector2, b As Vector2, distance As Double) As Vector2
-        Return a + (a - b).UnitVector * distance
-    End Function
-
-    Private Sub SplitPolyLineAtPoint(ByVal AC As ArcControl, ByVal EC As EllipseControl, ByVal SplitPoint As Point, Optional ByVal Records As List(Of Object) = Nothing)
-        isSplittingArcs = True
-        Dim UndoList As List(Of Object) = If(Records, New List(Of Object))
-        Dim Diff As Vector = SplitPoint - EC.Point
-        If Diff.Length > 0 Then
-            UndoList.Add(New MoveRecord(Diff.X, Diff.Y, New List(Of EllipseControl) From {EC}))
-            EC.X += Diff.X : EC.Y += Diff.Y
-            EC.UpdateNodePos()
-        End If
-        Dim NewACList As New List(Of ArcControl)
-        For Each ends In {({AC.EllipseEx_Start, EC}), ({EC, AC.EllipseEx_End})}
-            Dim NewAC As ArcControl = AddArcControl(New PointCollection({ends(0).Point, ends(1).Point}), Colors.PowderBlue, Colors.Black, AC.IsTwoWay, ends(0), ends(1), False)
-            If IsNothing(NewAC) Then
-                For Each made In NewACList
-                    made.Arcs.ForEach(Sub(a) Plotter.RemoveArc(a))
-                    made.EllipseEx_Start.ArcControls.Remove(made) : made.EllipseEx_End.ArcControls.Remove(made)
-                Next
-                If Diff.Length > 0 Then UndoList.RemoveAt(UndoList.Count - 1) : EC.X -= Diff.X : EC.Y -= Diff.Y : EC.UpdateNodePos()
-                isSplittingArcs = Not IsNothing(Records)
-                Exit Sub
-            End If
-            NewAC.Weight = AC.Weight
-            NewAC.DisplayName = AC.DisplayName
-            ends(0).AddArcControl(NewAC)
-            ends(1).AddArcControl(NewAC)
-            NewACList.Add(NewAC)
-        Next
-        AC.EllipseEx_Start.ArcControls.Remove(AC)
-        AC.EllipseEx_End.ArcControls.Remove(AC)
-        Dim OldArcs As New List(Of Arc)(AC.Arcs)
-        OldArcs.ForEach(Sub(a) Plotter.RemoveArc(a))
-        ArcsPanel.Children.Remove(AC)
-        AC.IsDeleted = True
-        For Each NewAC In NewACList
-            ArcsPanel.Children.Add(NewAC)
-            UndoList.Add(New AddRecord(Me, NewAC, NewAC.Arcs))
-        Next
-        UndoList.Add(New DeleteRecord(Me, AC, OldArcs))
-        If IsNothing(Records) Then UndoRedoManager.SetStateForUndoRedo(New SplitArcsRecord(UndoList))
-        isSplittingArcs = Not IsNothing(Records)
     End Sub
 
     Private Class SplitArcsArgs

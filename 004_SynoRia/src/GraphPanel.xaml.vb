@@ -112,7 +112,6 @@ Partial Public Class GraphPanel : Inherits UserControl : Implements IComponentCo
     Dim prevHorScrollPerc As Double
     Dim sw1 As Stopwatch
     Dim isSplittingArcs As Boolean
-    Dim SplitFound As Boolean
     Dim IsMouseClipped As Boolean
     Dim PrevClipCursorRect As RectStruct
 
