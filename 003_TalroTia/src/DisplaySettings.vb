@@ -79,7 +79,6 @@ Public Class DisplaySettings
     End Property
 
     Dim _FlagSizes As New ObservableCollection(Of FlagSize)
-    <JsonIgnore>
     Public Property FlagSizes As ObservableCollection(Of FlagSize)
         Get
             Return _FlagSizes

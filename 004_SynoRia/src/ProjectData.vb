@@ -177,7 +177,7 @@ Partial Public Class ProjectData
         webBinding.ReaderQuotas.MaxArrayLength = 16384
         webBinding.ReaderQuotas.MaxBytesPerRead = 4096
         webBinding.ReaderQuotas.MaxNameTableCharCount = 16384
-        Dim adr As New ServiceModel.EndpointAddress("http://api.service.example/ManagerApi.asmx")
+        Dim adr As ServiceModel.EndpointAddress = New ManagerApiSoapClient("ManagerApiSoap").Endpoint.Address
         _RENTETORWebService = New ManagerApiSoapClient(webBinding, adr)
         _RENTETORWebService.ConnectionTest()
     End Sub

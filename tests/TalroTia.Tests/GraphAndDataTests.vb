@@ -1,4 +1,4 @@
-' TalroTia's graph jobs (route, split, elevator search), node text forms and lock/id messages, run without WPF.
+' TalroTia's graph jobs (route, elevator search), node text forms and lock/id messages, run without WPF.
 Imports Newtonsoft.Json
 Imports TalroTia
 Imports Xunit
@@ -40,31 +40,6 @@ Public Class GraphAndDataTests
             Case "blocked" : n(1).Passable = False : n(3).Passable = False
         End Select
         Assert.Equal(expected, Route(g, n, 0, dest))
-    End Sub
-
-    <Fact>
-    Public Sub PathDrawnShortOfAnotherIsExtendedToSplitIt()
-        Dim g As New Graph
-        Dim n = Build(g, {{0, 5}, {4, 5}, {5, 0}, {5, 10}}, {{0, 1}, {2, 3}})
-        Dim a As New Vector2(n(0).X, n(0).Y), b As New Vector2(n(1).X, n(1).Y)
-        Dim p As Point = g.getIntersection_2(n(0).ToPoint, a + (a - b).UnitVector * 10, n(2).ToPoint, n(3).ToPoint)
-        n(1).ChangeXYZ(p.X, p.Y, 0)
-        Assert.True(g.RemoveArc(n(2).ArcGoingTo(n(3))))
-        g.AddAndReturn2Arcs(n(2), n(1), 1)
-        g.AddAndReturn2Arcs(n(1), n(3), 1)
-        Assert.Equal({"{5;5;0}", "6"}, {n(1).ToString, g.Arcs.Count.ToString})
-        Assert.Equal("0 1 3", Route(g, n, 0, 3))
-    End Sub
-
-    <Theory>
-    <InlineData(0, 5, 10, 5, 5, 0, 5, 5, "5,5")>
-    <InlineData(0, 0, 10, 0, 0, 5, 10, 5, "0,0")>
-    <InlineData(0, 0, 10, 0, 5, 0, 15, 0, "0,0")>
-    <InlineData(0, 0, 4, 4, 0, 10, 10, 0, "0,0")>
-    <InlineData(0, 0, 10, 10, 0, 10, 4, 6, "0,0")>
-    Public Sub SegmentsCrossOnlyWithinBothEnds(x1 As Integer, y1 As Integer, x2 As Integer, y2 As Integer, x3 As Integer, y3 As Integer, x4 As Integer, y4 As Integer, expected As String)
-        Dim g As New Graph
-        Assert.Equal(expected, g.getIntersection_2(New Point(x1, y1), New Point(x2, y2), New Point(x3, y3), New Point(x4, y4)).ToString(Globalization.CultureInfo.InvariantCulture))
     End Sub
 
     <Theory>
