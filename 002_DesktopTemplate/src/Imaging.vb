@@ -7,15 +7,17 @@ Imports Microsoft.VisualBasic
 Public Class Imaging
 
 	Public Shared Sub SaveScreenShot(ByVal RenderSource As FrameworkElement, dpiX As Double, dpiY As Double)
-		Dim path As String = "C:\Users\DevUser\Pictures\Development\ClientApp\Screen Shots\Via_F8\"
+		Dim path As String = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures) & "\Development\ClientApp\Screen Shots\Via_F8\"
 		If Not IO.Directory.Exists(path) Then IO.Directory.CreateDirectory(path)
 		Dim appendThis As String = RenderSource.Name
 		If Not String.IsNullOrEmpty(appendThis) Then appendThis += "_"
 		' Slashes and colons in the date text are not allowed in a file name. FileMode.Create
 		' overwrites a shot taken in the same second.
+		Dim shot As BitmapSource = CreateBitmapFromVisual(RenderSource, dpiX, dpiY)
+		If shot Is Nothing Then Return
 		Using k = IO.File.Open(path & appendThis & Now.ToString.Replace("/", "-").Replace(":", ".") & ".png", IO.FileMode.Create)
 			Dim png As New PngBitmapEncoder
-			Dim bt As BitmapFrame = BitmapFrame.Create(CreateBitmapFromVisual(RenderSource, dpiX, dpiY))
+			Dim bt As BitmapFrame = BitmapFrame.Create(shot)
 			png.Frames.Add(bt)
 			png.Save(k)
 			k.Close()
@@ -82,6 +84,7 @@ Public Class Imaging
 				End Try
 			End If
 		End If
+		If bmpSource Is Nothing Then Return Nothing
 		Return BitmapSourceToBitmapImage(bmpSource)
 	End Function
 
