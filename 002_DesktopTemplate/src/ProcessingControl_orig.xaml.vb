@@ -45,7 +45,9 @@ Public Class ProcessingControl
                 Else
                     timer1.Stop()
                     ' When stopped, the control holds the last frame (index 11 of 12).
-                    Image1.Source = imgList(imgList.Count - 1)
+                    If imgList.Count > 0 Then
+                        Image1.Source = imgList(imgList.Count - 1)
+                    End If
                 End If
             End If
         End Set
@@ -98,10 +100,10 @@ Public Class ProcessingControl
     End Sub
 
     Private Sub loadImage()
-        Image1.Source = imgList(imgNum)
-        ' Restarts only while spinning, so clearing _IsSpinning ends the cycle after the current
-        ' frame.
+        ' Draws and restarts only while spinning, so clearing _IsSpinning ends the cycle and a late
+        ' tick leaves the final frame in place.
         If _Spinning Then
+            Image1.Source = imgList(imgNum)
             timer1.Start()
         End If
     End Sub
