@@ -48,7 +48,9 @@ Partial Public Class AboutBoxControl
 	Private isUpdateAvailable As Boolean = False
 	Private Sub btnUpdate_Click(sender As Object, e As RoutedEventArgs) Handles btnUpdate.Click
 		If Not isUpdateAvailable Then
-			bwFindUpdate.RunWorkerAsync()
+			If Not bwFindUpdate.IsBusy Then
+				bwFindUpdate.RunWorkerAsync()
+			End If
 		Else
 			HomeWindow2.Instance.InstallUpdates(NewestVersion)
 		End If
@@ -57,11 +59,21 @@ Partial Public Class AboutBoxControl
 	Private Sub bwFindUpdate_DoWork(sender As Object, e As DoWorkEventArgs) Handles bwFindUpdate.DoWork
 		' Runs on the worker thread so the service call does not block the window.
 		Dim s = New RENTETORWebService.RENTETORSoapClient("RENTETORSoap")
-		Dim version = s.GetLatestPlotterVersion()
-		e.Result = version
+		Try
+			Dim version = s.GetLatestPlotterVersion()
+			e.Result = version
+			s.Close()
+		Catch
+			s.Abort()
+			Throw
+		End Try
 	End Sub
 
 	Private Sub bwFindUpdate_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bwFindUpdate.RunWorkerCompleted
+		If e.Error IsNot Nothing Then
+			MessageBox.Show("Could not check for updates: " & e.Error.Message, "MapMaker Pro Update")
+			Return
+		End If
 		NewestVersion = e.Result
 		Dim appVersion As System.Version = System.Reflection.Assembly.GetExecutingAssembly().GetName().Version
 		Dim nv As System.Version = Nothing
