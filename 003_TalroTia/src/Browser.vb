@@ -24,7 +24,7 @@ Public Class Browser
             End If
 
             Dim inf As FileVersionInfo = GetVersionInfo(ExePath)
-            _ProductVersion = SanitizeVersionString(inf.ProductVersion)
+            _ProductVersion = SanitizeVersionString(inf.ProductVersion & "")
             Return _ProductVersion
         End Get
     End Property
@@ -46,7 +46,7 @@ Public Class Browser
         For i = (verStr.Length() - 1) To 0 Step -1
             If Not IsNumeric(verStr(i)) Then
                 If verStr(i) <> "." Then
-                    verStr = verStr.Replace(verStr(i), "")
+                    verStr = verStr.Remove(i, 1)
                 End If
             End If
         Next
@@ -132,6 +132,7 @@ Public Class Browser
             .WorkingDirectory = IO.Path.GetDirectoryName(ExePath)
         End With
         browser.Start()
+        browser.Dispose()
         'go to your project.
     End Sub
 
