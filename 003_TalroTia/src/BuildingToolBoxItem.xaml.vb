@@ -22,7 +22,7 @@ Public Class BuildingToolBoxItem
     Public Shared CanExpandProperty As DependencyProperty = DependencyProperty.Register("CanExpand", _
                                                                                         GetType(Boolean), _
                                                                                         GetType(BuildingToolBoxItem), _
-                                                                                        New PropertyMetadata(True))
+                                                                                        New PropertyMetadata(True, AddressOf CanExpand_Changed))
     Public Shared ExpanderVisibilityProperty As DependencyProperty = DependencyProperty.Register("ExpanderVisibility", _
                                                                                                  GetType(Visibility), _
                                                                                                  GetType(BuildingToolBoxItem), _
@@ -342,10 +342,16 @@ Public Class BuildingToolBoxItem
         myBinding.Mode = Data.BindingMode.Default
         Me.BuildingExpander.SetBinding(Expander.IsExpandedProperty, myBinding)
 
+        RemoveHandler GlobalFunctions.GlobalEventThingy.SelectedToolChanged, AddressOf GlobalEventThingy_SelectedToolChanged
+        AddHandler GlobalFunctions.GlobalEventThingy.SelectedToolChanged, AddressOf GlobalEventThingy_SelectedToolChanged
+
         If DoSelectAfterLoad = True Then
             Me.Selected = True
         End If
 
+    End Sub
+    Private Sub BuildingToolBoxItem_Unloaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Me.Unloaded
+        RemoveHandler GlobalFunctions.GlobalEventThingy.SelectedToolChanged, AddressOf GlobalEventThingy_SelectedToolChanged
     End Sub
     Private Sub GridAddFloor_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles GridAddFloor.MouseUp
         RaiseEvent AddNewFloorRequested(Me)
@@ -763,7 +769,7 @@ ReSort:
     ''' <summary>
     ''' This runs on a worker thread and only makes the service call. LockStatus is a dependency
     ''' property, so it is set in RunWorkerCompleted, which BackgroundWorker raises on the thread
-    ''' that started it. If the call throws, reading e.Result there rethrows the error.
+    ''' that started it. If the call throws, the error arrives in e.Error and LockStatus is left as it is.
     ''' </summary>
     Private Sub bwGetLockStatus_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bwGetLockStatus.DoWork
         Console.WriteLine("bwGetLockStatus(" & e.Argument.ToString & ")")
@@ -771,6 +777,7 @@ ReSort:
         e.Result = GlobalFunctions.CurrentProjectData.GetBuildingLockStatus(e.Argument)
     End Sub
     Private Sub bwGetLockStatus_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bwGetLockStatus.RunWorkerCompleted
+        If IsNothing(e.Error) = False Then Exit Sub
         LockStatus = CType(e.Result, RENTETORWebService.LockStatus)
     End Sub
 
