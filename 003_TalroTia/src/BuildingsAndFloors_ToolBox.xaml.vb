@@ -296,13 +296,13 @@ Public Class BuildingsAndFloors_ToolBox
                 CType(CurrentlySelectedBuilding.FloorsStackPanel.Children(floorIndex + 1), FloorToolBoxItem).IsSelected = True
                 Exit Do
             Else
-                ' A non-editable next floor is skipped only when it is at or next to the end, and
-                ' the next pass then wraps. Example: Count 6, index 2, floor 3 locked: 4 >= 4, so
-                ' the index becomes 4. Otherwise nothing moves.
-                If floorIndex + 2 >= CurrentlySelectedBuilding.FloorsStackPanel.Children.Count - 2 Then
+                ' A non-editable next floor is skipped and the next pass tries the one after it.
+                ' When the skipped floor is the last one, the next pass wraps. Example: Count 6,
+                ' index 2, floor 3 locked: the index becomes 3 and floor 4 is tried.
+                If floorIndex + 1 >= CurrentlySelectedBuilding.FloorsStackPanel.Children.Count - 2 Then
                     floorIndex = CurrentlySelectedBuilding.FloorsStackPanel.Children.Count - 2
                 Else
-                    Exit Do
+                    floorIndex += 1
                 End If
             End If
         Loop
@@ -350,13 +350,13 @@ Public Class BuildingsAndFloors_ToolBox
                 CType(CurrentlySelectedBuilding.FloorsStackPanel.Children(floorIndex - 1), FloorToolBoxItem).IsSelected = True
                 Exit Do
             Else
-                ' Example: index 2 with floor 1 locked gives 2 - 2 = 0, so the index drops to 0
-                ' and the next pass moves to the previous building. At higher indexes nothing
-                ' moves.
-                If floorIndex - 2 > 0 Then
-                    Exit Do
+                ' Example: index 2 with floor 1 locked gives an index of 1, so the next pass tries
+                ' floor 0. When floor 0 is the locked one, the index drops to 0 and the next pass
+                ' moves to the previous building.
+                If floorIndex - 1 > 0 Then
+                    floorIndex -= 1
                 Else
-                    floorIndex -= 2
+                    floorIndex = 0
                 End If
             End If
         Loop
