@@ -146,6 +146,8 @@ Public Class DestinationsListControl
         ' Old toggles are released before rebinding; the new rows register fresh pairs when their
         ' toggles load.
         ClearToggleEllipseControlPairs()
+        ' Expanders of the previous grouping are discarded; the new groups register when loaded.
+        GroupExpanders.Clear()
 
         ' Items can only be cleared while no ItemsSource is set; assigning ItemsSource fails if
         ' items were added directly.
@@ -215,7 +217,11 @@ Public Class DestinationsListControl
             CType(sender, ToggleButton).IsEnabled = True
         End If
 
-        ' Each Loaded adds a pair; pairs are dropped only by ClearToggleEllipseControlPairs.
+        ' Each Loaded replaces any earlier pair of this toggle; all pairs are dropped by ClearToggleEllipseControlPairs.
+        For Each stale In ToggleEllipseControlPairs.Where(Function(p) p.tglBtn Is sender).ToList
+            stale.Dispose()
+            ToggleEllipseControlPairs.Remove(stale)
+        Next
         ToggleEllipseControlPairs.Add(New ToggleEllipseControlPair(CType(sender, ToggleButton), ec))
     End Sub
 
