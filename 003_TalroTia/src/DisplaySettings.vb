@@ -67,8 +67,8 @@ Public Class DisplaySettings
         Set(ByVal value As FlagSize)
             _FlagSize = value
             ' set the correct flag to selected
-            For Each f In FlagSizes.Where(Function(fs) fs.Selected = True)
-                If _FlagSize IsNot value Then
+            For Each f In FlagSizes
+                If f IsNot value Then
                     f.Selected = False
                 Else
                     f.Selected = True
@@ -187,7 +187,7 @@ Public Class DisplaySettings
             Dim dblTMP As Double = _PathWidth
             _PathWidth = value
             Me.OnPropertyChanged("PathWidth")
-            If Me.RouteWidth = _PathWidth * 2 Then
+            If Me.RouteWidth = dblTMP * 2 Then
                 Me.RouteWidth = value * 2
             End If
         End Set
