@@ -78,6 +78,7 @@ Public Class Elevator_ToolBox
       btnTestPath.IsChecked = False
       RemoveHandler GlobalFunctions.GlobalEventThingy.CurrentlySelectedBuildingChanged, AddressOf GlobalEventThingy_CurrentlySelectedBuildingChanged
     Else
+      RemoveHandler GlobalFunctions.GlobalEventThingy.CurrentlySelectedBuildingChanged, AddressOf GlobalEventThingy_CurrentlySelectedBuildingChanged
       AddHandler GlobalFunctions.GlobalEventThingy.CurrentlySelectedBuildingChanged, AddressOf GlobalEventThingy_CurrentlySelectedBuildingChanged
     End If
   End Sub
