@@ -61,6 +61,13 @@ Partial Public Class EllipseControl
             Return _IsDeleted
         End Get
         Set(ByVal value As Boolean)
+            If _IsDeleted <> value Then
+                If value Then
+                    RemoveHandler GlobalFunctions.GlobalEventThingy.ActivePoiListChanged, AddressOf GlobalEvents_Instance_ActivePoiListChanged
+                Else
+                    AddHandler GlobalFunctions.GlobalEventThingy.ActivePoiListChanged, AddressOf GlobalEvents_Instance_ActivePoiListChanged
+                End If
+            End If
             _IsDeleted = value
         End Set
     End Property
@@ -646,7 +653,10 @@ Partial Public Class EllipseControl
         Dim ec = DirectCast(o, EllipseControl)
 
         If Not IsNothing(PoiLists) AndAlso PoiLists.Count > 0 Then
-            ec.Poi = PoiLists.Where(Function(pl) pl.IsActive = True)(0).Where(Function(p) p.CategoryName = e.NewValue)(0)
+            Dim activeList = PoiLists.Where(Function(pl) pl.IsActive = True)(0)
+            If Not IsNothing(activeList) Then
+                ec.Poi = activeList.Where(Function(p) p.CategoryName = e.NewValue)(0)
+            End If
         End If
 
         ec.RaiseEventIsSavedChanged(False)
@@ -698,7 +708,15 @@ Partial Public Class EllipseControl
 
     End Sub
 
-    Public Property ShowBorder() As Boolean = True
+    Public Property ShowBorder() As Boolean
+        Get
+            Return CBool(Me.GetValue(ShowBorderProperty))
+        End Get
+        Set(ByVal value As Boolean)
+            Me.SetValue(ShowBorderProperty, value)
+        End Set
+    End Property
+    Public Shared ShowBorderProperty As DependencyProperty = DependencyProperty.Register("ShowBorder", GetType(Boolean), GetType(EllipseControl), New PropertyMetadata(CBool(True)))
 
     Public Property Fill() As Media.Brush
         Get
@@ -889,6 +907,8 @@ Partial Public Class EllipseControl
 
     Private Sub Groups_CollectionChanged(sender As Object, e As Specialized.NotifyCollectionChangedEventArgs)
         RaiseEventIsSavedChanged(False)
+
+        RaiseEvent GroupsChanged()
     End Sub
 
 End Class
