@@ -22,10 +22,6 @@ Public Class Entrance_ToolBox
         If campusToBuildingEntrancePanel.GridCampusContainer.Children.Count > 0 AndAlso campusToBuildingEntrancePanel.GridFloorContainer.Children.Count > 0 Then
             ' Get the BuildingTBI and the FloorTBI tagged to the items selected in the comboboxes.
             buildingEntranceTBI = CType(campusToBuildingEntrancePanel.cboBuildings.SelectedItem.Tag, BuildingToolBoxItem)
-            ' The building that receives the entrance is flagged unsaved and its update timer
-            ' started.
-            buildingEntranceTBI.IsBuildingSaved = False
-            buildingEntranceTBI.Start_LockedUpdateTimer()
             buildingFloorEntranceTBI = CType(campusToBuildingEntrancePanel.cboFloors.SelectedItem.Tag, FloorToolBoxItem)
 
             ' In order to keep track of the actual nodeObjects that are updated, they need to be setup and named.
@@ -37,6 +33,10 @@ Public Class Entrance_ToolBox
 
             ' Only if both campusNode and buildingNode contain a viable ellipseControl will this proceed
             If Not IsNothing(campusNode) AndAlso Not IsNothing(buildingNode) Then
+                ' The building that receives the entrance is flagged unsaved and its update timer
+                ' started.
+                buildingEntranceTBI.IsBuildingSaved = False
+                buildingEntranceTBI.Start_LockedUpdateTimer()
                 ' Add this new building entrance to the central repository. The creation of a new building
                 ' entrance does not depend upon the physical existance of a building entrance in a GraphPanel.
                 BuildingEntrances.Add(New BuildingEntrance(BuildingEntrances.Count, campusNode, buildingEntranceTBI, buildingFloorEntranceTBI, buildingNode))
@@ -91,8 +91,10 @@ Public Class Entrance_ToolBox
         If Not IsNothing(parentListViewItem) Then
             ' Clearing the selection first unselects any previously selected item, whose
             ' Unselected handler then collapses its expander, before this item is selected.
-            ListView1.SelectedIndex = -1
-            parentListViewItem.IsSelected = True
+            If Not parentListViewItem.IsSelected Then
+                ListView1.SelectedIndex = -1
+                parentListViewItem.IsSelected = True
+            End If
         End If
     End Sub
 
