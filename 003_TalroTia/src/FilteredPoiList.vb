@@ -109,13 +109,14 @@ Public Class FilteredPoiList
 
         ' No filters: computed synchronously, and FilterApplied fires before returning.
         If String.IsNullOrEmpty(Me.Filter) AndAlso String.IsNullOrEmpty(_SubCategoryFilter) Then : List = GlobalFunctions.ToObservableCollection(From p As POI In OrigList Where DoExcludeNullPoi = False OrElse p.IsNull = False Order By p.CategoryName Ascending Select p)
+            bw = Nothing
             RaiseEvent FilterApplied()
         Else
 
             ' Reassigning the WithEvents field detaches the previous worker. Only the latest run's
             ' result reaches List.
             bw = New BackgroundWorker
-            bw.RunWorkerAsync()
+            bw.RunWorkerAsync(New Object() {_OrigList.ToArray(), _Filter, _SubCategoryFilter, DoExcludeNullPoi})
         End If
 
     End Sub
@@ -125,12 +126,15 @@ Public Class FilteredPoiList
         sw.Start()
         ' The category match is a case-insensitive substring. The subcategory match is exact and
         ' case-sensitive; empty matches all.
-        e.Result = GlobalFunctions.ToObservableCollection(From p As POI In _OrigList Where (DoExcludeNullPoi = False OrElse p.IsNull = False) AndAlso (p.CategoryName.ToLower.Contains(_Filter.ToLower)) AndAlso (String.IsNullOrEmpty(_SubCategoryFilter) OrElse p.SubCategoryName.Equals(_SubCategoryFilter)) Order By p.CategoryName Ascending Select p)
+        Dim args As Object() = CType(e.Argument, Object())
+        Dim filterText As String = CStr(args(1)), subCategory As String = CStr(args(2)), excludeNull As Boolean = CBool(args(3))
+        e.Result = GlobalFunctions.ToObservableCollection(From p As POI In CType(args(0), POI()) Where (excludeNull = False OrElse p.IsNull = False) AndAlso (p.CategoryName.ToLower.Contains(filterText.ToLower)) AndAlso (String.IsNullOrEmpty(subCategory) OrElse p.SubCategoryName.Equals(subCategory)) Order By p.CategoryName Ascending Select p)
         sw.Stop()
     End Sub
 
     Private Sub bw_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bw.RunWorkerCompleted
-        List = e.Result : RaiseEvent FilterApplied()
+        If IsNothing(e.Error) Then List = e.Result Else DidFilterChange = True
+        RaiseEvent FilterApplied()
     End Sub
 
     Private Sub _OrigList_CollectionChanged(sender As Object, e As System.Collections.Specialized.NotifyCollectionChangedEventArgs) Handles _OrigList.CollectionChanged
