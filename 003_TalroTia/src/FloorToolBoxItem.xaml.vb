@@ -655,6 +655,9 @@ Public Class FloorToolBoxItem
         txtBlkDdbNorth.SetBinding(TextBlock.TextProperty, myBinding)
 
         If IsNothing(MyGraphPanel) = False Then
+            RemoveHandler MyGraphPanel.EnableDisableUndoRedoFeature, AddressOf GraphPanel_EnableDisableUndoRedoFeature
+            RemoveHandler MyGraphPanel.MapImageChanged, AddressOf GraphPanel_MapImageChanged
+            RemoveHandler MyGraphPanel.IsSavedChanged, AddressOf GraphPanel_IsSavedChanged
             AddHandler MyGraphPanel.EnableDisableUndoRedoFeature, AddressOf GraphPanel_EnableDisableUndoRedoFeature
             AddHandler MyGraphPanel.MapImageChanged, AddressOf GraphPanel_MapImageChanged
             AddHandler MyGraphPanel.IsSavedChanged, AddressOf GraphPanel_IsSavedChanged
@@ -690,6 +693,7 @@ Public Class FloorToolBoxItem
 
     Private Sub TextBox1_GotKeyboardFocus(sender As Object, e As KeyboardFocusChangedEventArgs) Handles TextBox1.GotKeyboardFocus
 
+        If IsOpenFileDialogOpen Then Exit Sub
         ' The context menu is closed first so it does not stay open over the file dialog.
         IsOpenFileDialogOpen = True
         ctxMnuFloorOpts.IsOpen = False
@@ -751,9 +755,9 @@ Public Class FloorToolBoxItem
                             ' get the original pixels
                             Dim width As Integer = bum.PixelWidth
                             Dim height As Integer = bum.PixelHeight
-                            ' Four bytes per pixel. For example, 800 x 600 gives a stride of
-                            ' 3200 and a 1,920,000-byte buffer.
-                            Dim stride As Integer = width * 4
+                            ' Bytes per row from the pixel format. For example, 800 x 600 at
+                            ' 32 bits per pixel gives a stride of 3200 and a 1,920,000-byte buffer.
+                            Dim stride As Integer = (width * bum.Format.BitsPerPixel + 7) \ 8
                             Dim pixels As Byte() = New Byte(stride * height - 1) {}
                             bum.CopyPixels(pixels, stride, 0)
 
@@ -775,14 +779,21 @@ Public Class FloorToolBoxItem
                             Loop
 
                             '   Save image file to DB-local region
-                            Dim stream = New FileStream(pngFileString, FileMode.Create) 'Create the stream to save our png to
+                            Using stream = New FileStream(pngFileString, FileMode.Create) 'Create the stream to save our png to
+                            Try
 
                             Dim encoder = New PngBitmapEncoder() 'Create a new png encoder to encode your new adjusted image
                             encoder.Interlace = PngInterlaceOption.Default
                             encoder.Frames.Add(BitmapFrame.Create(b)) 'Supply the new adjusted and decoded image to the encoder as a new bitmapframe
                             encoder.Save(stream) 'Now you will have all your magic wrote to the stream
 
+                            Catch
+                                stream.Close()
+                                File.Delete(pngFileString)
+                                Throw
+                            End Try
                             stream.Close()  'Remember to close the stream. 
+                            End Using
 
                             '   This will be the interface bit map from 
                             '   loading the saved map png image.
@@ -946,6 +957,7 @@ Public Class FloorToolBoxItem
     ''' </summary>
     Private Sub bwGetLockStatus_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bwGetLockStatus.RunWorkerCompleted
         ' This one calls on the main gui thread always.
+        If IsNothing(e.Error) = False Then Return
         LockStatus = e.Result
     End Sub
 
@@ -966,6 +978,7 @@ Public Class FloorToolBoxItem
         End If
 
         MyGraphPanel = New GraphPanel
+        MyGraphPanel.ParentFloor = Me
 
         AddHandler MyGraphPanel.EnableDisableUndoRedoFeature, AddressOf GraphPanel_EnableDisableUndoRedoFeature
         AddHandler MyGraphPanel.MapImageChanged, AddressOf GraphPanel_MapImageChanged
