@@ -218,6 +218,7 @@ Module GlobalFunctions
             ' A new SOAP client is built per call from the "RENTETORSoap" endpoint configuration.
             Dim RENTETORService As RENTETORWebService.RENTETORSoapClient = New RENTETORWebService.RENTETORSoapClient("RENTETORSoap")
             RENTETORService.PushLoggedInUser(e.Argument(0), e.Argument(1))
+            RENTETORService.Close()
         Catch ex As Exception
 
         End Try
@@ -231,6 +232,7 @@ Module GlobalFunctions
         Try
             Dim RENTETORService As RENTETORWebService.RENTETORSoapClient = New RENTETORWebService.RENTETORSoapClient("RENTETORSoap")
             RENTETORService.RequestLoggedInUsers()
+            RENTETORService.Close()
         Catch ex As Exception
 
         End Try
@@ -266,14 +268,17 @@ Module GlobalFunctions
             tmpBrowser.Name = IIf(String.IsNullOrEmpty(tmpBrowser.Name), "", tmpBrowser.Name).Replace("""", "")
             commandKey = exePathKey.OpenSubKey("shell\open\command")
             If Not IsNothing(commandKey) Then
-                tmpBrowser.ExePath = DirectCast(commandKey.GetValue(Nothing), String).Replace("""", "")
-                tmpBrowser.ExePath = IIf(String.IsNullOrEmpty(tmpBrowser.ExePath), "", tmpBrowser.ExePath)
+                tmpBrowser.ExePath = DirectCast(commandKey.GetValue(Nothing), String)
+                tmpBrowser.ExePath = IIf(String.IsNullOrEmpty(tmpBrowser.ExePath), "", tmpBrowser.ExePath).Replace("""", "")
+                commandKey.Close()
             End If
             iconPathKey = exePathKey.OpenSubKey("DefaultIcon")
             If Not IsNothing(iconPathKey) Then
                 tmpBrowser.IconPath = DirectCast(iconPathKey.GetValue(Nothing), String)
                 tmpBrowser.IconPath = IIf(String.IsNullOrEmpty(tmpBrowser.IconPath), "", tmpBrowser.IconPath).Replace("""", "")
+                iconPathKey.Close()
             End If
+            exePathKey.Close()
 
             'check if it's installed
             Dim IsInstalled As Boolean = True
@@ -295,6 +300,7 @@ Module GlobalFunctions
             End If
 
         Next
+        namesKey.Close()
 
         'SORT
         browsersList.Sort(New browsersComparer)
@@ -318,6 +324,11 @@ LTryAgain:
             PoiListNamesData = Service.GetAllPoiImageListNames(UserID)
         Catch ex As Exception
             If CallCount = 1 Then GoTo LTryAgain
+        End Try
+        Try
+            Service.Close()
+        Catch ex As Exception
+            Service.Abort()
         End Try
 
         If IsNothing(PoiListNamesData) OrElse PoiListNamesData.Length = 0 Then
@@ -350,8 +361,11 @@ LTryAgain:
             Return
         End If
 
-        bw = New BackgroundWorker()
-        bw.RunWorkerAsync(New Object() {PoiListToLoad, Callback})
+        Dim poiWorker As New BackgroundWorker()
+        AddHandler poiWorker.DoWork, AddressOf bw_DoWork
+        AddHandler poiWorker.RunWorkerCompleted, AddressOf bw_RunWorkerCompleted
+        AddHandler poiWorker.RunWorkerCompleted, Sub(s, ev) If ev.Error IsNot Nothing Then Application.Current.Dispatcher.Invoke(Callback)
+        poiWorker.RunWorkerAsync(New Object() {PoiListToLoad, Callback})
     End Sub
 
 
@@ -375,6 +389,7 @@ LTryAgain:
             End If
         End If
 
+        Service.Close()
         Dim xdoc As New XmlDocument()
         xdoc.XmlResolver = Nothing
         xdoc.LoadXml(RENTETORData.XmlData)
@@ -394,6 +409,7 @@ LTryAgain:
     ''' list and Result(3) the callback.
     ''' </summary>
     Private Sub bw_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bw.RunWorkerCompleted
+        If e.Error IsNot Nothing Then Return
         Dim PoiList As PoiList = e.Result(2)
         Dim cName As String
         Dim nodeList As XmlNodeList
@@ -476,17 +492,17 @@ LTryAgain:
     End Function
 
     Public Function IsNewerThan(ByVal v1 As System.Version, ByVal CurrentVersion As System.Version) As Boolean
-        If v1.Major > CurrentVersion.Major Then
-            Return True
-        ElseIf v1.Major > CurrentVersion.Major Then
-            Return True
-        ElseIf v1.Major > CurrentVersion.Major Then
-            Return True
-        ElseIf v1.Major > CurrentVersion.Major Then
-            Return True
+        If v1.Major <> CurrentVersion.Major Then
+            Return v1.Major > CurrentVersion.Major
+        ElseIf v1.Minor <> CurrentVersion.Minor Then
+            Return v1.Minor > CurrentVersion.Minor
+        ElseIf v1.Build <> CurrentVersion.Build Then
+            Return v1.Build > CurrentVersion.Build
+        ElseIf v1.Revision <> CurrentVersion.Revision Then
+            Return v1.Revision > CurrentVersion.Revision
         End If
 
-        Return True
+        Return False
     End Function
 
     Public Function GetPath(ByVal AE As AStar, ByVal NDepart As Node, ByVal NArrivee As Node) As Node()
