@@ -63,9 +63,11 @@ Public Class Graph
     End Sub
 
     Public Sub New(ByVal NodeList As System.Collections.ArrayList, ByVal ArcList As System.Collections.ArrayList)
-        ' The cast throws InvalidCastException unless Clone returns an ArrayListEx.
-        LN = DirectCast(NodeList.Clone(), ArrayListEx)
-        LA = DirectCast(ArcList.Clone(), ArrayListEx)
+        ' ArrayList.Clone returns a plain ArrayList, so the items are copied into new ArrayListEx lists.
+        LN = New ArrayListEx()
+        LA = New ArrayListEx()
+        LN.AddRange(NodeList)
+        LA.AddRange(ArcList)
     End Sub
 
     Public Function Clone() As Object
@@ -484,7 +486,7 @@ Public Sub findInterSects()
         ' the call still reports success.
         If isReplace Then
             NewArc.Passable = Passable
-            [Saved] = True
+            [Saved] = False
             Return True
         End If
 
@@ -523,9 +525,9 @@ Public Sub findInterSects()
         Dim arc2 As Arc = AddArc(Node2, Node1, Weight, arcName, True, False, Passable, Accessible)
         If Not IsNothing(arc1) Then arc1.isExtraArc = isExtraArc
         If Not IsNothing(arc2) Then arc2.isExtraArc = isExtraArc
-        ' Only arc1 gets a link to arc2. Removing arc1 therefore removes both arcs, while removing
-        ' arc2 leaves arc1 in place.
+        ' Each arc is linked to the other, so removing either one with its opposite removes both.
         If Not IsNothing(arc1) Then arc1.oppositeArc = arc2
+        If Not IsNothing(arc2) Then arc2.oppositeArc = arc1
     End Sub
     Public Function AddAndReturn2Arcs(ByVal Node1 As Node, ByVal Node2 As Node, ByVal Weight As Single, Optional ByVal arcName As String = "", _
                                       Optional ByVal isExtraArc As Boolean = False, Optional ByVal Passable As Boolean = _
@@ -538,6 +540,7 @@ Public Sub findInterSects()
             arc1.isExtraArc = isExtraArc
             arc2.isExtraArc = isExtraArc
             arc1.oppositeArc = arc2
+            arc2.oppositeArc = arc1
             Return {arc1, arc2}
         Catch ex As Exception
         End Try
@@ -555,6 +558,7 @@ Public Sub findInterSects()
             arc1.isExtraArc = isExtraArc
             arc2.isExtraArc = isExtraArc
             arc1.oppositeArc = arc2
+            arc2.oppositeArc = arc1
             Return {arc1, arc2}
         Catch ex As Exception
         End Try
