@@ -199,7 +199,7 @@ Partial Class GraphPanel
 
     Private Sub GraphPanel_PreviewKeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles Me.PreviewKeyUp
 
-        If Keyboard.Modifiers = ModifierKeys.Control AndAlso Keyboard.Modifiers = ModifierKeys.Shift Then
+        If Keyboard.Modifiers = (ModifierKeys.Control Or ModifierKeys.Shift) Then
             Select Case e.Key
                 Case Key.NumPad1
                     ' The previous highlight is toggled off before the new one is toggled on. If
@@ -540,10 +540,13 @@ Partial Class GraphPanel
                 'Delete this ellipsecontrol from the NodesPanel
                 NodesPanel.Children.Remove(ec)
 
-                'once everything has been deleted, update the Undo/Redo manager too
-                UndoRedoManager.SetStateForUndoRedo(New DeleteRecord(Me, deletedECList, deletedArcList))
             End If
         Next
+
+        'once everything has been deleted, update the Undo/Redo manager too
+        If deletedECList.Count > 0 Then
+            UndoRedoManager.SetStateForUndoRedo(New DeleteRecord(Me, deletedECList, deletedArcList))
+        End If
     End Sub
 
     ''' <summary>
