@@ -95,6 +95,12 @@ Partial Class GraphPanel
         Catch ex As Exception
             ' A service failure becomes the result text instead of e.Error.
             e.Result = ex.ToString
+        Finally
+            Try
+                rentetor.Close()
+            Catch
+                rentetor.Abort()
+            End Try
         End Try
 
     End Sub
