@@ -102,7 +102,7 @@ Partial Public Class GraphPanel
     ''''''''''''''''''''''''''''''''''''''''''''''
 
     Public Shared GraphModeProperty As DependencyProperty = DependencyProperty.Register("GraphMode", GetType(GraphPanelMode), GetType(GraphPanel), New PropertyMetadata(GraphPanelMode.Normal, New PropertyChangedCallback(AddressOf GraphMode_Changed)))
-    Public Shared SelectedNodeProperty As DependencyProperty = DependencyProperty.Register("EllipseControl", GetType(EllipseControl), GetType(GraphPanel), New PropertyMetadata(Nothing))
+    Public Shared SelectedNodeProperty As DependencyProperty = DependencyProperty.Register("SelectedNode", GetType(EllipseControl), GetType(GraphPanel), New PropertyMetadata(Nothing))
     Public Shared EndFlagPositionProperty As DependencyProperty = DependencyProperty.Register("EndFlagPosition", GetType(Point), GetType(GraphPanel), New PropertyMetadata(New Point))
     Public Shared StartFlagPositionProperty As DependencyProperty = DependencyProperty.Register("StartFlagPosition", GetType(Point), GetType(GraphPanel), New PropertyMetadata(New Point))
     Public Shared SelectBoxProperty As DependencyProperty = DependencyProperty.Register("SelectBox", GetType(Rect), GetType(GraphPanel), New PropertyMetadata(New Rect))
@@ -323,7 +323,8 @@ Partial Public Class GraphPanel
     Public Function UploadMapImage() As Boolean
         Dim rtn As Boolean = False
 
-        If Not MapImagePath.ToLower.StartsWith("http:") AndAlso _
+        If Not String.IsNullOrEmpty(MapImagePath) AndAlso _
+          Not MapImagePath.ToLower.StartsWith("http:") AndAlso _
           File.Exists(MapImagePath) Then
             Dim ImageByteArr() As Byte
             Dim filename As String
@@ -341,6 +342,12 @@ Partial Public Class GraphPanel
             Catch ex As Exception
                 rtn = False
                 Xceed.Wpf.Toolkit.MessageBox.Show(ex.Message)
+            Finally
+                Try
+                    srvcli.Close()
+                Catch
+                    srvcli.Abort()
+                End Try
             End Try
         Else
             rtn = True
@@ -354,6 +361,10 @@ Partial Public Class GraphPanel
     ''' at Plotter.Dispose.
     ''' </summary>
     Public Sub DisposalCleanUp()
+        RemoveHandler GlobalFunctions.GlobalEventThingy.NodeMovingStarted, AddressOf GlobalEvents_Instance_NodeMovingStarted
+        RemoveHandler GlobalFunctions.GlobalEventThingy.NodeMovingStopped, AddressOf GlobalEvents_Instance_NodeMovingStopped
+        RemoveHandler GlobalFunctions.GlobalDisplaySettings.PropertyChanged, AddressOf GlobalDisplaySettings_PropertyChanged
+        RemoveHandler GlobalFunctions.GlobalToolSettings.SelectionToolModeChanged, AddressOf GlobalToolSettings_SelectionToolModeChanged
         tempN1 = Nothing
         tempN2 = Nothing
         tempSpot1 = Nothing
