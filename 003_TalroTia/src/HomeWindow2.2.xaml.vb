@@ -264,6 +264,7 @@ Partial Public Class HomeWindow2
 
         ' The endpoint is looked up by this configuration name.
         Dim rentetor As New RENTETORWebService.RENTETORSoapClient("RENTETORSoap")
+        Try
 
         If String.IsNullOrEmpty(My.Settings.LockedBuildings) = False Then
             If My.Settings.LockedBuildings.Contains(";") = True Then
@@ -346,6 +347,13 @@ Partial Public Class HomeWindow2
 
         Dim tmpVersion As RENTETORWebService.PlotterVersion = rentetor.GetLatestPlotterVersion()
         e.Result = tmpVersion
+        Finally
+            Try
+                rentetor.Close()
+            Catch ex As Exception
+                rentetor.Abort()
+            End Try
+        End Try
 
     End Sub
 
@@ -439,6 +447,7 @@ Partial Public Class HomeWindow2
             MyDownloadUpdateWindow.Show()
             Me.Close()
         Catch ex As Exception
+            Xceed.Wpf.Toolkit.MessageBox.Show("The update could not be started." & New String(Chr(13), 2) & ex.Message, "MapMaker Pro - Software Update", MessageBoxButtonEx.OK, System.Windows.MessageBoxImage.Error)
         End Try
 
     End Sub
