@@ -58,7 +58,7 @@ Partial Public Class HomeWindow2
         Dim Msg As String
         ' Offers the default user only when the client dialog was not accepted, nothing is loaded
         ' and no user id is set; otherwise it goes straight on to project selection.
-        If Not ChildWindow_SelectClient.DialogResult AndAlso GraphGrid.Children.Count = 0 AndAlso UserID <= 0 Then
+        If Not ChildWindow_SelectClient.DialogResult.GetValueOrDefault() AndAlso GraphGrid.Children.Count = 0 AndAlso UserID <= 0 Then
             Msg = "You did not select a user to load." & vbNewLine & "Do you want to load your default user?"
             Result = MessageBox.Show(Msg, "What do you want to do?", MessageBoxButton.YesNoCancel, MessageBoxImage.Question)
             If Result = MessageBoxResult.Yes Then
@@ -101,7 +101,7 @@ Partial Public Class HomeWindow2
 
         ' The app closes only when the dialog was not accepted, no project id is set and no graph
         ' is loaded. With a graph already showing, the user keeps working on it.
-        If Not ChildWindow_SelectProject.DialogResult AndAlso PID <= 0 Then
+        If Not ChildWindow_SelectProject.DialogResult.GetValueOrDefault() AndAlso PID <= 0 Then
             If GraphGrid.Children.Count = 0 Then
                 MessageBox.Show("You did not select a project" & vbNewLine & "This application will now close.", "Manager Closing", MessageBoxButton.OK, MessageBoxImage.Error)
                 Me.Close()
@@ -474,6 +474,7 @@ Partial Public Class HomeWindow2
         Try
             System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo("https://docs.example/files/user-guide.pdf"))
         Catch ex As Exception
+            MessageBox.Show("The help document could not be opened." & vbNewLine & ex.Message, "Help", MessageBoxButton.OK, MessageBoxImage.Error)
         End Try
     End Sub
 
