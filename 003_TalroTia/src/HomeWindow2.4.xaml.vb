@@ -250,6 +250,7 @@ Partial Public Class HomeWindow2
                 ' If this service call fails, the exception reaches the caller's catch and the
                 ' normal client or project selection follows.
                 CurrentProjectData.MaxMaps = SProxy.GetMaxMapsEx(PID)
+                SProxy.Close()
                 CurrentProjectData.MaxDests = -1
                 SelectedProjectName = settings(3)
                 GetPoiListNames()
@@ -460,7 +461,7 @@ Partial Public Class HomeWindow2
                 Next
             End If
         ElseIf itemType = LockedItemType.CampusMap Then
-            If Not IsNothing(XPanderPanel1.Campus_ToolBox1.CampusMap) Then
+            If Not IsNothing(XPanderPanel1.Campus_ToolBox1.CampusMap) AndAlso Not IsNothing(XPanderPanel1.Campus_ToolBox1.CampusMap.LockStatus) Then
                 Return {XPanderPanel1.Campus_ToolBox1.CampusMap.LockStatus.LockedById, XPanderPanel1.Campus_ToolBox1.CampusMap.LockStatus.LockedByName}
             End If
         End If
