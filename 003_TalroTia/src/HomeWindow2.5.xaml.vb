@@ -245,7 +245,7 @@ Partial Public Class HomeWindow2
                     End If
                 End If
             Catch ex As Exception
-
+                MsgBox(ex.ToString, , "HomeWindow2.MessengerService_MessageAdded()")
             End Try
 
         ElseIf message.Contains("UsedId") Then
@@ -256,11 +256,13 @@ Partial Public Class HomeWindow2
             If updatedUsedId.PID = PID Then
                 Select Case updatedUsedId.ItemType
                     Case LockedItemType.Building
-                        ' Only the frozen state comes from the message. Indexing with (0) requires
-                        ' the id to already be in the allowed list.
-                        XPanderPanel1.Campus_ToolBox1.BuildingsAndFloors_ToolBox1.AllowedBuildingIds.Where(Function(Id)
+                        ' Only the frozen state comes from the message. An id that is not in the
+                        ' allowed list is ignored.
+                        For Each allowedId In XPanderPanel1.Campus_ToolBox1.BuildingsAndFloors_ToolBox1.AllowedBuildingIds.Where(Function(Id)
                                                                                                                Return Id.id = updatedUsedId.ItemID
-                                                                                                           End Function)(0).frozen = updatedUsedId.IsFrozen
+                                                                                                           End Function)
+                            allowedId.frozen = updatedUsedId.IsFrozen
+                        Next
                     Case LockedItemType.Floor
                         Dim parentBuilding As BuildingToolBoxItem = Nothing
                         For Each child In XPanderPanel1.Campus_ToolBox1.BuildingsAndFloors_ToolBox1.BuildingsStackPanel.Children
@@ -274,9 +276,11 @@ Partial Public Class HomeWindow2
                         Next
 
                         If Not IsNothing(parentBuilding) Then
-                            parentBuilding.AllowedFloorIds.Where(Function(Id)
+                            For Each allowedId In parentBuilding.AllowedFloorIds.Where(Function(Id)
                                                                      Return Id.id = updatedUsedId.ItemID
-                                                                 End Function)(0).frozen = updatedUsedId.IsFrozen
+                                                                 End Function)
+                                allowedId.frozen = updatedUsedId.IsFrozen
+                            Next
                         End If
                 End Select
             End If
@@ -331,11 +335,13 @@ Partial Public Class HomeWindow2
                     If TypeOf child Is BuildingToolBoxItem Then
                         Dim building As BuildingToolBoxItem = child
                         If building.BuildingId = updatedFloorNumber.ParentID Then
-                            ' Only the first building whose id matches ParentID is updated. The
-                            ' floor number must be in its AllowedFloorNumbers.
-                            building.AllowedFloorNumbers.Where(Function(num)
+                            ' Only the first building whose id matches ParentID is updated. A
+                            ' floor number missing from its AllowedFloorNumbers is ignored.
+                            For Each allowedNumber In building.AllowedFloorNumbers.Where(Function(num)
                                                                    Return num.number = updatedFloorNumber.FloorNumber
-                                                               End Function)(0).frozen = updatedFloorNumber.IsFrozen
+                                                               End Function)
+                                allowedNumber.frozen = updatedFloorNumber.IsFrozen
+                            Next
                             Exit For
                         End If
                     End If
