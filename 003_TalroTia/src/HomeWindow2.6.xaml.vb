@@ -129,7 +129,13 @@ Partial Public Class HomeWindow2
         Dim h2tsoap As New RENTETORWebService.RENTETORSoapClient("RENTETORSoap")
         ' Replaces UserInfo from the worker thread. If the call throws, BackgroundWorker catches
         ' it and UserInfo keeps its old value.
-        UserInfo = h2tsoap.ValidateUser(e.Argument(0), e.Argument(1))
+        Try
+            UserInfo = h2tsoap.ValidateUser(e.Argument(0), e.Argument(1))
+            h2tsoap.Close()
+        Catch
+            h2tsoap.Abort()
+            Throw
+        End Try
     End Sub
 
     Private Sub UserInfoUpdateBW_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs)
