@@ -334,7 +334,9 @@ Loop1:
 
 
         Catch ex As Exception
-
+            If e.Key = Key.F8 Then
+                Xceed.Wpf.Toolkit.MessageBox.Show("Saving the screenshot has failed." & New String(ControlChars.Cr, 2) & ex.Message, "Screenshot", MessageBoxButton.OK, MessageBoxImage.Error)
+            End If
         End Try
     End Sub
     ''' <summary>
