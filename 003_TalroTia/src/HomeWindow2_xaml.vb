@@ -181,7 +181,7 @@ Partial Public Class HomeWindow2
         ' floors may add a fifth floor, and a project with 5 floors is refused.
         If MaxMaps > 0 Then
             If TotalFloorCount >= MaxMaps Then
-                Xceed.Wpf.Toolkit.MessageBox.Show("You Have used " & MaxMaps & " of " & MaxMaps & " allowed floors.", "Unable To Add New Floor", MessageBoxButton.OK, MessageBoxImage.Error)
+                Xceed.Wpf.Toolkit.MessageBox.Show("You Have used " & TotalFloorCount & " of " & MaxMaps & " allowed floors.", "Unable To Add New Floor", MessageBoxButton.OK, MessageBoxImage.Error)
                 Exit Sub
             End If
         End If
@@ -317,6 +317,14 @@ Partial Public Class HomeWindow2
 #Region "Functions"
 
     Private Sub ShowEntranceEditor()
+        For Idx As Integer = GraphGrid.Children.Count - 1 To 0 Step -1
+            If TypeOf GraphGrid.Children(Idx) Is GraphPanel Then
+                Dim GP As GraphPanel = DirectCast(GraphGrid.Children(Idx), GraphPanel)
+                RemoveHandler GP.ZoomChanged, AddressOf GraphPanel_ZoomChanged
+                RemoveHandler GP.EnableDisableUndoRedoFeature, AddressOf GraphPanel_EnableDisableUndoRedoFeature
+                GP.RemoveNodeInfoPopUpControlHandlers()
+            End If
+        Next
         GraphGrid.Children.Clear()
         Dim Campus As CampusMapToolBoxItem = XPanderPanel1.Campus_ToolBox1.CampusMap
         ' The campus is locked only when the current user may edit it. CampusMap must not be
@@ -403,7 +411,9 @@ Partial Public Class HomeWindow2
         Dim CurBuilding As BuildingToolBoxItem = GlobalFunctions.CurrentlySelectedBuilding
         If IsNothing(CurBuilding) Then
             sw.Stop()
+            BuildingsAndFloors_ToolBox1 = Nothing
             HideElevatorEditor()
+            MyBusyIndicator.IsBusy = False
             Exit Sub
         End If
 
