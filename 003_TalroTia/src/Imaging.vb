@@ -320,6 +320,7 @@ Public Class Imaging
 
             Dim bmp As New Windows.Media.Imaging.BitmapImage
             Try
+                memStream.Position = 0
                 bmp.BeginInit()
                 bmp.StreamSource = memStream
                 bmp.EndInit()
