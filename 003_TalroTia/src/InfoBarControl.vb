@@ -328,8 +328,11 @@ Public Class InfoBarControl
             Lines(0).StartTimer(Delay)
         Else
             Addline(msg)
-            timer.Stop()
-            timer.Start()
+            If AutoClose AndAlso Not Delay = TimeSpan.Zero Then
+                timer.Stop()
+                timer.Interval = Delay
+                timer.Start()
+            End If
         End If
 
         ' Opening comes after the lines are added, because clearing an empty list closes the
@@ -348,8 +351,11 @@ Public Class InfoBarControl
             Addline(msg)
         Else
             Addline(msg)
-            timer.Stop()
-            timer.Start()
+            If AutoClose AndAlso Not Delay = TimeSpan.Zero Then
+                timer.Stop()
+                timer.Interval = Delay
+                timer.Start()
+            End If
         End If
 
         IsOpen = True
@@ -366,8 +372,11 @@ Public Class InfoBarControl
             Addline(msg)
         Else
             Addline(msg)
-            timer.Stop()
-            timer.Start()
+            If AutoClose AndAlso Not Delay = TimeSpan.Zero Then
+                timer.Stop()
+                timer.Interval = Delay
+                timer.Start()
+            End If
         End If
 
         IsOpen = True
@@ -384,8 +393,11 @@ Public Class InfoBarControl
             Addline(msg)
         Else
             Addline(msg)
-            timer.Stop()
-            timer.Start()
+            If AutoClose AndAlso Not Delay = TimeSpan.Zero Then
+                timer.Stop()
+                timer.Interval = Delay
+                timer.Start()
+            End If
         End If
 
         IsOpen = True
@@ -413,6 +425,7 @@ Public Class InfoBarControl
 
         ' The handler is attached once, to whatever Lines holds at construction; a collection
         ' assigned to Lines later gets no handler.
+        SetValue(LinesProperty, New ObservableCollection(Of MessageText))
         AddHandler Lines.CollectionChanged, AddressOf Lines_CollectionChanged
 
     End Sub
@@ -435,7 +448,7 @@ Public Class InfoBarControl
             ' Emptying the list always closes the bar; if it is already closed, IsOpen_Changed
             ' does not run again.
             IsOpen = False
-            ScrollViewer.SetVerticalScrollBarVisibility(lBox, ScrollBarVisibility.Hidden)
+            If lBox IsNot Nothing Then ScrollViewer.SetVerticalScrollBarVisibility(lBox, ScrollBarVisibility.Hidden)
             Return
 
         ElseIf Lines.Count < 2 Then
@@ -467,6 +480,7 @@ Public Class InfoBarControl
 
         ' Border.Tag holds the animated height, and its current value is the start of the next
         ' animation; an unset Tag converts to 0.
+        If Border Is Nothing Then Return
         Dim asd As Double = Border.Tag
 
         ' Create a DoubleAnimation to animate the border Height
