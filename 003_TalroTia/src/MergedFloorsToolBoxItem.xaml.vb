@@ -96,6 +96,9 @@ Public Class MergedFloorsToolBoxItem
     Private Sub TextBox1_GotKeyboardFocus(sender As Object, e As System.Windows.Input.KeyboardFocusChangedEventArgs) Handles TextBox1.GotKeyboardFocus
         ' Close the menu first so it does not stay open over the modal dialog.
         Me.ctxMnuFloorOpts.IsOpen = False
+        ' Move focus off the box so that reactivating the window does not put it back here.
+        Keyboard.ClearFocus()
+        FocusManager.SetFocusedElement(FocusManager.GetFocusScope(Me.TextBox1), Nothing)
 
         'Prep the dialog
         Dim dlg = New WpfCustomFileDialog.OpenFileDialog(Of OpenImageWindow)()
