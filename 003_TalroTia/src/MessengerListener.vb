@@ -53,7 +53,13 @@ Public Class Listener
         messageClient = New MessageClient(context, "NetTcpBinding_IMessage")
 
         ' Start Subscription
-        messageClient.Subscribe()
+        Try
+            messageClient.Subscribe()
+        Catch
+            messageClient.Abort()
+            messageClient = Nothing
+            Throw
+        End Try
     End Sub
 
     Public Event MessageAdded(message As String, timestamp As DateTime)
@@ -72,8 +78,12 @@ Public Class Listener
 
     Private Sub CleanUp()
         If IsNothing(messageClient) Then Exit Sub
-        messageClient.Unsubscribe()
-        messageClient.Close()
+        Try
+            messageClient.Unsubscribe()
+            messageClient.Close()
+        Catch
+            messageClient.Abort()
+        End Try
     End Sub
 
 End Class
