@@ -465,17 +465,22 @@ Public Class NodeInfoPopUpControl
 
     Private Sub NodeInfoPopUpControl_PreviewKeyDown(sender As System.Object, e As System.Windows.Input.KeyEventArgs) Handles Me.PreviewKeyDown
         ' Ctrl+Tab and Ctrl+Shift+Tab cycle tabs with wraparound. With 4 tabs, forward from index
-        ' 3 goes to 0 and backward from 0 goes to 3. Items.Count includes collapsed tabs.
+        ' 3 goes to 0 and backward from 0 goes to 3. Items.Count includes collapsed tabs, which
+        ' are skipped.
         If (Keyboard.Modifiers And ModifierKeys.Control) = ModifierKeys.Control AndAlso e.Key = Key.Tab Then
             ' Marking the key handled keeps the TabControl from also acting on Ctrl+Tab.
             e.Handled = True
-            If (Keyboard.Modifiers And ModifierKeys.Shift) = ModifierKeys.Shift Then
-                'Move selected tab backwards
-                TabControl1.SelectedIndex = IIf(TabControl1.SelectedIndex = 0, TabControl1.Items.Count - 1, TabControl1.SelectedIndex - 1)
-            Else
-                'Move selected tab forwards
-                TabControl1.SelectedIndex = IIf(TabControl1.SelectedIndex = TabControl1.Items.Count - 1, 0, TabControl1.SelectedIndex + 1)
-            End If
+            Dim idx As Integer = TabControl1.SelectedIndex
+            Do
+                If (Keyboard.Modifiers And ModifierKeys.Shift) = ModifierKeys.Shift Then
+                    'Move selected tab backwards
+                    idx = IIf(idx = 0, TabControl1.Items.Count - 1, idx - 1)
+                Else
+                    'Move selected tab forwards
+                    idx = IIf(idx = TabControl1.Items.Count - 1, 0, idx + 1)
+                End If
+            Loop While CType(TabControl1.Items(idx), UIElement).Visibility = Visibility.Collapsed AndAlso idx <> TabControl1.SelectedIndex
+            TabControl1.SelectedIndex = idx
         End If
     End Sub
 End Class
