@@ -36,6 +36,8 @@ Public Class OpenImageWindow
                     _fsize.Content = String.Format("{0:#,#.#} KB", fsOpen.Length / 1024)
                     If fsOpen.Length > 0 Then
                         _filePath = filePath
+                    Else
+                        _filePath = Nothing
                     End If
                 End Using
 
@@ -47,7 +49,11 @@ Public Class OpenImageWindow
                 ' fails, the catch block disables it again and clears the preview.
                 sender.FileDlgEnableOkBtn = True
                 _format.Content = System.IO.Path.GetExtension(_filePath).Replace(".", "").ToUpper()
-                Dim bi As New BitmapImage(New Uri(_filePath))
+                Dim bi As New BitmapImage()
+                bi.BeginInit()
+                bi.CacheOption = BitmapCacheOption.OnLoad
+                bi.UriSource = New Uri(_filePath)
+                bi.EndInit()
                 _size.Content = String.Format("{0} X {1}", bi.PixelWidth, bi.PixelHeight)
                 _Media.Source = bi
             Catch ex As Exception
