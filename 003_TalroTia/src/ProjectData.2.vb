@@ -35,9 +35,11 @@ Partial Public Class ProjectData
 					mapPath = mapNode.Attributes("path").Value
 				End If
 			End If
-			' The project counts as empty only when the first map has no path and the first nodes
-			' element has no children.
-			IsEmptyProject = (String.IsNullOrEmpty(mapPath) And nodesNode.HasChildNodes = False)
+			' The project counts as empty only when no map has a path and no nodes element has
+			' children.
+			IsEmptyProject = (String.IsNullOrEmpty(mapPath) And nodesNode.HasChildNodes = False) _
+				AndAlso xmlDoc.SelectNodes("//map[@path != '']").Count = 0 _
+				AndAlso xmlDoc.SelectNodes("//nodes[node()]").Count = 0
 		Catch ex As Exception
 			IsEmptyProject = True
 		End Try
