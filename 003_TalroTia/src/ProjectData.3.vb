@@ -400,10 +400,10 @@ RetryDownload:
                     Dim d As Double = 96
                     Dim width As Integer = bitmapImage.PixelWidth
                     Dim height As Integer = bitmapImage.PixelHeight
-                    ' This stride assumes at most 4 bytes per pixel. If CopyPixels or Create
-                    ' throws, pngRecoreated stays Nothing and the map image is not changed,
-                    ' although the bytes are still saved to disk below.
-                    Dim stride As Integer = width * 4
+                    ' This stride is the row size in bytes for the image's pixel format. If
+                    ' CopyPixels or Create throws, pngRecoreated stays Nothing and the map image
+                    ' is not changed, although the bytes are still saved to disk below.
+                    Dim stride As Integer = (width * bitmapImage.Format.BitsPerPixel + 7) \ 8
                     Dim pixels As Byte() = New Byte(stride * height - 1) {}
                     bitmapImage.CopyPixels(pixels, stride, 0)
                     pngRecoreated = BitmapSource.Create(width, height, d, d, bitmapImage.Format, bitmapImage.Palette, pixels, stride)
@@ -437,7 +437,7 @@ RetryDownload:
                 If IsWithinMapImagesDir(ImageName) AndAlso File.Exists(GlobalFunctions.DefaultMapImagesDir & ImageName) Then
                     ftbi.TextBox1.Text = ImageName
                     ftbi.MyGraphPanel.MapImagePath = GlobalFunctions.DefaultMapImagesDir & ImageName
-                    ftbi.MyGraphPanel.MapImage = pngRecoreated
+                    If Not IsNothing(bytes) AndAlso bytes.Length > 0 Then ftbi.MyGraphPanel.MapImage = pngRecoreated
 
                 End If
             End If
@@ -472,7 +472,7 @@ RetryDownload:
                     Dim d As Double = 96
                     Dim width As Integer = bitmapImage.PixelWidth
                     Dim height As Integer = bitmapImage.PixelHeight
-                    Dim stride As Integer = width * 4
+                    Dim stride As Integer = (width * bitmapImage.Format.BitsPerPixel + 7) \ 8
                     Dim pixels As Byte() = New Byte(stride * height - 1) {}
                     bitmapImage.CopyPixels(pixels, stride, 0)
                     pngRecoreated = BitmapSource.Create(width, height, d, d, bitmapImage.Format, bitmapImage.Palette, pixels, stride)
@@ -502,7 +502,7 @@ RetryDownload:
                 If IsWithinMapImagesDir(ImageName) AndAlso File.Exists(GlobalFunctions.DefaultMapImagesDir & ImageName) Then
                     cmtbi.TextBox1.Text = ImageName
                     cmtbi.MyGraphPanel.MapImagePath = GlobalFunctions.DefaultMapImagesDir & ImageName
-                    cmtbi.MyGraphPanel.MapImage = pngRecoreated
+                    If Not IsNothing(bytes) AndAlso bytes.Length > 0 Then cmtbi.MyGraphPanel.MapImage = pngRecoreated
                 End If
             End If
         Catch ex As System.Exception
