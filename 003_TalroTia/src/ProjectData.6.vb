@@ -150,7 +150,7 @@ Partial Public Class ProjectData
                 For i As Integer = 0 To e.AssocNodes.Count - 1
                     ' One associated node without a floor number throws, which aborts the whole
                     ' export, not just this lift.
-                    If Not e.AssocNodes(i).FloorNumber.HasValue Then
+                    If Not IsNothing(e.AssocNodes(i)) AndAlso Not e.AssocNodes(i).FloorNumber.HasValue Then
                         Throw New Exception("e.AssocNodes(i).FloorNumber.HasValue = False!")
                     End If
 
@@ -510,7 +510,7 @@ Partial Public Class ProjectData
 
                 Dim AssocFloorNodeString As String = ""
                 For i As Integer = 0 To e.AssocNodes.Count - 1
-                    If Not e.AssocNodes(i).FloorNumber.HasValue Then
+                    If Not IsNothing(e.AssocNodes(i)) AndAlso Not e.AssocNodes(i).FloorNumber.HasValue Then
                         Throw New Exception("e.AssocNodes(i).FloorNumber.HasValue = False!")
                     End If
 
