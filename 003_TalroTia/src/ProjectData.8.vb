@@ -54,9 +54,9 @@ Partial Public Class ProjectData
                 End If
 
             Else '//no ';'  (only one item)
-                ' With zero or one entry, Replace removes s in place. An unrelated lone entry is
-                ' left unchanged.
-                My.Settings.LockedFloors = My.Settings.LockedFloors.Replace(s, "")
+                ' With zero or one entry, the entry is cleared only when it equals s. An unrelated
+                ' lone entry is left unchanged.
+                If My.Settings.LockedFloors = s Then My.Settings.LockedFloors = String.Empty
             End If
 
 
@@ -195,12 +195,12 @@ Partial Public Class ProjectData
 
         Dim s As String = ""
 
-        ' A failed fetch leaves s empty, so nothing is reloaded. The building is still marked
-        ' saved and the indicator hidden.
+        ' A failed fetch hides the indicator and returns without marking the building saved.
         Try
             s = _RENTETORWebService.GetBuilding(GlobalFunctions.PID, btbi.BuildingId)
         Catch ex As Exception
-
+            HomeWindow2.Instance.HideLoadingBuildingBusyIndicator()
+            Exit Sub
         End Try
 
         If Not String.IsNullOrEmpty(s) Then
@@ -250,6 +250,7 @@ Partial Public Class ProjectData
         If Not String.IsNullOrEmpty(s) Then
 
             GlobalFunctions.DoMonitorBuildingFloorChanges = False
+            Try
 
             Dim xmlDoc As New XmlDocument
             xmlDoc.LoadXml(s)
@@ -309,6 +310,12 @@ Partial Public Class ProjectData
             ' Must follow node loading, because entrances are matched against the floors'
             ' NodesPanel children.
             LoadBuildingEntrances(btbi, xmlDoc)
+
+            Catch
+                GlobalFunctions.DoMonitorBuildingFloorChanges = True
+                HomeWindow2.Instance.HideLoadingBuildingBusyIndicator()
+                Throw
+            End Try
 
             GlobalFunctions.DoMonitorBuildingFloorChanges = True
 
@@ -430,10 +437,11 @@ Partial Public Class ProjectData
         HomeWindow2.Instance.ShowLoadingBuildingBusyIndicator("'Campus Map' is reloading.")
 
         Dim s As String = ""
+        Dim fetched As Boolean = True
         Try
             s = _RENTETORWebService.GetCampus(GlobalFunctions.PID)
         Catch ex As Exception
-
+            fetched = False
         End Try
 
         ' Nothing is cleared unless the server returned data.
@@ -468,7 +476,8 @@ Partial Public Class ProjectData
                 End If
             Next
         End If
-        cmtbi.IsCampusSaved = True
+        ' A failed fetch loaded nothing, so the campus is not marked saved.
+        If fetched Then cmtbi.IsCampusSaved = True
         Console.WriteLine("LoadUpdatedCampus() Finished!")
         HomeWindow2.Instance.HideLoadingBuildingBusyIndicator()
 
@@ -498,6 +507,7 @@ Partial Public Class ProjectData
         If Not String.IsNullOrEmpty(s) Then
 
             GlobalFunctions.DoMonitorBuildingFloorChanges = False
+            Try
             ' Marks the panel as holding existing data before nodes are loaded into it.
             cmtbi.MyGraphPanel.IsNewFloor = False
 
@@ -531,6 +541,11 @@ Partial Public Class ProjectData
                     Next
                 End If
             Next
+            Catch
+                GlobalFunctions.DoMonitorBuildingFloorChanges = True
+                HomeWindow2.Instance.HideLoadingBuildingBusyIndicator()
+                Throw
+            End Try
             GlobalFunctions.DoMonitorBuildingFloorChanges = True
 
         End If
