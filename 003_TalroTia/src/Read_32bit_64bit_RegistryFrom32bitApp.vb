@@ -15,21 +15,25 @@ Public Class Read_32bit_64bit_RegistryFrom32bitApp
         ' Look in the 64-bit registry.
 
 
-        Dim x64RegistryKey As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
-        ' A missing path makes OpenSubKey return Nothing, and the value then stays String.Empty.
-        x64RegistryKey = x64RegistryKey.OpenSubKey(path)
-        If x64RegistryKey IsNot Nothing Then
-            ' A missing value name also gives String.Empty.
-            value64 = x64RegistryKey.GetValue(valueName, String.Empty).ToString
-        End If
+        Using x64BaseKey As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
+            ' A missing path makes OpenSubKey return Nothing, and the value then stays String.Empty.
+            Using x64RegistryKey As RegistryKey = x64BaseKey.OpenSubKey(path)
+                If x64RegistryKey IsNot Nothing Then
+                    ' A missing value name also gives String.Empty.
+                    value64 = x64RegistryKey.GetValue(valueName, String.Empty).ToString
+                End If
+            End Using
+        End Using
 
         ' Look in the 32-bit registry.
-        Dim x32RegistryKey As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry32)
-        x32RegistryKey = x32RegistryKey.OpenSubKey(path)
+        Using x32BaseKey As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry32)
+            Using x32RegistryKey As RegistryKey = x32BaseKey.OpenSubKey(path)
 
-        If x32RegistryKey IsNot Nothing Then
-            value32 = x32RegistryKey.GetValue(valueName, String.Empty).ToString
-        End If
+                If x32RegistryKey IsNot Nothing Then
+                    value32 = x32RegistryKey.GetValue(valueName, String.Empty).ToString
+                End If
+            End Using
+        End Using
 
         Dim values(1) As String
         values(0) = value64
