@@ -86,6 +86,16 @@ Public Class ToolBox
 
     End Sub
 
+    Private Sub OnToolBoxLoaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        ' Subscribe again when the toolbox is shown; removing first keeps a single subscription.
+        RemoveHandler GlobalFunctions.GlobalDisplaySettings.PropertyChanged, AddressOf GlobalDisplaySettings_PropertyChanged
+        AddHandler GlobalFunctions.GlobalDisplaySettings.PropertyChanged, AddressOf GlobalDisplaySettings_PropertyChanged
+    End Sub
+
+    Private Sub OnToolBoxUnloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
+        RemoveHandler GlobalFunctions.GlobalDisplaySettings.PropertyChanged, AddressOf GlobalDisplaySettings_PropertyChanged
+    End Sub
+
     Private Sub GlobalDisplaySettings_PropertyChanged(sender As Object, e As PropertyChangedEventArgs)
         If e.PropertyName = "Mode" Then 'The mode was changed somewhere else...
             ' Passing False keeps the toolbox from raising SelectedToolChanged for a change it did
