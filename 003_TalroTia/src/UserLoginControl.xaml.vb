@@ -42,6 +42,7 @@ Public Class UserLoginControl
         ' Runs off the UI thread; the completed handler reads UserInfo afterwards, on the UI
         ' thread.
         UserInfo = client.ValidateUser(e.Argument(0), e.Argument(1))
+        client.Close()
 
     End Sub
 
@@ -50,6 +51,15 @@ Public Class UserLoginControl
     ''' panel before returning.
     ''' </summary>
     Private Sub bw_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bw.RunWorkerCompleted
+
+        If e.Error IsNot Nothing Then
+            Xceed.Wpf.Toolkit.MessageBox.Show(e.Error.Message, "Login Failed", Xceed.Wpf.Toolkit.MessageBoxButtonEx.OK, Windows.MessageBoxImage.Error)
+
+            LoginPanel.Visibility = Windows.Visibility.Visible
+            txtForgotPass.Visibility = Windows.Visibility.Visible
+            AnimationPanel.Visibility = Windows.Visibility.Hidden
+            Return
+        End If
 
         If IsNothing(UserInfo) Then
             Dim msgTxt As String = "The email address or password is incorrect. Please try again."
@@ -116,6 +126,7 @@ Public Class UserLoginControl
 
                         Dim client As New RENTETORWebService.RENTETORSoapClient("RENTETORSoap")
                         client.UpdateUserLastLoginDate(UserInfo.id)
+                        client.Close()
 
                         If cbxRememberMe.IsChecked Then
                             My.Settings.UserName = txtUserName.Text
@@ -149,6 +160,7 @@ Public Class UserLoginControl
 
                     Dim client As New RENTETORWebService.RENTETORSoapClient("RENTETORSoap")
                     client.UpdateUserLastLoginDate(UserInfo.id)
+                    client.Close()
 
                     If cbxRememberMe.IsChecked Then
                         My.Settings.UserName = txtUserName.Text
@@ -185,6 +197,7 @@ Public Class UserLoginControl
 
         Dim client As New RENTETORWebService.RENTETORSoapClient("RENTETORSoap")
         client.UpdateUserLastLoginDate(UserInfo.id)
+        client.Close()
 
         If cbxRememberMe.IsChecked Then
             My.Settings.UserName = txtUserName.Text
