@@ -338,9 +338,10 @@ Partial Public Class XPanderPanel
         ' in code, the mouse is not over the toggle, so the saved mode is not overwritten and the
         ' mode is not set again.
         If sender.IsMouseOver Then
-            ' The toggle's Tag keeps the mode from before Route, which the uncheck handler
-            ' restores. Each of the two toggles keeps its own Tag.
-            sender.Tag = GlobalFunctions.GlobalDisplaySettings.Mode
+            ' The toggles' Tag keeps the mode from before Route, which the uncheck handler
+            ' restores. Both toggles get the same Tag.
+            BuildingsAndFloors_btnTestPath.Tag = GlobalFunctions.GlobalDisplaySettings.Mode
+            Toolbox_btnTestPath.Tag = GlobalFunctions.GlobalDisplaySettings.Mode
             GlobalFunctions.GlobalDisplaySettings.Mode = Action.Route
             ToolBoxCursorHelper(False) = "RouteTestTool"
         End If
