@@ -71,6 +71,7 @@ Public Class AboutBoxControl
     Private Sub btnUpdate_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles btnUpdate.Click
         If isUpdateAvailable = False Then
             'Find Update
+            If bwFindUpdate.IsBusy Then Return
             bwFindUpdate.RunWorkerAsync()
         Else
             'Update is available
@@ -84,8 +85,16 @@ Public Class AboutBoxControl
     Private Sub bwFindUpdate_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bwFindUpdate.DoWork
         ' "ManagerApiSoap" must name an endpoint in the application config.
         Dim ws As New RENTETORWebService.ManagerApiSoapClient("ManagerApiSoap")
-        Dim latest As PlotterVersion = ws.GetLatestPlotterVersion()
-        e.Result = latest
+        Try
+            Dim latest As PlotterVersion = ws.GetLatestPlotterVersion()
+            e.Result = latest
+        Finally
+            If ws.State = System.ServiceModel.CommunicationState.Faulted Then
+                ws.Abort()
+            Else
+                ws.Close()
+            End If
+        End Try
     End Sub
 
     ' Compare the version of the updated line with the version on the server
@@ -93,6 +102,10 @@ Public Class AboutBoxControl
 
         ' This runs on the thread that started the worker, here the UI thread, so the message
         ' boxes and install can touch the UI.
+        If e.Error IsNot Nothing Then
+            MessageBox.Show("Unable to check for updates: " & e.Error.Message, "SynoRia™ Update")
+            Return
+        End If
         NewestVersion = CType(e.Result, PlotterVersion)
         Dim v As Version = Reflection.Assembly.GetExecutingAssembly().GetName().Version
         Dim tryVersion As Version = Nothing
