@@ -24,7 +24,7 @@ Public Class Browser
                     ' Read once from the executable's file version info and then cached. An empty
                     ' ExePath returns "" without caching anything.
                     Dim x As System.Diagnostics.FileVersionInfo = GetVersionInfo(ExePath)
-                    _ProductVersion = SanitizeVersionString(x.ProductVersion)
+                    _ProductVersion = SanitizeVersionString(x.ProductVersion & "")
                     Return _ProductVersion
                 End If
             End If
@@ -42,7 +42,7 @@ Public Class Browser
         Dim i As Integer
         For i = verStr.Length - 1 To 0 Step -1
             If Not IsNumeric(verStr(i)) And Not verStr(i) = ("."c) Then
-                verStr = verStr.Replace(CStr(verStr(i)), "")
+                verStr = verStr.Remove(i, 1)
             End If
         Next
 
@@ -134,5 +134,6 @@ Public Class Browser
         End With
 
         Browser.Start()
+        Browser.Dispose()
     End Sub
 End Class
