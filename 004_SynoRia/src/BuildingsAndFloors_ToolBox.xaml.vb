@@ -205,7 +205,8 @@ Partial Public Class BuildingsAndFloors_ToolBox
             Dim FloorsIndex = CurrentlySelectedBuilding.FloorsStackPanel.Children.IndexOf(CurrentlySelectedFloor)
             While True
                 ' Uneditable floors are skipped. With 4 floors (Count 5), starting at index 0 with
-                ' floors 1 and 2 not editable, the index goes to 1, then to 3. That equals Count -
+                ' floors 1 and 2 not editable, the index goes to 1, then to 2, and floor 3 is
+                ' checked. If floor 3 is not editable either, the index goes to 3. That equals Count -
                 ' 2 and hands off to the next building.
                 If FloorsIndex = CurrentlySelectedBuilding.FloorsStackPanel.Children.Count - 2 Then
                     If BuildingCount > 1 Then
@@ -246,7 +247,7 @@ Partial Public Class BuildingsAndFloors_ToolBox
                         Return
                     Else
                         'loop again checking against the next one down until we hit the last one (non Add button)
-                        If FloorsIndex + 2 < CurrentlySelectedBuilding.FloorsStackPanel.Children.Count - 2 Then
+                        If FloorsIndex + 1 < CurrentlySelectedBuilding.FloorsStackPanel.Children.Count - 2 Then
                             'OK still within our bounds, keep looping, incrementing the index
                             FloorsIndex += 1
                         Else
@@ -268,7 +269,8 @@ Partial Public Class BuildingsAndFloors_ToolBox
             Dim FloorsIndex = CurrentlySelectedBuilding.FloorsStackPanel.Children.IndexOf(CurrentlySelectedFloor)
             While True
                 ' Starting at index 3 of 4 floors with floors 2 and 1 not editable, the index goes
-                ' to 2, then 2 - 2 = 0. That ends the search and hands off to the previous
+                ' to 2, then to 1, and floor 0 is checked. If floor 0 is not editable either, the
+                ' index drops below 0. That ends the search and hands off to the previous
                 ' building.
                 If FloorsIndex <= 0 Then
                     If BuildingCount > 1 Then
@@ -307,7 +309,7 @@ Partial Public Class BuildingsAndFloors_ToolBox
                         Return
                     Else
                         'loop again checking against the next one up until we hit the first one
-                        If FloorsIndex - 2 > 0 Then
+                        If FloorsIndex - 1 > 0 Then
                             'OK still within our bounds, keep looping, decrementing the index
                             FloorsIndex -= 1
                         Else
