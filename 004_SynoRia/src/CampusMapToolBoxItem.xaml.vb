@@ -100,6 +100,7 @@ Public Class CampusMapToolBoxItem
         Dim gpBinding As New Binding
         gpBinding.Source = this_gp
         Call SetBinding(CampusMapToolBoxItem.MyGraphPanelProperty, gpBinding)
+        MyGraphPanel.ParentCampus = Me
         AddHandler MyGraphPanel.EnableDisableUndoRedoFeature, AddressOf GraphPanel_EnableDisableUndoRedoFeature
         AddHandler MyGraphPanel.MapImageChanged, AddressOf GraphPanel_MapImageChanged
         AddHandler MyGraphPanel.IsSavedChanged, AddressOf GraphPanel_IsSavedChanged
@@ -436,7 +437,9 @@ Public Class CampusMapToolBoxItem
     End Sub
 
     Private Sub bwGetLockStatus_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bwGetLockStatus.RunWorkerCompleted
-        Me.LockStatus = e.Result
+        If IsNothing(e.Error) Then
+            Me.LockStatus = e.Result
+        End If
     End Sub
 
     Public Sub GetInitialLockedStatus()
