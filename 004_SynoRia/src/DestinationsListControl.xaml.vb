@@ -141,7 +141,9 @@ Public Class DestinationsListControl
         ' A flat list is used only below 2 buildings and below 2 floors. One building with floors
         ' 1 and 2 gives NumUniqueFloors = 2, so items are grouped by ParentFloor. An empty list
         ' gives 0 and 0, so it stays flat.
+        GroupExpanders.Clear()
         If NumUniqueBuildings < 2 AndAlso NumUniqueFloors < 2 Then
+            IsGrouped = False
             DataGrid1.ItemsSource = finalList
         Else
             IsGrouped = True
@@ -211,6 +213,11 @@ Public Class DestinationsListControl
             DirectCast(sender, Primitives.ToggleButton).IsEnabled = True
         End If
 
+        ' Each Loaded replaces any earlier pair of this toggle; all pairs are dropped by ClearToggleEllipseControlPairs.
+        For Each stale In ToggleEllipseControlPairs.Where(Function(p) p.tglBtn Is sender).ToList
+            stale.Dispose()
+            ToggleEllipseControlPairs.Remove(stale)
+        Next
         ToggleEllipseControlPairs.Add(New ToggleEllipseControlPair(DirectCast(sender, Primitives.ToggleButton), ec))
     End Sub
 
