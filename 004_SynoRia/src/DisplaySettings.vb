@@ -118,10 +118,10 @@ Public Class DisplaySettings
     End Get
     Set(value As FlagSize)
       Me._FlagSize = value
-      ' Only items already Selected are visited, matched by reference: others are cleared, and
-      ' value itself is not marked Selected here, so a FlagSize not taken from FlagSizes clears
+      ' Every item is visited, matched by reference: value is marked Selected and others are
+      ' cleared, so a FlagSize not taken from FlagSizes clears
       ' every selection.
-      For Each f In Me.FlagSizes.Where(Function(g) g.Selected)
+      For Each f In Me.FlagSizes
         If _FlagSize IsNot f Then
           f.Selected = False
         Else
@@ -236,7 +236,7 @@ Public Class DisplaySettings
       Dim old As Double = _PathWidth
       _PathWidth = value
       OnPropertyChanged("PathWidth")
-      If Me.RouteWidth = Me._PathWidth * 2 Then
+      If Me.RouteWidth = old * 2 Then
         Me.RouteWidth = value * 2
       End If
     End Set
