@@ -69,6 +69,7 @@ Public Class Elevator_ToolBox
     Private Sub Elevator_ToolBox_IsVisibleChanged(sender As Object, e As DependencyPropertyChangedEventArgs) Handles Me.IsVisibleChanged
         If Me.IsVisible Then
 
+            RemoveHandler GlobalEventThingy.CurrentlySelectedBuildingChanged, AddressOf GlobalEventThingy_CurrentlySelectedBuildingChanged
             AddHandler GlobalEventThingy.CurrentlySelectedBuildingChanged, AddressOf GlobalEventThingy_CurrentlySelectedBuildingChanged
         Else
 
