@@ -29,8 +29,6 @@ Public Class Entrance_ToolBox
         ' Both the campus and the floor graph must be loaded; otherwise the click does nothing.
         If CampusEntrancePanel.GridCampusContainer.Children.Count > 0 AndAlso CampusEntrancePanel.GridFloorContainer.Children.Count > 0 Then
             Dim bldg As BuildingToolBoxItem = CampusEntrancePanel.cboBuildings.SelectedItem.Tag
-            bldg.IsBuildingSaved = False
-            bldg.Start_LockedUpdateTimer()
             Dim floor As FloorToolBoxItem = CampusEntrancePanel.cboFloors.SelectedItem.Tag
 
             Dim campusPanel As GraphPanel = CampusEntrancePanel.GridCampusContainer.Children(0)
@@ -40,6 +38,8 @@ Public Class Entrance_ToolBox
             Dim ef As EllipseControl = floorPanel.SelectedNode
 
             If Not IsNothing(ec) AndAlso Not IsNothing(ef) Then
+                bldg.IsBuildingSaved = False
+                bldg.Start_LockedUpdateTimer()
                 ' The new entrance's number is the list count before adding, e.g. three existing
                 ' entries give number 3.
                 GlobalFunctions.BuildingEntrances.Add(New BuildingEntrance(GlobalFunctions.BuildingEntrances.Count, ec, bldg, floor, ef))
@@ -115,12 +115,14 @@ Public Class Entrance_ToolBox
             ' Walking backwards lets RemoveAt run without skipping the next entry.
             For i As Integer = highlightedNodes.Count - 1 To 0 Step -1
                 Dim ellipseNode As EllipseControl = highlightedNodes.Item(i)
-                ' A node that is still the panel's selected node keeps its selected look.
-                If IsNothing(campusPanel.SelectedNode) OrElse Not campusPanel.SelectedNode.Equals(ellipseNode) Then
-                    ellipseNode.Selected = False
-                    ellipseNode.SetBinding(EllipseControl.FillProperty, "BindableDisplaySettings.NodeFillColorBrush")
+                If campusPanel.NodesPanel.Children.Contains(ellipseNode) Then
+                    ' A node that is still the panel's selected node keeps its selected look.
+                    If IsNothing(campusPanel.SelectedNode) OrElse Not campusPanel.SelectedNode.Equals(ellipseNode) Then
+                        ellipseNode.Selected = False
+                        ellipseNode.SetBinding(EllipseControl.FillProperty, "BindableDisplaySettings.NodeFillColorBrush")
+                    End If
+                    highlightedNodes.RemoveAt(i)
                 End If
-                highlightedNodes.RemoveAt(i)
             Next
         End If
         If CampusEntrancePanel.GridFloorContainer.Children.Count > 0 Then
@@ -196,8 +198,10 @@ Public Class Entrance_ToolBox
         If Not IsNothing(lvi) Then
             ' Clearing the selection first makes other rows raise Unselected and close, so at most
             ' one stays open.
-            ListView1.SelectedIndex = -1
-            lvi.IsSelected = True
+            If Not lvi.IsSelected Then
+                ListView1.SelectedIndex = -1
+                lvi.IsSelected = True
+            End If
         End If
     End Sub
 
