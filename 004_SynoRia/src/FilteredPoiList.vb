@@ -134,7 +134,7 @@ Public Class FilteredPoiList
             ' worker still running loses its RunWorkerCompleted handler and its result is never
             ' assigned.
             bw = New BackgroundWorker
-            bw.RunWorkerAsync()
+            bw.RunWorkerAsync(New Object() {_OrigList.ToArray(), _Filter, _SubCategoryFilter, DoExcludeNullPoi})
 
             'end the function here
             Return
@@ -142,6 +142,7 @@ Public Class FilteredPoiList
 
         ' With no filters, List is built at once: all POIs, minus IsNull ones when
         ' DoExcludeNullPoi is set.
+        bw = Nothing
         List = GlobalFunctions.ToObservableCollection(From p In OrigList Where (DoExcludeNullPoi AndAlso p.IsNull) = False Order By p.CategoryName)
         RaiseEvent FilterApplied()
     End Sub
@@ -157,10 +158,15 @@ Public Class FilteredPoiList
         sw.Start()
 
         Dim args As DoWorkEventArgs = e
+        Dim input As Object() = DirectCast(args.Argument, Object())
+        Dim source As POI() = DirectCast(input(0), POI())
+        Dim filterText As String = DirectCast(input(1), String)
+        Dim subCategory As String = DirectCast(input(2), String)
+        Dim excludeNull As Boolean = CBool(input(3))
 
 
         'proceed with the thing
-        args.Result = GlobalFunctions.ToObservableCollection(From p In _OrigList Where ((DoExcludeNullPoi AndAlso p.IsNull) = False) AndAlso p.CategoryName.ToLower.Contains(_Filter.ToLower) AndAlso (String.IsNullOrEmpty(_SubCategoryFilter) OrElse p.SubCategoryName.Equals(_SubCategoryFilter)) Order By p.CategoryName)
+        args.Result = GlobalFunctions.ToObservableCollection(From p In source Where ((excludeNull AndAlso p.IsNull) = False) AndAlso p.CategoryName.ToLower.Contains(filterText.ToLower) AndAlso (String.IsNullOrEmpty(subCategory) OrElse p.SubCategoryName.Equals(subCategory)) Order By p.CategoryName)
         sw.Stop()
     End Sub
 
@@ -171,7 +177,11 @@ Public Class FilteredPoiList
     Private Sub bw_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bw.RunWorkerCompleted
         ' Runs on the thread that started the worker, so List and its PropertyChanged are set
         ' there.
-        List = e.Result
+        If e.Error IsNot Nothing Then
+            DidFilterChange = True
+        Else
+            List = e.Result
+        End If
         RaiseEvent FilterApplied()
     End Sub
 
