@@ -511,6 +511,9 @@ Partial Public Class FloorToolBoxItem : Inherits UserControl
         bindFNI.Source = lbNorth
         txtBlkDdbNorth.SetBinding(TextBlock.TextProperty, bindFNI)
         If Not IsNothing(MyGraphPanel) Then
+            RemoveHandler MyGraphPanel.EnableDisableUndoRedoFeature, AddressOf GraphPanel_EnableDisableUndoRedoFeature
+            RemoveHandler MyGraphPanel.MapImageChanged, AddressOf GraphPanel_MapImageChanged
+            RemoveHandler MyGraphPanel.IsSavedChanged, AddressOf GraphPanel_IsSavedChanged
             AddHandler MyGraphPanel.EnableDisableUndoRedoFeature, AddressOf GraphPanel_EnableDisableUndoRedoFeature
             AddHandler MyGraphPanel.MapImageChanged, AddressOf GraphPanel_MapImageChanged
             AddHandler MyGraphPanel.IsSavedChanged, AddressOf GraphPanel_IsSavedChanged
@@ -609,7 +612,7 @@ Partial Public Class FloorToolBoxItem : Inherits UserControl
                         Dim dpi As Double = 96
                         Dim width As Integer = inImg.PixelWidth
                         Dim height As Integer = inImg.PixelHeight
-                        Dim stride As Integer = width * 4 ' 4 bytes per pixel
+                        Dim stride As Integer = (width * inImg.Format.BitsPerPixel + 7) \ 8 ' bytes per row
                         Dim pixelByteArray As Byte() = New Byte(height * stride - 1) {}
                         inImg.CopyPixels(pixelByteArray, stride, 0)
                         ToBeDisplayed = BitmapSource.Create(width, height, dpi, dpi, inImg.Format, inImg.Palette, pixelByteArray, stride)
@@ -627,6 +630,7 @@ Partial Public Class FloorToolBoxItem : Inherits UserControl
                         End While
 
                         Dim fs As New IO.FileStream(newPath, IO.FileMode.Create)
+                        Try
                         Select Case IO.Path.GetExtension(newPath).ToLower
                             Case ".png"
                                 Dim png As New PngBitmapEncoder
@@ -649,6 +653,11 @@ Partial Public Class FloorToolBoxItem : Inherits UserControl
                             Case Else
                                 Throw New NotSupportedException("Unsupported image format.")
                         End Select
+                        Catch
+                            fs.Close()
+                            IO.File.Delete(newPath)
+                            Throw
+                        End Try
                         fs.Close()
                         ' The panel points at the new copy, so the chosen file itself is never
                         ' rewritten.
@@ -721,10 +730,11 @@ Partial Public Class FloorToolBoxItem : Inherits UserControl
         Dim CurrentItemName As String = FloorName
         Dim UnDoRedoMatches As Boolean = MyGraphPanel.DoesUndoRedoIdsMatchLastSavedIds()
         ' When the undo position matches the last save, the graph is back to its saved state. If
-        ' this user holds the lock, the floor is marked saved and the lock is given back.
+        ' this user holds the lock and no property change is pending, the floor is marked saved
+        ' and the lock is given back.
         If UnDoRedoMatches Then
             isGraphPendingSave = False
-            If Not IsNothing(LockStatus) AndAlso LockStatus.IsLocked AndAlso CanCurrentUserEdit Then
+            If Not IsNothing(LockStatus) AndAlso LockStatus.IsLocked AndAlso CanCurrentUserEdit AndAlso Not isPropertyPendingSave Then
                 IsFloorSaved = True
                 GlobalFunctions.CurrentProjectData.UnlockFloor(Me)
             End If
@@ -749,7 +759,9 @@ Partial Public Class FloorToolBoxItem : Inherits UserControl
     End Sub
 
     Private Sub bwGetLockStatus_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bwGetLockStatus.RunWorkerCompleted
-        LockStatus = e.Result
+        If IsNothing(e.Error) Then
+            LockStatus = e.Result
+        End If
     End Sub
 
     Public Sub ApplyNewGraphPanel()
@@ -760,6 +772,7 @@ Partial Public Class FloorToolBoxItem : Inherits UserControl
             RemoveHandler MyGraphPanel.IsSavedChanged, AddressOf GraphPanel_IsSavedChanged
         End If
         MyGraphPanel = New GraphPanel
+        MyGraphPanel.ParentFloor = Me
         AddHandler MyGraphPanel.EnableDisableUndoRedoFeature, AddressOf GraphPanel_EnableDisableUndoRedoFeature
         AddHandler MyGraphPanel.MapImageChanged, AddressOf GraphPanel_MapImageChanged
         AddHandler MyGraphPanel.IsSavedChanged, AddressOf GraphPanel_IsSavedChanged
