@@ -199,6 +199,7 @@ Module GlobalFunctions
         Try
             Dim ws As New ManagerApiSoapClient("ManagerApiSoap")
             ws.PushLoggedInUser(e.Argument(0), e.Argument(1))
+            ws.Close()
         Catch ex As Exception
 
         End Try
@@ -214,6 +215,7 @@ Module GlobalFunctions
         Try
             Dim ws As New ManagerApiSoapClient("ManagerApiSoap")
             ws.RequestLoggedInUsers()
+            ws.Close()
         Catch ex As Exception
 
         End Try
@@ -259,15 +261,18 @@ Module GlobalFunctions
             If Not IsNothing(browserShellKey) Then
                 ' Quotes are stripped so File.Exists below can test the path. Only a value that is
                 ' exactly the path of an existing file passes that check.
-                browser.ExePath = DirectCast(browserShellKey.GetValue(Nothing), String).Replace(Chr(34), "")
-                browser.ExePath = IIf(String.IsNullOrEmpty(browser.ExePath), "", browser.ExePath)
+                browser.ExePath = DirectCast(browserShellKey.GetValue(Nothing), String)
+                browser.ExePath = IIf(String.IsNullOrEmpty(browser.ExePath), "", browser.ExePath).Replace(Chr(34), "")
+                browserShellKey.Close()
             End If
 
             Dim defaultIconKey As Microsoft.Win32.RegistryKey = browserKey.OpenSubKey("DefaultIcon")
             If Not IsNothing(defaultIconKey) Then
                 browser.IconPath = DirectCast(defaultIconKey.GetValue(Nothing), String)
                 browser.IconPath = IIf(String.IsNullOrEmpty(browser.IconPath), "", browser.IconPath).Replace(Chr(34), "")
+                defaultIconKey.Close()
             End If
+            browserKey.Close()
 
             ' Check for problem browsers
             Dim ok As Boolean = True
@@ -291,6 +296,7 @@ Module GlobalFunctions
             End If
 
         Next i
+        machineKey.Close()
 
         ' Sorted in the temporary list so the observable collection receives entries already in
         ' order.
@@ -328,6 +334,11 @@ Module GlobalFunctions
             End Try
             Exit Do
         Loop
+        Try
+            ws.Close()
+        Catch
+            ws.Abort()
+        End Try
 
         ' The list of names is never left empty: no answer or an empty answer falls back to the
         ' three default names.
@@ -363,11 +374,12 @@ Module GlobalFunctions
             Return
         End If
 
-        ' bw is declared WithEvents, so assigning it attaches bw_DoWork and bw_RunWorkerCompleted
-        ' to this worker.
-        bw = New BackgroundWorker()
+        ' Each load gets its own worker, with bw_DoWork and bw_RunWorkerCompleted attached to it.
+        Dim worker As New BackgroundWorker()
+        AddHandler worker.DoWork, AddressOf bw_DoWork
+        AddHandler worker.RunWorkerCompleted, AddressOf bw_RunWorkerCompleted
         ' Argument order is read by bw_DoWork: 0 the list, 1 the callback.
-        bw.RunWorkerAsync({PoiListToLoad, Callback})
+        worker.RunWorkerAsync({PoiListToLoad, Callback})
 
     End Sub
 
@@ -377,39 +389,54 @@ Module GlobalFunctions
 
         Dim ws As New ManagerApiSoapClient("ManagerApiSoap")
 
-        Dim pil As PoiImageListData = Nothing
+        Try
+            Dim pil As PoiImageListData = Nothing
 
-        If Not PoiList.IsReadOnly Then
-            pil = ws.GetUserPoiListByName(UserID, PoiList.Name)
-        Else
-            ' Names are matched case-insensitively.
-            If (PoiList.Name.ToLower() = "default1") Then
-                pil = ws.GetDefaultPoiImageListOneEx()
-            ElseIf (PoiList.Name.ToLower() = "default2") Then
-                pil = ws.GetDefaultPoiImageListTwoEx()
-            ElseIf (PoiList.Name.ToLower() = "default3") Then
-                pil = ws.GetDefaultPoiImageListThreeEx()
+            If Not PoiList.IsReadOnly Then
+                pil = ws.GetUserPoiListByName(UserID, PoiList.Name)
+            Else
+                ' Names are matched case-insensitively.
+                If (PoiList.Name.ToLower() = "default1") Then
+                    pil = ws.GetDefaultPoiImageListOneEx()
+                ElseIf (PoiList.Name.ToLower() = "default2") Then
+                    pil = ws.GetDefaultPoiImageListTwoEx()
+                ElseIf (PoiList.Name.ToLower() = "default3") Then
+                    pil = ws.GetDefaultPoiImageListThreeEx()
+                End If
             End If
-        End If
 
-        Dim xmlDoc = New System.Xml.XmlDocument
-        ' With no resolver, external DTDs and entities named in the service XML are not fetched.
-        xmlDoc.XmlResolver = Nothing
-        xmlDoc.LoadXml(pil.XmlData)
+            Dim xmlDoc = New System.Xml.XmlDocument
+            ' With no resolver, external DTDs and entities named in the service XML are not fetched.
+            xmlDoc.XmlResolver = Nothing
+            xmlDoc.LoadXml(pil.XmlData)
 
-        Dim categoryset = xmlDoc.SelectSingleNode("//poiCategories").Attributes("name").Value
-        Dim basepath = "http://api.poiserver.example" & pil.UrlPath
-        Dim nodes = xmlDoc.SelectNodes("//category")
+            Dim categoryset = xmlDoc.SelectSingleNode("//poiCategories").Attributes("name").Value
+            Dim basepath = "http://api.poiserver.example" & pil.UrlPath
+            Dim nodes = xmlDoc.SelectNodes("//category")
 
-        ' RunWorkerCompleted reads these by position: 0 base path, 1 category nodes, 2 list, 3
-        ' callback. BitmapImage objects are built there, not on this worker thread.
-        e.Result = {basepath, nodes, PoiList, e.Argument(1)}
+            ' RunWorkerCompleted reads these by position: 0 base path, 1 category nodes, 2 list, 3
+            ' callback. BitmapImage objects are built there, not on this worker thread.
+            e.Result = {basepath, nodes, PoiList, e.Argument(1)}
+        Catch ex As Exception
+            e.Result = {Nothing, Nothing, PoiList, e.Argument(1)}
+        Finally
+            Try
+                ws.Close()
+            Catch
+                ws.Abort()
+            End Try
+        End Try
 
     End Sub
 
     Private Sub bw_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bw.RunWorkerCompleted
 
         Dim PoiList As PoiList = e.Result(2)
+
+        If IsNothing(e.Result(1)) Then
+            Application.Current.Dispatcher.Invoke(e.Result(3))
+            Return
+        End If
 
         ' A placeholder marked IsNull is always added first. It also makes Count > 0, so
         ' LoadPoiList later treats this list as loaded and runs the callback directly.
@@ -507,10 +534,10 @@ Module GlobalFunctions
 
     <Extension()>
     Public Function IsNewerThan(v1 As Version, CurrentVersion As Version) As Boolean
-        If (v1.Major <= CurrentVersion.Major AndAlso v1.Major <= CurrentVersion.Major AndAlso v1.Major <= CurrentVersion.Major) Then
+        If (v1.CompareTo(CurrentVersion) <= 0) Then
             Dim maj = v1.Major
             Dim min = CurrentVersion.Major
-            Return True
+            Return False
         Else
             Return True
         End If
