@@ -64,8 +64,14 @@ Public Class Graph
     ' the list of nodes must be filled with objects of class Point3D and the type Point3D must define the function ToString
 
     Public Sub New(ByVal NodeList As ArrayList, ByVal ArcList As ArrayList)
-        LN = NodeList.Clone
-        LA = ArcList.Clone
+        LN = New ArrayListEx
+        LA = New ArrayListEx
+        For Each objNode As Object In NodeList
+            LN.Add(objNode)
+        Next
+        For Each objArc As Object In ArcList
+            LA.Add(objArc)
+        Next
     End Sub
 
     ' Initialize a graph from a list of 3D node and a list of arcs.
@@ -470,7 +476,7 @@ Public Class Graph
             Return False
         ElseIf LA.Contains(NewArc) Then
             NewArc.Passable = Passable
-            Me.Saved = True
+            Me.Saved = False
             Return True
         ElseIf Not LN.Contains(NewArc.StartNode) OrElse Not LN.Contains(NewArc.EndNode) Then
             Trace.WriteLine("Cannot add an arc if one of its extremity nodes does not belong to the graph.")
@@ -530,6 +536,9 @@ Public Class Graph
         If IsNothing(Arc1) = False Then
             Arc1.oppositeArc = Arc2
         End If
+        If IsNothing(Arc2) = False Then
+            Arc2.oppositeArc = Arc1
+        End If
     End Sub
 
 
@@ -550,6 +559,7 @@ Public Class Graph
             Arc2.isExtraArc = isExtraArc
 
             Arc1.oppositeArc = Arc2
+            Arc2.oppositeArc = Arc1
 
             Dim ArcArr As Arc() = {Arc1, Arc2}
             Return ArcArr
@@ -575,6 +585,7 @@ Public Class Graph
             Arc1.isExtraArc = isExtraArc
             Arc2.isExtraArc = isExtraArc
             Arc1.oppositeArc = Arc2
+            Arc2.oppositeArc = Arc1
 
             Dim ArcArr As Arc() = {Arc1, Arc2}
             Return ArcArr
