@@ -278,7 +278,7 @@ Partial Public Class GraphPanel
         End If
     End Sub
     Private Sub GraphPanel_PreviewKeyUp(ByVal sender As Object, ByVal e As System.Windows.Input.KeyEventArgs) Handles Me.PreviewKeyUp
-        If Keyboard.Modifiers = ModifierKeys.Control AndAlso Keyboard.Modifiers = ModifierKeys.Shift Then
+        If Keyboard.Modifiers = (ModifierKeys.Control Or ModifierKeys.Shift) Then
             Select Case e.Key
                 Case Key.NumPad1
                     toggleNodeHighlight(prevClosestEC)
@@ -559,9 +559,11 @@ SkipDeleteSelectedNodes:
 
                 Plotter.RemoveNode(ec.Node)
                 NodesPanel.Children.Remove(ec)
-                UndoRedoManager.SetStateForUndoRedo(New DeleteRecord(Me, removedECList, removedARList))
             End If
         Next
+        If removedECList.Count > 0 Then
+            UndoRedoManager.SetStateForUndoRedo(New DeleteRecord(Me, removedECList, removedARList))
+        End If
     End Sub
 
     Private Sub DeleteEllipseControl(ByVal ec As EllipseControl)
