@@ -487,7 +487,7 @@ Partial Public Class GraphPanel
                                     ' is created, giving a single waypoint. Otherwise a length
                                     ' above 0 and under 5 px is refused with a warning, so 3.2 px
                                     ' is refused and 0 passes.
-                                    If (doCreateNewTempN1 AndAlso Not IsNothing(tempN1)) OrElse (doCreateNewTempN2 AndAlso Not IsNothing(tempN2)) Then
+                                    If ((doCreateNewTempN1 AndAlso Not IsNothing(tempN1)) OrElse (doCreateNewTempN2 AndAlso Not IsNothing(tempN2))) AndAlso Not IsNothing(tempN1) AndAlso Not IsNothing(tempN2) Then
                                         Dim dist = DistanceBetween(tempN1.ToPoint(), tempN2.ToPoint())
                                         If dist < 0.5 AndAlso doCreateNewTempN1 AndAlso Not IsNothing(tempN1) AndAlso doCreateNewTempN2 AndAlso Not IsNothing(tempN2) Then
                                             doCreateNewTempN2 = False 'Don't create duplicate nodes
