@@ -377,7 +377,9 @@ Partial Public Class GraphPanel
 
         Try
             e.Result = apiClient.SaveMapImage(GlobalFunctions.UserID, GlobalFunctions.PID, bytes, filename)
+            apiClient.Close()
         Catch ex As Exception
+            apiClient.Abort()
             e.Result = ex.ToString()
         End Try
 
