@@ -121,6 +121,10 @@ Partial Public Class GraphPanel : Inherits UserControl : Implements IComponentCo
     ''' a Nothing reference.
     ''' </summary>
     Public Sub DisposalCleanUp()
+        RemoveHandler GlobalEventThingy.NodeMovingStarted, AddressOf GlobalEvents_Instance_NodeMovingStarted
+        RemoveHandler GlobalEventThingy.NodeMovingStopped, AddressOf GlobalEvents_Instance_NodeMovingStopped
+        RemoveHandler GlobalDisplaySettings.PropertyChanged, AddressOf GlobalDisplaySettings_PropertyChanged
+        RemoveHandler GlobalToolSettings.SelectionToolModeChanged, AddressOf GlobalToolSettings_SelectionToolModeChanged
         tempN1 = Nothing
         tempN2 = Nothing
         tempSpot1 = Nothing
@@ -225,7 +229,7 @@ Partial Public Class GraphPanel : Inherits UserControl : Implements IComponentCo
     End Property
 
     Public Shared SelectedNodeProperty As DependencyProperty = DependencyProperty.Register(
-       "EllipseControl", GetType(EllipseControl), GetType(GraphPanel), New PropertyMetadata(Nothing))
+       "SelectedNode", GetType(EllipseControl), GetType(GraphPanel), New PropertyMetadata(Nothing))
     ''' <summary>
     ''' Does nothing when no node is selected. Otherwise it clears the Selected flag, restores the
     ''' bound fill and empties SelectedNode.
@@ -333,7 +337,7 @@ Partial Public Class GraphPanel : Inherits UserControl : Implements IComponentCo
     ''' </summary>
     Public Function UploadMapImage() As Boolean
         Dim retBool As Boolean = False
-        If Not MapImagePath.ToLower().StartsWith("http:") AndAlso File.Exists(MapImagePath) Then
+        If Not IsNothing(MapImagePath) AndAlso Not MapImagePath.ToLower().StartsWith("http:") AndAlso File.Exists(MapImagePath) Then
 
             Dim FilePath As String = MapImagePath
             Dim FileName As String = Path.GetFileName(FilePath)
@@ -351,6 +355,16 @@ Partial Public Class GraphPanel : Inherits UserControl : Implements IComponentCo
             Catch ex As Exception
                 retBool = False
                 Xceed.Wpf.Toolkit.MessageBox.Show(ex.Message)
+            Finally
+                If RENTETORClient.State = System.ServiceModel.CommunicationState.Faulted Then
+                    RENTETORClient.Abort()
+                Else
+                    Try
+                        RENTETORClient.Close()
+                    Catch
+                        RENTETORClient.Abort()
+                    End Try
+                End If
             End Try
 
         Else
