@@ -339,9 +339,8 @@ Public Class HatchBrush
 
             Case HatchBrushStyle.HS_PERCENT80
                 iWidth = 8
-                ' This tile is 8 wide but only 7 tall, so the pattern repeats every 7 units
-                ' vertically.
-                iHeight = 7
+                ' This tile is 8 by 8, so the pattern repeats every 8 units in both directions.
+                iHeight = 8
                 gg.Children.Add(mp_GPoint(3, 0))
                 gg.Children.Add(mp_GPoint(3, 4))
                 gg.Children.Add(mp_GPoint(7, 2))
@@ -849,8 +848,8 @@ Public Class HatchBrush
         bForeGround.Freeze()
         pForeGround.Freeze()
 
-        ' The red brush and pen are built on every call, even when no highlight geometry exists.
-        Dim bRedHighlight As New SolidColorBrush(Colors.Red)
+        ' The highlight brush and pen are built on every call, even when no highlight geometry exists.
+        Dim bRedHighlight As New SolidColorBrush(Colors.Transparent)
         Dim pRedHighlight As New Pen(bRedHighlight, 1)
         bRedHighlight.Freeze()
         pRedHighlight.Freeze()
@@ -882,8 +881,8 @@ Public Class HatchBrush
         If (bStroke) Then
             dg.SetValue(RenderOptions.EdgeModeProperty, EdgeMode.Aliased)
         End If
-        ' The red drawing goes in first, so the background rectangle added next is painted over
-        ' it. It shows only where the background colour is not fully opaque.
+        ' The highlight drawing goes in first, so the background rectangle added next is painted
+        ' over it. It is transparent, so it never shows through the background.
         If gdRedHighlight IsNot Nothing Then
             dg.Children.Add(gdRedHighlight)
         End If
