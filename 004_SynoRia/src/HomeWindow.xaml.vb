@@ -515,6 +515,7 @@ TrySaving:
                     PID = CType(CrashSaveDataParts(2), Integer)
                     Dim svc = New ManagerApiSoapClient("ManagerApiSoap")
                     CurrentProjectData.MaxMaps = svc.GetMaxMapsEx(PID)
+                    svc.Close()
                     CurrentProjectData.MaxDests = -1
                     SelectedProjectName = CType(CrashSaveDataParts(3), String)
                     GetPoiListNames(False)
