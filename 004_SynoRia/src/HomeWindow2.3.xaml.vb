@@ -145,7 +145,9 @@ Partial Public Class HomeWindow2
                     NodeArcContextMenusEnabled = False
                 End If
             Catch ex As Exception
-
+                If e.Key = Key.F8 Then
+                    Xceed.Wpf.Toolkit.MessageBox.Show("Saving the screenshot has failed." & New String(Chr(13), 2) & ex.Message, "Screenshot", MessageBoxButton.OK, MessageBoxImage.Error)
+                End If
             End Try
         End If
     End Sub
@@ -358,6 +360,14 @@ Partial Public Class HomeWindow2
     End Sub
 
     Private Sub ShowEntranceEditor()
+        For Cnt As Integer = GraphGrid.Children.Count - 1 To 0 Step -1
+            Dim x = GraphGrid.Children.Item(Cnt)
+            If TypeOf x Is GraphPanel Then
+                RemoveHandler CType(x, GraphPanel).ZoomChanged, AddressOf GraphPanel_ZoomChanged
+                RemoveHandler CType(x, GraphPanel).EnableDisableUndoRedoFeature, AddressOf GraphPanel_EnableDisableUndoRedoFeature
+                CType(x, GraphPanel).RemoveNodeInfoPopUpControlHandlers()
+            End If
+        Next
         GraphGrid.Children.Clear()
         Dim MyCampusMap As CampusMapToolBoxItem = XPanderPanel1.Campus_ToolBox1.CampusMap
         ' The campus is locked only when the current user may edit it. CampusMap must be set here,
@@ -449,6 +459,9 @@ Partial Public Class HomeWindow2
         If IsNothing(MyBuilding) Then
             sw.Stop()
             HideElevatorEditor()
+            lblLoadingProject.Visibility = Visibility.Visible
+            lblLoadingElevatorEditor.Visibility = Visibility.Collapsed
+            MyBusyIndicator.IsBusy = False
             Exit Sub
         End If
 
@@ -539,7 +552,7 @@ Partial Public Class HomeWindow2
         ' A MaxMaps of zero or less means no limit. For example, with MaxMaps 10 and 10 floors
         ' used, adding is refused.
         If MaxFloors > 0 AndAlso UsedFloors >= MaxFloors Then
-            Xceed.Wpf.Toolkit.MessageBox.Show("You Have used " & MaxFloors & " of " & MaxFloors & " allowed floors.", "Unable To Add New Floor", Xceed.Wpf.Toolkit.MessageBoxButtonEx.OK, MessageBoxImage.Hand)
+            Xceed.Wpf.Toolkit.MessageBox.Show("You Have used " & UsedFloors & " of " & MaxFloors & " allowed floors.", "Unable To Add New Floor", Xceed.Wpf.Toolkit.MessageBoxButtonEx.OK, MessageBoxImage.Hand)
             Exit Sub
         End If
 
