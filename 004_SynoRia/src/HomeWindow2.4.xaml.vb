@@ -377,6 +377,7 @@ Partial Public Class HomeWindow2
     Private Sub bwLoad_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bwLoad.DoWork
         ' The endpoint is read from the client configuration named "ManagerApiSoap".
         Dim webClient As New RENTETORWebService.ManagerApiSoapClient("ManagerApiSoap")
+        Try
 
         Dim ClientVersion As RENTETORWebService.PlotterVersion
 
@@ -450,6 +451,13 @@ Partial Public Class HomeWindow2
 
         e.Result = ClientVersion
 
+        Finally
+            If webClient.State = System.ServiceModel.CommunicationState.Faulted Then
+                webClient.Abort()
+            Else
+                webClient.Close()
+            End If
+        End Try
     End Sub
 #End Region
 
