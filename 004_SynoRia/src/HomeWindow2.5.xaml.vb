@@ -110,6 +110,7 @@ RetrySave:
             MyDownloadUpdateWindow.Show()
             Close()
         Catch ex As Exception
+            MessageBox.Show("The update could not be started." & New String(ControlChars.Cr, 2) & ex.Message, "SynoRia™ - Software Update", MessageBoxButton.OK, MessageBoxImage.Error)
         End Try
     End Sub
 
@@ -356,7 +357,7 @@ RetrySave:
         ' This prompt appears only when no user is set, the dialog was cancelled, and no map panel
         ' has been added yet. If a project is already shown, cancelling just goes on to project
         ' selection.
-        If UserID <= 0 AndAlso ChildWindow_SelectClient.DialogResult = False AndAlso
+        If UserID <= 0 AndAlso Not ChildWindow_SelectClient.DialogResult.GetValueOrDefault() AndAlso
                 GraphGrid.Children.Count = 0 Then
             Dim result As New MessageBoxResult
 
@@ -427,7 +428,7 @@ RetrySave:
 
         ' Cancelling with no valid project closes the application only if nothing is displayed
         ' yet. Otherwise the current project stays as it is.
-        If PID <= 0 AndAlso ChildWindow_SelectProject.DialogResult = False Then
+        If PID <= 0 AndAlso Not ChildWindow_SelectProject.DialogResult.GetValueOrDefault() Then
             If GraphGrid.Children.Count = 0 Then
                 Dim result As New MessageBoxResult
 
@@ -668,6 +669,7 @@ RetrySave:
         Try
             DoSaveSuccess = MyProjectData.SaveProject()
         Catch ex As Exception
+            DoSaveSuccess(ex) = False
             MessageBox.Show(ex.ToString)
         End Try
 
