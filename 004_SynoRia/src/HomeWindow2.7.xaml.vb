@@ -230,6 +230,7 @@ Partial Public Class HomeWindow2
                     End If
                 End If
             Catch ex As Exception
+                MsgBox(ex.ToString, , "HomeWindow2.MessengerService_MessageAdded()")
             End Try
         ElseIf message.Contains("UsedId") = True Then
             message = message.Replace("UsedId", "")
@@ -239,7 +240,7 @@ Partial Public Class HomeWindow2
             If Item.PID = GlobalFunctions.PID Then
                 If Item.ItemType = LockedItemType.Building Then
                     Dim IdInfoFrozen = (From ii In XPanderPanel1.Campus_ToolBox1.BuildingsAndFloors_ToolBox1.AllowedBuildingIds Where ii.id = Item.ItemID).ElementAtOrDefault(0)
-                    IdInfoFrozen.frozen = Item.IsFrozen
+                    If Not IsNothing(IdInfoFrozen) Then IdInfoFrozen.frozen = Item.IsFrozen
                 ElseIf Item.ItemType = LockedItemType.Floor Then
                     'find appropriate building to check the floor id
                     Dim buildingtoolboxitem As BuildingToolBoxItem = Nothing
@@ -254,7 +255,7 @@ Partial Public Class HomeWindow2
                     Next
                     If IsNothing(buildingtoolboxitem) = False Then
                         Dim IdInfoFrozen = (From ii In buildingtoolboxitem.AllowedFloorIds Where ii.id = Item.ItemID).ElementAtOrDefault(0)
-                        IdInfoFrozen.frozen = Item.IsFrozen
+                        If Not IsNothing(IdInfoFrozen) Then IdInfoFrozen.frozen = Item.IsFrozen
                     End If
                 End If
             End If
@@ -294,7 +295,7 @@ Partial Public Class HomeWindow2
                         If BuildingToolBoxItem.BuildingId = Item.ParentID Then
                             ' Floor numbers are reserved per building, like floor ids.
                             Dim FloorNumberInfoFrozen = (From ii In BuildingToolBoxItem.AllowedFloorNumbers Where ii.number = Item.FloorNumber).ElementAtOrDefault(0)
-                            FloorNumberInfoFrozen.frozen = Item.IsFrozen
+                            If Not IsNothing(FloorNumberInfoFrozen) Then FloorNumberInfoFrozen.frozen = Item.IsFrozen
                             Exit For
                         End If
                     End If
