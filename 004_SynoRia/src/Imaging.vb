@@ -292,6 +292,7 @@ Public Class Imaging
             Dim ms = New MemoryStream()
             encoder.Save(ms)
             imageStream.Close()
+            ms.Position = 0
 
             Dim img As New BitmapImage()
             Try
