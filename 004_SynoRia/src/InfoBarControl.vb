@@ -19,8 +19,8 @@ Public Class InfoBarControl
     Public Overrides Sub OnApplyTemplate()
         MyBase.OnApplyTemplate()
 
-        ' Both parts are Nothing until the template is applied. The line-change handler below uses
-        ' them, so Lines should not change before then.
+        ' Both parts are Nothing until the template is applied. The line-change handler below
+        ' skips them until then.
         Border = TryCast(GetTemplateChild(PART_Border), Border)
         lBox = TryCast(GetTemplateChild("lBox"), ListBox)
 
@@ -41,7 +41,7 @@ Public Class InfoBarControl
     Public Sub New()
         MyBase.New()
 
-        AddHandler Lines.CollectionChanged, AddressOf Lines_CollectionChanged
+        Lines = New ObservableCollection(Of MessageText)
     End Sub
 
 
@@ -146,7 +146,14 @@ Public Class InfoBarControl
     ''' <summary>
     ''' The default collection is created once in the metadata, not once per control.
     ''' </summary>
-    Public Shared LinesProperty As DependencyProperty = DependencyProperty.Register("Lines", GetType(ObservableCollection(Of MessageText)), GetType(InfoBarControl), New UIPropertyMetadata(New ObservableCollection(Of MessageText)))
+    Public Shared LinesProperty As DependencyProperty = DependencyProperty.Register("Lines", GetType(ObservableCollection(Of MessageText)), GetType(InfoBarControl), New UIPropertyMetadata(New ObservableCollection(Of MessageText), AddressOf Lines_Changed))
+    Private Shared Sub Lines_Changed(ByVal o As DependencyObject, ByVal e As DependencyPropertyChangedEventArgs)
+        Dim Control As InfoBarControl = DirectCast(o, InfoBarControl)
+        Dim oldLines As ObservableCollection(Of MessageText) = TryCast(e.OldValue, ObservableCollection(Of MessageText))
+        If oldLines IsNot Nothing Then RemoveHandler oldLines.CollectionChanged, AddressOf Control.Lines_CollectionChanged
+        Dim newLines As ObservableCollection(Of MessageText) = TryCast(e.NewValue, ObservableCollection(Of MessageText))
+        If newLines IsNot Nothing Then AddHandler newLines.CollectionChanged, AddressOf Control.Lines_CollectionChanged
+    End Sub
     ''' <summary>
     ''' Gets or sets the ObservableCollection of MessageText controls.
     ''' </summary>
@@ -270,7 +277,10 @@ Public Class InfoBarControl
         Else
             Addline(msg)
             timer.Stop()
-            timer.Start()
+            If AutoClose AndAlso Delay <> TimeSpan.Zero Then
+                timer.Interval = Delay
+                timer.Start()
+            End If
         End If
         IsOpen = True
     End Sub
@@ -281,7 +291,7 @@ Public Class InfoBarControl
             Lines.Clear()
             ' Warnings that span several lines are shown as one list entry per line.
             If msg.Contains(vbNewLine) Then
-                For Each s In msg.Split(ControlChars.Cr)
+                For Each s In msg.Split(New String() {vbNewLine}, StringSplitOptions.None)
                     Addline(s)
                 Next
             Else
@@ -289,7 +299,7 @@ Public Class InfoBarControl
             End If
         Else
             If msg.Contains(vbNewLine) Then
-                For Each s In msg.Split(ControlChars.Cr)
+                For Each s In msg.Split(New String() {vbNewLine}, StringSplitOptions.None)
                     Addline(s)
                 Next
             Else
@@ -298,7 +308,10 @@ Public Class InfoBarControl
 
             ' Restarts the countdown because no IsOpen change will do it.
             timer.Stop()
-            timer.Start()
+            If AutoClose AndAlso Delay <> TimeSpan.Zero Then
+                timer.Interval = Delay
+                timer.Start()
+            End If
         End If
 
         IsOpen = True
@@ -313,7 +326,10 @@ Public Class InfoBarControl
             Addline(msg)
             ' Same restart as in ShowError, since the bar is already open.
             timer.Stop()
-            timer.Start()
+            If AutoClose AndAlso Delay <> TimeSpan.Zero Then
+                timer.Interval = Delay
+                timer.Start()
+            End If
         End If
         IsOpen = True
     End Sub
@@ -327,13 +343,16 @@ Public Class InfoBarControl
             Addline(msg)
             ' Same restart as in ShowError, since the bar is already open.
             timer.Stop()
-            timer.Start()
+            If AutoClose AndAlso Delay <> TimeSpan.Zero Then
+                timer.Interval = Delay
+                timer.Start()
+            End If
         End If
         IsOpen = True
     End Sub
 
     Private Sub Addline(ByVal msg As String)
-        Lines.Add(New MessageText(msg))
+        Lines.Add(New MessageText(msg, Lines))
     End Sub
 #End Region
 
@@ -343,7 +362,7 @@ Public Class InfoBarControl
         ' message, while IsOpen is already False.
         If Lines.Count = 0 Then
             IsOpen = False
-            ScrollViewer.SetVerticalScrollBarVisibility(lBox, ScrollBarVisibility.Hidden)
+            If lBox IsNot Nothing Then ScrollViewer.SetVerticalScrollBarVisibility(lBox, ScrollBarVisibility.Hidden)
             Exit Sub
         End If
 
@@ -365,6 +384,7 @@ Public Class InfoBarControl
             Exit Sub
         End If
 
+        If Border Is Nothing Then Exit Sub
         Dim CurrentHeight As Double = CType(Border.Tag, Double)
 
         Dim myDoubleAnimation As New DoubleAnimation
