@@ -12,7 +12,7 @@ Public Class LineOptionsMenuControl
     ''' <summary>
     ''' The default of True shows the hide button until a host sets it to False.
     ''' </summary>
-    Public Shared ShowHideButtonProperty As DependencyProperty = DependencyProperty.Register("ShowHideButton", GetType(Boolean), GetType(LineOptionsMenuControl), New UIPropertyMetadata(True))
+    Public Shared ShowHideButtonProperty As DependencyProperty = DependencyProperty.Register("ShowHideButton", GetType(Boolean), GetType(LineOptionsMenuControl), New UIPropertyMetadata(True, New PropertyChangedCallback(AddressOf ShowHideButton_Changed)))
 
     Public Property ShowHideButton As Boolean
         Get
