@@ -40,8 +40,14 @@ Public Class Listener
         If Not IsNothing(messageClient) Then
             ' Only an opened channel is unsubscribed and closed.
             If messageClient.State = ServiceModel.CommunicationState.Opened Then
-                messageClient.Unsubscribe()
-                messageClient.Close()
+                Try
+                    messageClient.Unsubscribe()
+                    messageClient.Close()
+                Catch ex As Exception
+                    messageClient.Abort()
+                End Try
+            Else
+                messageClient.Abort()
             End If
         End If
     End Sub
