@@ -117,7 +117,13 @@ Partial Public Class HomeWindow2
         Dim RentetorManagerApi As New RENTETORWebService.ManagerApiSoapClient("ManagerApiSoap")
         ' Argument 0 is the user name and argument 1 is the password, in the order the tick
         ' handler builds them. UserInfo is assigned on the worker thread.
-        UserInfo = RentetorManagerApi.ValidateUser(e.Argument(0), e.Argument(1))
+        Try
+            UserInfo = RentetorManagerApi.ValidateUser(e.Argument(0), e.Argument(1))
+            RentetorManagerApi.Close()
+        Catch
+            RentetorManagerApi.Abort()
+            Throw
+        End Try
     End Sub
 
     Private Sub UserInfoUpdateBW_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs)
