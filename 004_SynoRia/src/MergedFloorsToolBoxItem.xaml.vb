@@ -89,6 +89,7 @@ Public Class MergedFloorsToolBoxItem
     Private Sub TextBox1_GotKeyboardFocus(sender As Object, e As KeyboardFocusChangedEventArgs) Handles TextBox1.GotKeyboardFocus
         ' The read-only box works as a browse button. The menu is closed first so it does not stay
         ' open behind the modal dialog.
+        If IsOpenFileDialogOpen Then Exit Sub
         Me.ctxMnuFloorOpts.IsOpen = False
         Dim OpenImageDialog As New OpenFileDialog(Of OpenImageWindow)
         OpenImageDialog.Filter = OpenFileDialogFilter_Images
@@ -105,6 +106,7 @@ Public Class MergedFloorsToolBoxItem
                                   Fix(SpecialFolders.Favorites),
                                   Fix(SpecialFolders.CommonDesktopDirectory),
                                   Fix(SpecialFolders.MyPictures))
+        IsOpenFileDialogOpen = True
         Dim result As System.Nullable(Of Boolean) = OpenImageDialog.ShowDialog
         IsOpenFileDialogOpen = False
 
