@@ -325,7 +325,7 @@ Public Class Node
 
     Public ReadOnly Property AccessingNodes() As Node()
         Get
-            Dim NodesGroup(Me._IncomingArcs.Count) As Node
+            Dim NodesGroup(Me.IncomingArcs.Count - 1) As Node
             Dim Index As Integer = 0
             For Each SomeIncomingArc As Arc In Me.IncomingArcs
                 NodesGroup(Index) = SomeIncomingArc.StartNode
@@ -339,7 +339,7 @@ Public Class Node
         Get
             ' Slot 0 holds this node. It is followed by the end nodes of outgoing arcs, then the
             ' start nodes of incoming arcs.
-            Dim NodesGroup(1 + Me._OutgoingArcs.Count + Me._IncomingArcs.Count) As Node
+            Dim NodesGroup(Me.OutgoingArcs.Count + Me.IncomingArcs.Count) As Node
             NodesGroup(0) = Me
 
             Dim Index As Integer = 1
@@ -444,7 +444,7 @@ Public Class Node
     Public Function isGreaterThan(ByVal O As Object) As Boolean
         Dim N As Node = CType(O, Node)
         If N Is Nothing Then
-            Trace.WriteLine("Type " & Convert.ToString(N.GetType) & " cannot be compared with type " & Convert.ToString(Me.GetType) & " !")
+            Trace.WriteLine("Type Nothing cannot be compared with type " & Convert.ToString(Me.GetType) & " !")
             Return (False)
         End If
         ' True only when this node is strictly greater on both X and Y. For example, (1,5) and
@@ -543,7 +543,7 @@ Public Class Node
         Dim Result As String = ""
         For Each Item As System.Reflection.FieldInfo In Me.GetType.GetFields
             ' Fields holding Nothing print as an empty value.
-            Result &= Item.Name & ": " & Item.GetValue(Me) & vbCrLf
+            Result &= Item.Name & ": " & Convert.ToString(Item.GetValue(Me)) & vbCrLf
         Next
         Return (Result)
     End Function
