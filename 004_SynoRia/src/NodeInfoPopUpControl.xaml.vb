@@ -458,9 +458,9 @@ Public Class NodeInfoPopUpControl
                     ' Departments tab, the item leaves both the selection's Groups and the
                     ' project-wide GroupsList.
                     If lbAltNames.IsVisible Then
-                        department.Departments.Remove(itemBeingEdited)
+                        If Not IsNothing(department) Then department.Departments.Remove(itemBeingEdited)
                     Else
-                        department.Groups.Remove(itemBeingEdited)
+                        If Not IsNothing(department) Then department.Groups.Remove(itemBeingEdited)
                         GlobalFunctions.CurrentProjectData.GroupsList.Remove(itemBeingEdited)
                     End If
 
@@ -565,14 +565,18 @@ Public Class NodeInfoPopUpControl
     Private Sub NodeInfoPopUpControl_PreviewKeyDown(sender As System.Object, e As System.Windows.Input.KeyEventArgs) Handles Me.PreviewKeyDown
 
         ' Ctrl+Tab moves to the next tab and wraps from the last to the first. For example, with 4
-        ' tabs, index 3 goes to 0. Collapsed tabs still count in Items.Count.
-        If (Keyboard.Modifiers = ModifierKeys.Control) AndAlso e.Key = Key.Tab Then
+        ' tabs, index 3 goes to 0. Collapsed tabs are skipped.
+        If (Keyboard.Modifiers = ModifierKeys.Control OrElse Keyboard.Modifiers = (ModifierKeys.Control Or ModifierKeys.Shift)) AndAlso e.Key = Key.Tab Then
             e.Handled = True
-            If (Keyboard.Modifiers = ModifierKeys.Shift) Then
-                TabControl1.SelectedIndex = IIf(TabControl1.SelectedIndex = 0, TabControl1.Items.Count - 1, TabControl1.SelectedIndex - 1)
-            Else
-                TabControl1.SelectedIndex = IIf(TabControl1.SelectedIndex = (TabControl1.Items.Count - 1), 0, TabControl1.SelectedIndex + 1)
-            End If
+            Dim idx As Integer = TabControl1.SelectedIndex
+            Do
+                If (Keyboard.Modifiers = (ModifierKeys.Control Or ModifierKeys.Shift)) Then
+                    idx = IIf(idx = 0, TabControl1.Items.Count - 1, idx - 1)
+                Else
+                    idx = IIf(idx = (TabControl1.Items.Count - 1), 0, idx + 1)
+                End If
+            Loop While CType(TabControl1.Items(idx), UIElement).Visibility = Windows.Visibility.Collapsed AndAlso idx <> TabControl1.SelectedIndex
+            TabControl1.SelectedIndex = idx
         End If
 
     End Sub
