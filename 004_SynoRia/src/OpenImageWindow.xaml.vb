@@ -31,21 +31,27 @@ Public Class OpenImageWindow
  Private Sub ParentDialog_EventFileNameChanged(ByVal sender As IFileDlgExt, ByVal filePath As String)
   ' An empty file name means no file is selected, so nothing is updated.
   If String.IsNullOrEmpty(IO.Path.GetFileName(filePath)) = False Then
+   Try
    Using fs As IO.FileStream = IO.File.OpenRead(filePath)
     ' For example, 1536 bytes shows as "1.5 KB".
     _fsize.Content = String.Format("{0:#,#.#} KB", fs.Length / 1024.0)
     If fs.Length > 0 Then
      _filePath = filePath
+    Else
+     Throw New IO.InvalidDataException()
     End If
    End Using
-   Try
     ZoomBoxPreview.FitToBounds()
     GlobalFunctions.DoEvents()
     ' OK is enabled first; any failure while decoding below turns it off again, so it stays on
     ' only for a readable image.
     sender.FileDlgEnableOkBtn = True
     _format.Content = System.IO.Path.GetExtension(_filePath).Replace(".", "").ToUpper
-    Dim source As New System.Windows.Media.Imaging.BitmapImage(New Uri(_filePath))
+    Dim source As New System.Windows.Media.Imaging.BitmapImage()
+    source.BeginInit()
+    source.CacheOption = BitmapCacheOption.OnLoad
+    source.UriSource = New Uri(_filePath)
+    source.EndInit()
     _size.Content = String.Format("{0} X {1}", source.PixelWidth, source.PixelHeight)
     _Media.Source = source
    Catch ex As Exception
