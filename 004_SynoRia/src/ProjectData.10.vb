@@ -243,7 +243,7 @@ Partial Public Class ProjectData
                 For i As Integer = 0 To liftElevator.AssocNodes.Count - 1
                     ' One associated node without a floor number aborts the whole building export,
                     ' and no partial XML is returned.
-                    If Not liftElevator.AssocNodes(i).FloorNumber.HasValue Then
+                    If Not IsNothing(liftElevator.AssocNodes(i)) AndAlso Not liftElevator.AssocNodes(i).FloorNumber.HasValue Then
                         Throw New Exception("e.AssocNodes(i).FloorNumber.HasValue = False!")
                     End If
                     ' A comma goes before every entry except the first, so three nodes give
