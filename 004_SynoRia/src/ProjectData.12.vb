@@ -31,7 +31,7 @@ Partial Public Class ProjectData
             Dim LockedItemInfoStr As String = UserInfo.id & "," & PID & "," & ftbi.ParentBuilding.BuildingId & "," & ftbi.MapID
 
             ' The setting is split only when it holds two or more entries. A single entry is
-            ' removed with Replace in the Else branch.
+            ' cleared in the Else branch when it equals this floor's key.
             If Not String.IsNullOrEmpty(My.Settings.LockedFloors) AndAlso My.Settings.LockedFloors.Contains(";") Then
                 Dim split() As String = My.Settings.LockedFloors.Split(";"c)
                 Dim list As New List(Of String)
@@ -58,7 +58,7 @@ Partial Public Class ProjectData
                     Next
                 End If
             Else
-                My.Settings.LockedFloors = My.Settings.LockedFloors.Replace(LockedItemInfoStr, "")
+                If My.Settings.LockedFloors = LockedItemInfoStr Then My.Settings.LockedFloors = String.Empty
             End If
             My.Settings.Save()
 
@@ -255,11 +255,12 @@ Partial Public Class ProjectData
         HomeWindow2.Instance.ShowLoadingBuildingBusyIndicator(name & " is reloading.")
 
         Dim xmlString As String = ""
-        ' A failed fetch leaves xmlString empty. The building then keeps its old data but is
-        ' still marked saved and the indicator is hidden.
+        ' A failed fetch hides the indicator and returns without marking the building saved.
         Try
             xmlString = _RENTETORWebService.GetBuilding(PID, btbi.BuildingId)
         Catch ex As Exception
+            HomeWindow2.Instance.HideLoadingBuildingBusyIndicator()
+            Exit Sub
         End Try
         If Not String.IsNullOrEmpty(xmlString) Then
             ' Set back to True only after the XML has been applied. An exception while parsing
@@ -304,6 +305,7 @@ Partial Public Class ProjectData
         ' still marked saved.
         If Not String.IsNullOrEmpty(xmlString) Then
             DoMonitorBuildingFloorChanges = False
+            Try
             Dim xmlDoc As New XmlDocument
             xmlDoc.LoadXml(xmlString)
             Dim BuildingNode As XmlNode = xmlDoc.SelectSingleNode("//building")
@@ -351,6 +353,11 @@ Partial Public Class ProjectData
             Dim offsets As List(Of FloorOffset) = GetOffsetsList(btbi)
             LoadElevatorGroupsFromXmlDocument(xmlDoc, btbi.BuildingName, btbi.BuildingId, offsets)
             LoadBuildingEntrances(btbi, xmlDoc)
+            Catch
+                DoMonitorBuildingFloorChanges = True
+                HomeWindow2.Instance.HideLoadingBuildingBusyIndicator()
+                Throw
+            End Try
             DoMonitorBuildingFloorChanges = True
         End If
 
@@ -447,9 +454,11 @@ Partial Public Class ProjectData
         HomeWindow2.Instance.InfoBarControl1.ShowInfo(cmtbi.LockStatus.LockedByName & " has saved changes to the 'Campus Map'.")
         HomeWindow2.Instance.ShowLoadingBuildingBusyIndicator("'Campus Map' is reloading.")
         Dim xmlString As String = ""
+        Dim fetched As Boolean = True
         Try
             xmlString = _RENTETORWebService.GetCampus(PID)
         Catch ex As Exception
+            fetched = False
         End Try
         If Not String.IsNullOrEmpty(xmlString) Then
             ' A new graph panel is applied only when XML was received, so a failed fetch keeps
@@ -477,7 +486,8 @@ Partial Public Class ProjectData
                 End If
             Next
         End If
-        cmtbi.IsCampusSaved = True
+        ' A failed fetch loaded nothing, so the campus is not marked saved.
+        If fetched Then cmtbi.IsCampusSaved = True
         System.Console.WriteLine("LoadUpdatedCampus() Finished!")
         HomeWindow2.Instance.HideLoadingBuildingBusyIndicator()
 
