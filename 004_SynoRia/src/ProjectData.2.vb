@@ -41,9 +41,11 @@ Partial Public Class ProjectData
                     If Not (IsNothing(MapNode)) AndAlso Not (IsNothing(MapNode.Attributes.Item("path"))) Then
                         mapPath = MapNode.Attributes.Item("path").Value
                     End If
-                    ' A project counts as empty when the first map has no path and the first nodes
-                    ' element has no children.
-                    IsEmptyProject = ((String.IsNullOrEmpty(mapPath)) And Not NodeNode.HasChildNodes)
+                    ' A project counts as empty when no map has a path and no nodes element has
+                    ' children.
+                    IsEmptyProject = ((String.IsNullOrEmpty(mapPath)) And Not NodeNode.HasChildNodes) _
+                        AndAlso xmlDoc.SelectNodes("//map[@path != '']").Count = 0 _
+                        AndAlso xmlDoc.SelectNodes("//nodes[node()]").Count = 0
                 End If
             Else
                 Dim CampusNode As XmlNode = xmlDoc.SelectNodes("//Campus")(0)
