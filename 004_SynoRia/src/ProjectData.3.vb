@@ -28,9 +28,9 @@ Partial Public Class ProjectData
         buildingTbi.ElevatorGroups.Clear()
 
 
-        If Not IsNothing(xmlDoc.SelectSingleNode("//building[@name='" & buildingName & "'][@id='" & buildingId & "']/VerticalLiftGroups")) Then
+        If Not IsNothing(xmlDoc.SelectSingleNode("//building[@name=" & XPathLiteral(buildingName) & "][@id=" & XPathLiteral(buildingId) & "]/VerticalLiftGroups")) Then
 
-            For Each xNode As XmlNode In xmlDoc.SelectNodes("//building[@name='" & buildingName & "'][@id='" & buildingId & "']/VerticalLiftGroups/VerticalLift")
+            For Each xNode As XmlNode In xmlDoc.SelectNodes("//building[@name=" & XPathLiteral(buildingName) & "][@id=" & XPathLiteral(buildingId) & "]/VerticalLiftGroups/VerticalLift")
 
                 Dim vl As New VerticalLiftEx
 
@@ -58,13 +58,13 @@ Partial Public Class ProjectData
                 ' Because the path begins with //, it is evaluated from the document root, not
                 ' from xNode; only the ID filter ties it to this lift, so lifts sharing an ID
                 ' would each collect the floor nodes of all of them.
-                For Each FloorNodeNode As XmlNode In xNode.SelectNodes("//building[@name='" & buildingName & "'][@id='" & buildingId & "']/VerticalLiftGroups/VerticalLift[@ID='" & xNode.Attributes("ID").Value & "']/FloorNodes/FloorNode")
+                For Each FloorNodeNode As XmlNode In xNode.SelectNodes("//building[@name=" & XPathLiteral(buildingName) & "][@id=" & XPathLiteral(buildingId) & "]/VerticalLiftGroups/VerticalLift[@ID='" & xNode.Attributes("ID").Value & "']/FloorNodes/FloorNode")
                     Dim e As New Elevator
                     e.OwnersFloorNumber = FloorNodeNode.Attributes("FloorNumber").Value
 
                     ' The first FloorNode with this floor number is used; if none has a Node child
                     ' this is Nothing and the next line throws.
-                    Dim elevNode As XmlNode = FloorNodeNode.SelectSingleNode("//building[@name='" & buildingName & "'][@id='" & buildingId & "']/VerticalLiftGroups/VerticalLift[@ID='" & xNode.Attributes("ID").Value & "']/FloorNodes/FloorNode[@FloorNumber='" & FloorNodeNode.Attributes("FloorNumber").Value & "']/Node")
+                    Dim elevNode As XmlNode = FloorNodeNode.SelectSingleNode("//building[@name=" & XPathLiteral(buildingName) & "][@id=" & XPathLiteral(buildingId) & "]/VerticalLiftGroups/VerticalLift[@ID='" & xNode.Attributes("ID").Value & "']/FloorNodes/FloorNode[@FloorNumber='" & FloorNodeNode.Attributes("FloorNumber").Value & "']/Node")
                     ' The unshifted position is kept in OwnersNode_NotOffset because the matching
                     ' against the floor's node controls below uses it, not the offset one.
                     Dim elevNodeOrgPosition As Point3D = Point3D.FromString(elevNode.Attributes("Position").Value)
@@ -240,6 +240,13 @@ Partial Public Class ProjectData
         UpdateNodeLiftTypeStatus()
 
     End Sub
+
+    Private Shared Function XPathLiteral(value As String) As String
+        If value Is Nothing Then value = ""
+        If Not value.Contains("'") Then Return "'" & value & "'"
+        If Not value.Contains("""") Then Return """" & value & """"
+        Return "concat('" & value.Replace("'", "',""'"",'") & "')"
+    End Function
 
     ''' <summary>
     ''' called when loading (this) project from a .wfp file
