@@ -62,11 +62,11 @@ Partial Public Class ProjectData
             With xNode.Attributes
                 If .Item(i).Name = "x" Then
                     ' Commas become dots, so "12,5" and "12.5" are handled alike. Single.Parse
-                    ' still applies the current culture to the result.
-                    x = System.Single.Parse(.Item(i).Value.Replace(",", "."))
+                    ' reads the result with the invariant culture.
+                    x = System.Single.Parse(.Item(i).Value.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                 End If
                 If .Item(i).Name = "y" Then
-                    y = System.Single.Parse(.Item(i).Value.Replace(",", "."))
+                    y = System.Single.Parse(.Item(i).Value.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                 End If
                 If .Item(i).Name = "isWayPoint" Then
                     isWayPoint = System.Boolean.Parse(.Item(i).Value)
@@ -238,16 +238,16 @@ Partial Public Class ProjectData
                     isOneWay = GlobalFunctions.strToBool(.Item(i).Value)
                 End If
                 If .Item(i).Name = "x" Then
-                    x = System.Single.Parse(.Item(i).Value.Replace(",", "."))
+                    x = System.Single.Parse(.Item(i).Value.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                 End If
                 If .Item(i).Name = "y" Then
-                    y = System.Single.Parse(.Item(i).Value.Replace(",", "."))
+                    y = System.Single.Parse(.Item(i).Value.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                 End If
                 If .Item(i).Name = "endx" Then
-                    endX = System.Single.Parse(.Item(i).Value.Replace(",", "."))
+                    endX = System.Single.Parse(.Item(i).Value.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                 End If
                 If .Item(i).Name = "endy" Then
-                    endY = System.Single.Parse(.Item(i).Value.Replace(",", "."))
+                    endY = System.Single.Parse(.Item(i).Value.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                 End If
                 If .Item(i).Name = "Name" Then
                     Name = .Item(i).Value
@@ -347,16 +347,16 @@ Partial Public Class ProjectData
                     isOneWay = GlobalFunctions.strToBool(.Item(i).Value)
                 End If
                 If .Item(i).Name = "x" Then
-                    x = System.Single.Parse(.Item(i).Value.Replace(",", "."))
+                    x = System.Single.Parse(.Item(i).Value.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                 End If
                 If .Item(i).Name = "y" Then
-                    y = System.Single.Parse(.Item(i).Value.Replace(",", "."))
+                    y = System.Single.Parse(.Item(i).Value.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                 End If
                 If .Item(i).Name = "endx" Then
-                    endX = System.Single.Parse(.Item(i).Value.Replace(",", "."))
+                    endX = System.Single.Parse(.Item(i).Value.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                 End If
                 If .Item(i).Name = "endy" Then
-                    endY = System.Single.Parse(.Item(i).Value.Replace(",", "."))
+                    endY = System.Single.Parse(.Item(i).Value.Replace(",", "."), System.Globalization.CultureInfo.InvariantCulture)
                 End If
                 If .Item(i).Name = "Name" Then
                     Name = .Item(i).Value
@@ -473,9 +473,9 @@ retryLabel:
                         Dim w As Integer = bi.PixelWidth
                         Dim h As Integer = bi.PixelHeight
 
-                        ' Example: 1000 px wide gives a 4000 byte stride. A 1000 x 800 image needs
-                        ' a 3,200,000 byte buffer.
-                        Dim stride As Integer = w * 4 ' 4 bytes per pixel (B,G,R,A)
+                        ' Example: at 32 bits per pixel, 1000 px wide gives a 4000 byte stride. A
+                        ' 1000 x 800 image then needs a 3,200,000 byte buffer.
+                        Dim stride As Integer = (w * bi.Format.BitsPerPixel + 7) \ 8 ' bytes per row for the source format
                         Dim pixels(stride * h - 1) As Byte
                         bi.CopyPixels(pixels, stride, 0)
                         destImage = BitmapSource.Create(w, h, dpiX, dpiY, bi.Format, bi.Palette, pixels, stride)
