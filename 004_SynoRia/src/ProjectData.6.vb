@@ -425,13 +425,11 @@ Partial Public Class ProjectData
                         ' Builds a comma-separated list of Node.ToString() values in AssocNodes
                         ' order.
                         For a As Integer = 0 To elvtr.AssocNodes.Count - 1
-                            If elvtr.AssocNodes(a).FloorNumber Is Nothing Then
-                                ' An associated node without a floor number ends the method here
-                                ' and returns the document as it stands. The buildings element and
-                                ' BuildingEntrances are then not appended.
-                                Return opXmlDoc
+                            If IsNothing(elvtr.AssocNodes(a)) OrElse elvtr.AssocNodes(a).FloorNumber Is Nothing Then
+                                ' A missing associated node, or one without a floor number, is
+                                ' left out of the list.
                             Else
-                                If a > 0 AndAlso Not IsNothing(elvtr.AssocNodes(a)) Then
+                                If assocFloorNodeString.Length > 0 AndAlso Not IsNothing(elvtr.AssocNodes(a)) Then
                                     assocFloorNodeString = assocFloorNodeString & ","
                                 End If
                                 If Not IsNothing(elvtr.AssocNodes(a)) Then
@@ -499,8 +497,7 @@ Partial Public Class ProjectData
         HTwoTElement.AppendChild(BuildingsElement)
 
         ' Removes the extra arcs and nodes from every floor's plotter again, so they only exist
-        ' while the XML is being built. This runs after the buildings loop, so the early return
-        ' inside that loop skips it.
+        ' while the XML is being built. This runs after the buildings loop.
         For Each o As Object In BuildingsAndFloorsToolBox.BuildingsStackPanel.Children
 
             If TypeOf (o) Is BuildingToolBoxItem Then
