@@ -42,16 +42,16 @@ Partial Public Class ProjectData
         Next
 
         ' The id lookup must succeed. Every later query and the final insert hang off this node.
-        Dim xBuildng As XmlNode = xdoc.SelectSingleNode("//building[@id='" & currBuildingId & "']")
+        Dim xBuildng As XmlNode = xdoc.SelectSingleNode("//building[@id=" & XPathLiteral(currBuildingId) & "]")
         If IsNothing(xBuildng) Then
             Throw New Exception("Failed To Load Building Data For The Building ID {" & currBuildingId & "}")
         End If
-        Dim xVlGroups As XmlNode = xdoc.SelectSingleNode("//building[@name='" & currBuildingName & "'][@id='" & currBuildingId & "']/VerticalLiftGroups")
+        Dim xVlGroups As XmlNode = xdoc.SelectSingleNode("//building[@name=" & XPathLiteral(currBuildingName) & "][@id=" & XPathLiteral(currBuildingId) & "]/VerticalLiftGroups")
         ' Groups are read only while the building has none. A later call reuses the loaded groups,
         ' and the VerticalLiftGroups XML is then written back without shifted positions.
         If GlobalFunctions.CurrentlySelectedBuilding.ElevatorGroups.Count = 0 AndAlso Not IsNothing(xVlGroups) Then
 
-            For Each xlift As XmlNode In xdoc.SelectNodes("//building[@name='" & currBuildingName & "'][@id='" & currBuildingId & "']/VerticalLiftGroups/VerticalLift")
+            For Each xlift As XmlNode In xdoc.SelectNodes("//building[@name=" & XPathLiteral(currBuildingName) & "][@id=" & XPathLiteral(currBuildingId) & "]/VerticalLiftGroups/VerticalLift")
 
                 Dim currNewVL As New VerticalLiftEx
                 currNewVL.ID = xlift.Attributes("ID").Value
@@ -59,12 +59,12 @@ Partial Public Class ProjectData
                 ' An XPath starting with "//" searches from the document root, not from xlift. The
                 ' ID in the predicate is what limits the result to this lift, so lifts sharing an
                 ' ID share floor nodes.
-                For Each xFloorNode As XmlNode In xlift.SelectNodes("//building[@name='" & currBuildingName & "'][@id='" & currBuildingId & "']/VerticalLiftGroups/VerticalLift[@ID='" & xlift.Attributes("ID").Value & "']/FloorNodes/FloorNode")
+                For Each xFloorNode As XmlNode In xlift.SelectNodes("//building[@name=" & XPathLiteral(currBuildingName) & "][@id=" & XPathLiteral(currBuildingId) & "]/VerticalLiftGroups/VerticalLift[@ID='" & xlift.Attributes("ID").Value & "']/FloorNodes/FloorNode")
                     Dim NewElev As New Elevator
                     NewElev.OwnersFloorNumber = xFloorNode.Attributes("FloorNumber").Value
 
                     ' Takes the first Node under the FloorNode with this floor number.
-                    Dim xnode As XmlNode = xFloorNode.SelectSingleNode("//building[@name='" & currBuildingName & "'][@id='" & currBuildingId & "']/VerticalLiftGroups/VerticalLift[@ID='" & xlift.Attributes("ID").Value & "']/FloorNodes/FloorNode[@FloorNumber='" & xFloorNode.Attributes("FloorNumber").Value & "']/Node")
+                    Dim xnode As XmlNode = xFloorNode.SelectSingleNode("//building[@name=" & XPathLiteral(currBuildingName) & "][@id=" & XPathLiteral(currBuildingId) & "]/VerticalLiftGroups/VerticalLift[@ID='" & xlift.Attributes("ID").Value & "']/FloorNodes/FloorNode[@FloorNumber='" & xFloorNode.Attributes("FloorNumber").Value & "']/Node")
                     Dim liftPoint As Point3D = Point3D.FromString(xnode.Attributes("Position").Value)
 
                     ' The unshifted copy keeps the original y and uses the floor number as Z.
@@ -128,7 +128,7 @@ Partial Public Class ProjectData
             Next
         End If
 
-        Dim allFoors As XmlNodeList = xdoc.SelectNodes("//building[@name='" & currBuildingName & "'][@id='" & currBuildingId & "']/floor")
+        Dim allFoors As XmlNodeList = xdoc.SelectNodes("//building[@name=" & XPathLiteral(currBuildingName) & "][@id=" & XPathLiteral(currBuildingId) & "]/floor")
 
         For Each floor As XmlNode In allFoors
             Dim currGraphWrapper As New GraphWrapper
@@ -138,7 +138,7 @@ Partial Public Class ProjectData
             currGraphWrapper.FloorNumber = currFloorNum
             ' This map lookup is not tied to the building. It depends on the other buildings
             ' having been removed above.
-            Dim xMap As XmlNode = xdoc.SelectSingleNode("//floor[@name='" & currFloorName & "'][@floorNum='" & currFloorNum & "']/map")
+            Dim xMap As XmlNode = xdoc.SelectSingleNode("//floor[@name=" & XPathLiteral(currFloorName) & "][@floorNum=" & XPathLiteral(currFloorNum) & "]/map")
             If (Not IsNothing(xMap)) AndAlso (Not IsNothing(xMap.Attributes("path"))) Then
 
                 g.MapImageName = xMap.Attributes("path").Value
@@ -147,7 +147,7 @@ Partial Public Class ProjectData
 
             End If
 
-            Dim allNodes As XmlNodeList = xdoc.SelectNodes("//building[@name='" & currBuildingName & "'][@id='" & currBuildingId & "']/floor[@name='" & currFloorName & "'][@floorNum='" & currFloorNum & "']/nodes/node")
+            Dim allNodes As XmlNodeList = xdoc.SelectNodes("//building[@name=" & XPathLiteral(currBuildingName) & "][@id=" & XPathLiteral(currBuildingId) & "]/floor[@name=" & XPathLiteral(currFloorName) & "][@floorNum=" & XPathLiteral(currFloorNum) & "]/nodes/node")
 
             For Each tempNode As XmlNode In allNodes
                 ' Nodes flagged isExtraNode never enter the merged graph. Edges ending on them
@@ -218,7 +218,7 @@ Partial Public Class ProjectData
 
             Next
 
-            For Each edge As XmlNode In xdoc.SelectNodes("//building[@name='" & currBuildingName & "'][@id='" & currBuildingId & "']/floor[@name='" & currFloorName & "'][@floorNum='" & currFloorNum & "']/edges/edge")
+            For Each edge As XmlNode In xdoc.SelectNodes("//building[@name=" & XPathLiteral(currBuildingName) & "][@id=" & XPathLiteral(currBuildingId) & "]/floor[@name=" & XPathLiteral(currFloorName) & "][@floorNum=" & XPathLiteral(currFloorNum) & "]/edges/edge")
                 Dim x1 As Integer = 0
                 Dim y1 As Integer = 0
                 Dim x2 As Integer = 0
@@ -477,7 +477,7 @@ Partial Public Class ProjectData
 
         Dim allelevatorarcs As New List(Of Arc)
         For Each elevGroup As VerticalLiftEx In GlobalFunctions.CurrentlySelectedBuilding.ElevatorGroups
-            For I = 0 To elevGroup.Elevators.Count - 2
+            For I = 0 To elevGroup.Elevators.Count - 1
                 Dim elevator1 As Elevator = elevGroup.Elevators(I)
                 For Each ajk As Node In elevator1.AssocNodes
                     Dim elevanode As Node = elevator1.OwnersNode
