@@ -1,4 +1,5 @@
 Imports System.ComponentModel
+Imports System.Globalization
 Imports System.Windows.Media
 Imports System.Xml
 
@@ -94,10 +95,10 @@ Partial Public Class ProjectData
                 If .Item(i).Name = "x" Then
                     ' A comma is turned into a dot first, so "12,5" and "12.5" give the same text
                     ' to parse.
-                    x = Single.Parse(.Item(i).Value.Replace(",", "."))
+                    x = Single.Parse(.Item(i).Value.Replace(",", "."), CultureInfo.InvariantCulture)
                 End If
                 If .Item(i).Name = "y" Then
-                    y = Single.Parse(.Item(i).Value.Replace(",", "."))
+                    y = Single.Parse(.Item(i).Value.Replace(",", "."), CultureInfo.InvariantCulture)
                 End If
                 If .Item(i).Name = "isWayPoint" Then
                     ' Boolean.Parse accepts only "true" or "false" in any case. The CBool fields
@@ -223,16 +224,16 @@ Partial Public Class ProjectData
                     isOneWay = GlobalFunctions.strToBool(.Item(i).Value)
                 End If
                 If .Item(i).Name = "x" Then
-                    x = Single.Parse(.Item(i).Value.Replace(",", "."))
+                    x = Single.Parse(.Item(i).Value.Replace(",", "."), CultureInfo.InvariantCulture)
                 End If
                 If .Item(i).Name = "y" Then
-                    y = Single.Parse(.Item(i).Value.Replace(",", "."))
+                    y = Single.Parse(.Item(i).Value.Replace(",", "."), CultureInfo.InvariantCulture)
                 End If
                 If .Item(i).Name = "endx" Then
-                    endx = Single.Parse(.Item(i).Value.Replace(",", "."))
+                    endx = Single.Parse(.Item(i).Value.Replace(",", "."), CultureInfo.InvariantCulture)
                 End If
                 If .Item(i).Name = "endy" Then
-                    endy = Single.Parse(.Item(i).Value.Replace(",", "."))
+                    endy = Single.Parse(.Item(i).Value.Replace(",", "."), CultureInfo.InvariantCulture)
                 End If
                 If .Item(i).Name = "Name" Then 'displayName
                     displayName = .Item(i).Value
