@@ -413,9 +413,9 @@ Partial Public Class ProjectData
 
                 Dim strAssocFNodes As String = ""
                 For i As Integer = 0 To e.AssocNodes.Count - 1
-                    ' Every associated node must have a floor number. Otherwise the exception
+                    ' Every non-null associated node must have a floor number. Otherwise the exception
                     ' stops the XML for the whole building and for the project.
-                    If e.AssocNodes(i).FloorNumber.HasValue = False Then
+                    If IsNothing(e.AssocNodes(i)) = False AndAlso e.AssocNodes(i).FloorNumber.HasValue = False Then
                         Throw New Exception("e.AssocNodes(i).FloorNumber.HasValue = False!")
                     End If
                     ' A comma goes before each non-null entry after the first.
