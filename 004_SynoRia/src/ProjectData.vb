@@ -82,7 +82,7 @@ Partial Public Class ProjectData
                         Exit For
                     End If
                 Next
-            Else
+            ElseIf PoiLists.Count > 0 Then
                 PoiLists(0).IsActive = True
             End If
 
@@ -220,6 +220,10 @@ Partial Public Class ProjectData
     End Sub
 
     Private Sub bw_Download_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bw_Download.RunWorkerCompleted
+        If e.Error IsNot Nothing Then
+            MsgBox(e.Error.ToString)
+            Return
+        End If
         Handle_bw_Download_RunWorkerCompleted()
     End Sub
 
