@@ -13,20 +13,24 @@ Public Class Read_32bit_64bit_RegistryFrom32bitApp
         Dim value32 As String = String.Empty
 
         'Access 64-Bit View
-        Dim localMachine64 = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
-        localMachine64 = localMachine64.OpenSubKey(path)
+        Using baseKey64 = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
+            Using localMachine64 = baseKey64.OpenSubKey(path)
 
-        If localMachine64 IsNot Nothing Then
-            value64 = localMachine64.GetValue(valueName).ToString()
-        End If
+                If localMachine64 IsNot Nothing Then
+                    value64 = localMachine64.GetValue(valueName, String.Empty).ToString()
+                End If
+            End Using
+        End Using
 
         'Access 32-Bit View
-        Dim localMachine32 = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry32)
-        localMachine32 = localMachine32.OpenSubKey(path)
+        Using baseKey32 = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry32)
+            Using localMachine32 = baseKey32.OpenSubKey(path)
 
-        If localMachine32 IsNot Nothing Then
-            value32 = localMachine32.GetValue(valueName).ToString()
-        End If
+                If localMachine32 IsNot Nothing Then
+                    value32 = localMachine32.GetValue(valueName, String.Empty).ToString()
+                End If
+            End Using
+        End Using
 
         Return New String() {value64, value32}
     End Function
