@@ -26,6 +26,12 @@ Public Class SelectClientControl
         Set(ByVal value As Integer)
             _Index = value
 
+            If ClientList.Count = 0 Then
+                _Index = 0
+                LV1.DataContext = Nothing
+                Exit Property
+            End If
+
             ' Paging wraps around. With 5 clients, Next from the fifth shows the first, and Back
             ' from the first shows the fifth.
             If _Index >= ClientList.Count Then
@@ -74,6 +80,7 @@ Public Class SelectClientControl
 
         'readn in client list
         Dim result As String = soapClient.GetAllUsers()(1)
+        soapClient.Close()
 
         'decode from URI encoding first....
         'apparently the webservice can't handle JSON....
@@ -132,10 +139,12 @@ Public Class SelectClientControl
     End Sub
 
     Private Sub cboClient_Opened(sender As Object, e As RoutedEventArgs) Handles cboClient.Opened
+        If ClientList.Count = 0 Then Exit Sub
         listBoxClients.ScrollIntoView(listBoxClients.Items.GetItemAt(Index))
     End Sub
 
     Private Sub Grid1_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles Grid1.MouseUp
+        If ClientList.Count = 0 Then Exit Sub
 
         'reset project if we're opening a new one
         If UserID <> ClientList(Index).UserID Then PID = 0
