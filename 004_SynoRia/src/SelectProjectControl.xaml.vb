@@ -114,7 +114,7 @@ Public Class SelectProjectControl
         End If
         If Not (TypeOf e.Result Is List(Of ProjectInfo)) Then
             MyBusyIndicator.IsBusy = False
-            Xceed.Wpf.Toolkit.MessageBox.Show(e.Result.ToString())
+            Xceed.Wpf.Toolkit.MessageBox.Show(If(e.Result Is Nothing, "The project list could not be read.", e.Result.ToString()))
             Exit Sub
         End If
 
