@@ -142,11 +142,10 @@ Public Class UndoRedo
             ' moves nothing.
             For i As Integer = 1 To level
                 m = getUndoMemento()
+                If Not IsNothing(m) Then
+                    ApplyMemento(m.Value, True)
+                End If
             Next
-
-            If Not IsNothing(m) Then
-                ApplyMemento(m.Value, True)
-            End If
 
             RaiseEvent EnableDisableUndoRedoFeature(Nothing, Nothing)
         End If
@@ -159,11 +158,10 @@ Public Class UndoRedo
             ' Each pass moves one entry from the redo stack back to the undo stack.
             For i = 1 To level
                 m = getRedoMemento()
+                If Not IsNothing(m) Then
+                    ApplyMemento(m.Value, False)
+                End If
             Next
-
-            If Not IsNothing(m) Then
-                ApplyMemento(m.Value, False)
-            End If
 
             RaiseEvent EnableDisableUndoRedoFeature(Nothing, Nothing)
         End If
