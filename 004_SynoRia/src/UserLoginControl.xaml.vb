@@ -40,12 +40,27 @@ Public Class UserLoginControl
     Dim svc As New RENTETORWebService.ManagerApiSoapClient("ManagerApiSoap")
     ' A Nothing result here means the credentials were rejected; the completed handler checks for
     ' that first.
-    GlobalFunctions.UserInfo = svc.ValidateUser(e.Argument(0), e.Argument(1))
+    Try
+      GlobalFunctions.UserInfo = svc.ValidateUser(e.Argument(0), e.Argument(1))
+      svc.Close()
+    Catch
+      svc.Abort()
+      Throw
+    End Try
 
   End Sub
 
   Private Sub bw_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bw.RunWorkerCompleted
     ' ok2crash
+    If e.Error IsNot Nothing Then
+      GlobalFunctions.UserInfo = Nothing
+      Xceed.Wpf.Toolkit.MessageBox.Show("The server could not be reached. Please try again.", "Login Failed", Xceed.Wpf.Toolkit.MessageBoxButtonEx.OK, MessageBoxImage.Error)
+      LoginPanel.Visibility = Visibility.Visible
+      txtForgotPass.Visibility = Visibility.Visible
+      AnimationPanel.Visibility = Visibility.Hidden
+      Return
+    End If
+
     If IsNothing(GlobalFunctions.UserInfo) Then
       ' failed password
       Dim MsgBoxString = "The email address or password is incorrect. Please try again."
@@ -102,6 +117,7 @@ Public Class UserLoginControl
         Else
           Dim svc As New RENTETORWebService.ManagerApiSoapClient("ManagerApiSoap")
           svc.UpdateUserLastLoginDate(GlobalFunctions.UserInfo.id)
+          svc.Close()
 
           If cbxRememberMe.IsChecked Then
             My.Settings.UserName = txtUserName.Text
@@ -130,6 +146,7 @@ Public Class UserLoginControl
     Else
       Dim svc As New RENTETORWebService.ManagerApiSoapClient("ManagerApiSoap")
       svc.UpdateUserLastLoginDate(GlobalFunctions.UserInfo.id)
+      svc.Close()
 
       If cbxRememberMe.IsChecked Then
         My.Settings.UserName = txtUserName.Text
@@ -150,6 +167,7 @@ Public Class UserLoginControl
 
     Dim svc As New RENTETORWebService.ManagerApiSoapClient("ManagerApiSoap")
     svc.UpdateUserLastLoginDate(GlobalFunctions.UserInfo.id)
+    svc.Close()
 
 
     If cbxRememberMe.IsChecked Then
