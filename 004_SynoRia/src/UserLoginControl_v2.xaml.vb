@@ -27,10 +27,24 @@ Public Class UserLoginControl_v2
 
         ' The result goes into the shared UserInfo. Nothing means the credentials were rejected,
         ' and RunWorkerCompleted relies on that.
-        GlobalFunctions.UserInfo = client.ValidateUser(e.Argument(0), e.Argument(1))
+        Try
+            GlobalFunctions.UserInfo = client.ValidateUser(e.Argument(0), e.Argument(1))
+            client.Close()
+        Catch
+            client.Abort()
+            Throw
+        End Try
     End Sub
 
     Private Sub bw_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bw.RunWorkerCompleted
+        If e.Error IsNot Nothing Then
+            MessageBox.Show("Unable to contact the server. Please check your connection and try again.", "Login Failed", MessageBoxButtonEx.OK, Windows.MessageBoxImage.Error)
+            LoginPanel.Visibility = Windows.Visibility.Visible
+            txtForgotPass.Visibility = Windows.Visibility.Visible
+            AnimationPanel.Visibility = Windows.Visibility.Collapsed
+            Return
+        End If
+
         If IsNothing(GlobalFunctions.UserInfo) Then
             MessageBox.Show("The email address or password is incorrect. Please try again.", "Login Failed", MessageBoxButtonEx.OK, Windows.MessageBoxImage.Error)
             LoginPanel.Visibility = Windows.Visibility.Visible
@@ -80,6 +94,7 @@ Public Class UserLoginControl_v2
 
         Dim client As New RENTETORWebService.ManagerApiSoapClient("ManagerApiSoap")
         client.UpdateUserLastLoginDate(GlobalFunctions.UserInfo.id)
+        client.Close()
 
         ' Only the user name is stored, never the password. An empty value makes Loaded focus the
         ' user name box next time.
@@ -104,6 +119,7 @@ Public Class UserLoginControl_v2
 
         Dim client As New RENTETORWebService.ManagerApiSoapClient("ManagerApiSoap")
         client.UpdateUserLastLoginDate(GlobalFunctions.UserInfo.id)
+        client.Close()
 
         If cbxRememberMe.IsChecked Then
             My.Settings.UserName = txtUserName.Text
