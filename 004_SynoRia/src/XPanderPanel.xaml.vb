@@ -441,9 +441,11 @@ Public Class XPanderPanel
         ' GlobalDisplaySettings_PropertyChanged. This guard lets only a click change the mode, so
         ' that update does not set Mode again from inside its own change notification.
         If Not sender.IsMouseOver Then Exit Sub
-        ' The mode that was active before Route is kept on this button's Tag, so that this same
-        ' button's Unchecked handler can restore it.
+        ' The mode that was active before Route is kept on the Tag of both Test Path buttons, so
+        ' that either button's Unchecked handler can restore it.
         sender.Tag = GlobalFunctions.GlobalDisplaySettings.Mode
+        BuildingsAndFloors_btnTestPath.Tag = GlobalFunctions.GlobalDisplaySettings.Mode
+        Toolbox_btnTestPath.Tag = GlobalFunctions.GlobalDisplaySettings.Mode
         GlobalFunctions.GlobalDisplaySettings.Mode = Action.Route
         GlobalFunctions.ToolBoxCursorHelper(False) = "RouteTestTool"
 
@@ -541,7 +543,7 @@ Public Class XPanderPanel
         ' A size change in any section other than the tracked one expands the tracked section
         ' again. After a failed elevator or entrance check points ExpandedExpander at
         ' ExpanderBuildings, this is what brings the Maps List back.
-        If Not IsNothing(myexpander) AndAlso myexpander.Name <> ExpandedExpander.Name Then
+        If Not IsNothing(myexpander) AndAlso Not IsNothing(ExpandedExpander) AndAlso myexpander.Name <> ExpandedExpander.Name Then
             Dim name = myexpander.Name
             ExpandedExpander.IsExpanded = True
         End If
