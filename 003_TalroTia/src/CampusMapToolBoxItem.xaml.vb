@@ -276,6 +276,7 @@ Partial Public Class CampusMapToolBoxItem
     Private Sub TextBox1_GotKeyboardFocus(ByVal sender As Object, ByVal e As System.Windows.Input.KeyboardFocusChangedEventArgs) Handles TextBox1.GotKeyboardFocus
         ' This flag stays set for as long as the modal dialog is open. It is cleared once
         ' ShowDialog returns.
+        If GlobalFunctions.IsOpenFileDialogOpen Then Exit Sub
         GlobalFunctions.IsOpenFileDialogOpen = True
         ctxMnuFloorOpts.IsOpen = False
         Dim ofd As New WpfCustomFileDialog.OpenFileDialog(Of OpenImageWindow)()
@@ -419,6 +420,7 @@ thisplace:
         Dim bind As Binding = New Binding
         bind.Source = instance
         Me.SetBinding(MyGraphPanelProperty, bind)
+        MyGraphPanel.ParentCampus = Me
 
         AddHandler MyGraphPanel.EnableDisableUndoRedoFeature, AddressOf GraphPanel_EnableDisableUndoRedoFeature
         AddHandler MyGraphPanel.MapImageChanged, AddressOf GraphPanel_MapImageChanged
@@ -429,8 +431,9 @@ thisplace:
         e.Result = GlobalFunctions.CurrentProjectData.GetCampusLockStatus()
     End Sub
     Private Sub bwGetLockStatus_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bwGetLockStatus.RunWorkerCompleted
-        ' This runs on the thread that started the worker. If the fetch threw, reading e.Result
-        ' throws that exception here.
+        ' This runs on the thread that started the worker. If the fetch threw, LockStatus is left
+        ' as it is.
+        If IsNothing(e.Error) = False Then Return
         LockStatus = e.Result
     End Sub
     Public Sub GetInitialLockedStatus()
