@@ -7,7 +7,9 @@ Public Class SelectClientControl
 
     Public Sub New()
         InitializeComponent()
-        Dim result As String = New RENTETORWebService.RENTETORSoapClient("RENTETORSoap").GetAllUsers()(1)
+        Dim soapClient As New RENTETORWebService.RENTETORSoapClient("RENTETORSoap")
+        Dim result As String = soapClient.GetAllUsers()(1)
+        soapClient.Close()
         Dim clients = JsonConvert.DeserializeObject(Of List(Of ClientData))(System.Web.HttpUtility.UrlDecode(result))
         listBoxClients.ItemsSource = clients
         txtClientCount.Text = clients.Count & " clients"
