@@ -161,19 +161,13 @@ Public Class UndoRedo
             Return
         End If
 
-        Dim resultOfUndoRedo As KeyValuePair(Of Integer, Object) = Nothing
-
-        ' Each pass moves one entry to the redo stack, and only the entry taken on the last
-        ' pass is applied. If level is below 1, or passes outrun the stack, the pair holds no
-        ' memento and ApplyMemento does nothing. The event is still raised.
+        ' Each pass moves one entry to the redo stack and applies it. If level is below 1, or
+        ' passes outrun the stack, the pair holds no memento and ApplyMemento does nothing. The
+        ' event is still raised.
         For UndoCount As Integer = 1 To level
             Dim item As KeyValuePair(Of Integer, Object) = getUndoMemento()
-            resultOfUndoRedo = item
+            ApplyMemento(item.Value, True)
         Next
-
-        If IsNothing(resultOfUndoRedo) = False Then
-            ApplyMemento(resultOfUndoRedo.Value, True)
-        End If
 
         RaiseEvent EnableDisableUndoRedoFeature(Nothing, Nothing)
     End Sub
@@ -183,16 +177,10 @@ Public Class UndoRedo
             Return
         End If
 
-        Dim resultOfUndoRedo As KeyValuePair(Of Integer, Object) = Nothing
-
         For RedoCount As Integer = 1 To level
             Dim item As KeyValuePair(Of Integer, Object) = getRedoMemento()
-            resultOfUndoRedo = item
+            ApplyMemento(item.Value, False)
         Next
-
-        If IsNothing(resultOfUndoRedo) = False Then
-            ApplyMemento(resultOfUndoRedo.Value, False)
-        End If
         RaiseEvent EnableDisableUndoRedoFeature(Nothing, Nothing)
     End Sub
 
