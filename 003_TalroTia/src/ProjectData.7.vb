@@ -403,9 +403,9 @@ Partial Public Class ProjectData
                 End If
 
             Else
-                ' With no ';' the list holds at most one entry, and a substring Replace removes
-                ' it. The result may be empty.
-                My.Settings.LockedBuildings = My.Settings.LockedBuildings.Replace(user, "")
+                ' With no ';' the list holds at most one entry, which is cleared only when it
+                ' equals user.
+                If My.Settings.LockedBuildings = user Then My.Settings.LockedBuildings = String.Empty
             End If
             My.Settings.Save()
 
@@ -495,7 +495,7 @@ Partial Public Class ProjectData
                     Next
                 End If
             Else
-                My.Settings.LockedCampusMaps = My.Settings.LockedCampusMaps.Replace(user, "")
+                If My.Settings.LockedCampusMaps = user Then My.Settings.LockedCampusMaps = String.Empty
             End If
             My.Settings.Save()
 
