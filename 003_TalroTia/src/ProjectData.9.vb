@@ -155,6 +155,7 @@ Partial Public Class ProjectData
 
         If Not String.IsNullOrEmpty(addedCampus) Then
             DoMonitorBuildingFloorChanges = False
+            Try
 
             ftbi.MyGraphPanel.IsNewFloor = False
             Dim xml = addedCampus
@@ -199,6 +200,12 @@ Partial Public Class ProjectData
                     Next
                 End If
             Next
+
+            Catch
+                DoMonitorBuildingFloorChanges = True
+                HomeWindow2.Instance.HideLoadingBuildingBusyIndicator()
+                Throw
+            End Try
 
             DoMonitorBuildingFloorChanges = True
 
