@@ -229,7 +229,7 @@ Public Class SelectProjectControl
         'Verify data retrieval was successful
         '-----------------------------------------------------
         If TypeOf e.Result Is List(Of ProjectInfo) = False Then
-            Xceed.Wpf.Toolkit.MessageBox.Show(e.Result.ToString)
+            Xceed.Wpf.Toolkit.MessageBox.Show(If(e.Result Is Nothing, "The project list could not be read.", e.Result.ToString))
         End If
 
         'Handle Trial User
@@ -268,7 +268,7 @@ Public Class SelectProjectControl
 
         ' No thumbnails means no ImageLoaded event will ever fire, so the busy indicator must be
         ' cleared here.
-        If ProjectInfoList.Count = 0 Then
+        If IsNothing(ProjectInfoList) OrElse ProjectInfoList.Count = 0 Then
             MyBusyIndicator.IsBusy = False
             txtNoProjects.Text = "You do not have any available projects to work on." & vbCrLf _
             & "Go to www.projecthub.example to manage your account."
