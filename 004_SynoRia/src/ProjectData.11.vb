@@ -300,9 +300,9 @@ Partial Public Class ProjectData
                     Next
                 End If
             Else
-                ' Without a separator the setting holds at most one entry. Removing this
-                ' identifier from it leaves an empty string when it is that entry.
-                My.Settings.LockedBuildings = My.Settings.LockedBuildings.Replace(lockItemIdentifier, "")
+                ' Without a separator the setting holds at most one entry. It is cleared only
+                ' when it is this identifier.
+                If My.Settings.LockedBuildings = lockItemIdentifier Then My.Settings.LockedBuildings = String.Empty
             End If
             ' The setting is saved on every unlock, even when no entry was removed.
             My.Settings.Save()
@@ -416,7 +416,7 @@ Partial Public Class ProjectData
                     Next
                 End If
             Else
-                My.Settings.LockedCampusMaps = My.Settings.LockedCampusMaps.Replace(lockItemIdentifier, "")
+                If My.Settings.LockedCampusMaps = lockItemIdentifier Then My.Settings.LockedCampusMaps = String.Empty
             End If
             My.Settings.Save()
             ' update lock status
