@@ -41,6 +41,7 @@ Partial Public Class ProjectData
             ' Monitoring is off while the layout is rebuilt and is switched back on only on this
             ' non-empty path.
             GlobalFunctions.DoMonitorBuildingFloorChanges = False
+            Try
             cmtbi.MyGraphPanel.IsNewFloor = False
             Dim xmlDoc As New XmlDocument
             xmlDoc.LoadXml(addedCampusLayout)
@@ -67,6 +68,11 @@ Partial Public Class ProjectData
                     Next
                 End If
             Next
+            Catch
+                GlobalFunctions.DoMonitorBuildingFloorChanges = True
+                HomeWindow2.Instance.HideLoadingBuildingBusyIndicator()
+                Throw
+            End Try
             GlobalFunctions.DoMonitorBuildingFloorChanges = True
         End If
         cmtbi.IsCampusSaved = True
@@ -167,6 +173,7 @@ Partial Public Class ProjectData
         End Try
         If Not String.IsNullOrEmpty(addedFloorLayout) Then
             GlobalFunctions.DoMonitorBuildingFloorChanges = False
+            Try
             ftbi.MyGraphPanel.IsNewFloor = False
             Dim xmlDoc As New XmlDocument
             xmlDoc.LoadXml(addedFloorLayout)
@@ -193,6 +200,11 @@ Partial Public Class ProjectData
                     Next
                 End If
             Next
+            Catch
+                GlobalFunctions.DoMonitorBuildingFloorChanges = True
+                HomeWindow2.Instance.HideLoadingBuildingBusyIndicator()
+                Throw
+            End Try
             GlobalFunctions.DoMonitorBuildingFloorChanges = True
         End If
         ftbi.IsFloorSaved = True
