@@ -199,7 +199,7 @@ Partial Public Class HomeWindow2
 
         ElseIf itemType = LockedItemType.Campus Then
 
-            If Not IsNothing(XPanderPanel1.Campus_ToolBox1.CampusMap) Then
+            If Not IsNothing(XPanderPanel1.Campus_ToolBox1.CampusMap) AndAlso Not IsNothing(XPanderPanel1.Campus_ToolBox1.CampusMap.LockStatus) Then
                 Return {XPanderPanel1.Campus_ToolBox1.CampusMap.LockStatus.LockedById, _
                         XPanderPanel1.Campus_ToolBox1.CampusMap.LockStatus.LockedByName}
             End If
