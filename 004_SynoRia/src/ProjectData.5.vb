@@ -134,7 +134,7 @@ Partial Public Class ProjectData
                         Dim dpi As Double = 96
                         Dim width = TmpImg.PixelWidth
                         Dim height = TmpImg.PixelHeight
-                        Dim stride = width * 4
+                        Dim stride = (width * TmpImg.Format.BitsPerPixel + 7) \ 8
                         Dim pixels(stride * height - 1) As Byte
                         TmpImg.CopyPixels(pixels, stride, 0)
                         convertedBitsBm = BitmapSource.Create(width, height, dpi, dpi, TmpImg.Format, TmpImg.Palette, pixels, stride)
@@ -273,7 +273,7 @@ Partial Public Class ProjectData
 
                         Dim width = TmpImg.PixelWidth
                         Dim height = TmpImg.PixelHeight
-                        Dim stride = width * 4
+                        Dim stride = (width * TmpImg.Format.BitsPerPixel + 7) \ 8
                         Dim pixels(stride * height - 1) As Byte
                         TmpImg.CopyPixels(pixels, stride, 0)
                         convertedBitsBm = BitmapSource.Create(width, height, dpi, dpi, TmpImg.Format, TmpImg.Palette, pixels, stride)
