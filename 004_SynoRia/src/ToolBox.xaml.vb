@@ -89,6 +89,16 @@ Public Class ToolBox
         AddHandler GlobalDisplaySettings.PropertyChanged, New PropertyChangedEventHandler(AddressOf GlobalDisplaySettings_PropertyChanged)
     End Sub
 
+    Private Sub OnToolBoxLoaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        ' Subscribe again when the toolbox is shown; removing first keeps a single subscription.
+        RemoveHandler GlobalDisplaySettings.PropertyChanged, AddressOf GlobalDisplaySettings_PropertyChanged
+        AddHandler GlobalDisplaySettings.PropertyChanged, AddressOf GlobalDisplaySettings_PropertyChanged
+    End Sub
+
+    Private Sub OnToolBoxUnloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
+        RemoveHandler GlobalDisplaySettings.PropertyChanged, AddressOf GlobalDisplaySettings_PropertyChanged
+    End Sub
+
     Private Sub GlobalDisplaySettings_PropertyChanged(sender As Object, e As PropertyChangedEventArgs)
         If e.PropertyName = "Mode" Then
             SetActiveTool(GlobalDisplaySettings.Mode)
