@@ -361,11 +361,18 @@ Public Class BuildingToolBoxItem
         ' Selected in step both ways.
         BuildingExpander.SetBinding(Expander.IsExpandedProperty, BuildingSelectedBinding)
 
+        RemoveHandler GlobalEventThingy.SelectedToolChanged, AddressOf GlobalEventThingy_SelectedToolChanged
+        AddHandler GlobalEventThingy.SelectedToolChanged, AddressOf GlobalEventThingy_SelectedToolChanged
+
         ' http://stackoverflow.com/questions/86586/how-to-set-expanded-for-a-collapsed-wpf-expander
         If DoSelectAfterLoad = True Then
             ' Set after the binding exists so the expander opens with it.
             Selected = True
         End If
+    End Sub
+
+    Private Sub BuildingToolBoxItem_Unloaded(sender As Object, e As RoutedEventArgs) Handles Me.Unloaded
+        RemoveHandler GlobalEventThingy.SelectedToolChanged, AddressOf GlobalEventThingy_SelectedToolChanged
     End Sub
 
     Private Sub GridAddFloor_MouseUp(sender As Object, e As MouseButtonEventArgs) Handles GridAddFloor.MouseUp
@@ -891,7 +898,8 @@ Public Class BuildingToolBoxItem
     End Sub
 
     Private Sub bwGetLockStatus_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bwGetLockStatus.RunWorkerCompleted
-        ' If the lookup threw, reading e.Result rethrows that error here.
+        ' If the lookup threw, the error is in e.Error and LockStatus is left as it is.
+        If e.Error IsNot Nothing Then Exit Sub
         LockStatus = e.Result
     End Sub
 
