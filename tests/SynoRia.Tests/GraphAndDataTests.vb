@@ -26,12 +26,14 @@ Public Class GraphAndDataTests
     <Theory>
     <InlineData("", "ABCDE", "EDCBA")>
     <InlineData("path", "AFE", "EFA")>
+    <InlineData("pathBack", "AFE", "EFA")>
     <InlineData("node", "AFE", "EFA")>
     <InlineData("both", "none", "none")>
     Public Sub RouteFollowsTheDrawnPathsAroundErasedOnes(erased As String, there As String, back As String)
         Dim g As New Graph, n = Floor(g)
-        If erased <> "node" AndAlso erased <> "" Then g.RemoveArc(n(1).ArcGoingTo(n(2)), True)
-        If erased <> "path" AndAlso erased <> "" Then g.RemoveNode(n(If(erased = "node", 2, 5)))
+        If erased = "path" OrElse erased = "both" Then g.RemoveArc(n(1).ArcGoingTo(n(2)), True)
+        If erased = "pathBack" Then g.RemoveArc(n(2).ArcGoingTo(n(1)), True)
+        If erased = "node" OrElse erased = "both" Then g.RemoveNode(n(If(erased = "node", 2, 5)))
         Assert.Equal({there, back}, {Route(g, n, "AE"), Route(g, n, "EA")})
     End Sub
 

@@ -24,6 +24,7 @@ Public Class GraphAndDataTests
     <InlineData("weight", 2, "0 3 2")>
     <InlineData("node", 2, "0 3 2")>
     <InlineData("erased", 2, "0 3 2")>
+    <InlineData("erasedBack", 2, "0 3 2")>
     <InlineData("waypoint", 2, "0 3 2")>
     <InlineData("waypoint", 1, "0 1")>
     <InlineData("blocked", 2, "none")>
@@ -36,6 +37,7 @@ Public Class GraphAndDataTests
             Case "weight" : bc.Weight = 2
             Case "node" : n(1).Passable = False
             Case "erased" : g.RemoveNode(n(1))
+            Case "erasedBack" : g.RemoveArc(n(2).ArcGoingTo(n(1)))
             Case "waypoint" : n(1).isWayPoint = True
             Case "blocked" : n(1).Passable = False : n(3).Passable = False
         End Select
