@@ -297,13 +297,13 @@ Partial Public Class ProjectData
                 ' Matching uses only X and Y within this floor's graph. If several nodes share the
                 ' coordinates, the last one in g.Nodes wins. An edge whose start or end matches no
                 ' node is silently skipped.
-                For Each nxxx As Node In g.Nodes
-                    If nxxx.X = sn1.X AndAlso nxxx.Y = sn1.Y Then
-                        sn1 = nxxx
+                For Each graphNode As Node In g.Nodes
+                    If graphNode.X = sn1.X AndAlso graphNode.Y = sn1.Y Then
+                        sn1 = graphNode
                         foundstart = True
                     End If
-                    If nxxx.X = en1.X AndAlso nxxx.Y = en1.Y Then
-                        en1 = nxxx
+                    If graphNode.X = en1.X AndAlso graphNode.Y = en1.Y Then
+                        en1 = graphNode
                         foundEnd = True
                     End If
                 Next
@@ -356,24 +356,24 @@ Partial Public Class ProjectData
         xEleNewFirstFloorObj.SetAttribute("floorNum", 0)
         Dim allNodesInAllFloors As XmlElement = xdoc.CreateElement("nodes")
         Dim nodeCounter As Integer = 0
-        For Each ajdh As Node In listOfAllFloorsNodes
+        For Each mergedNode As Node In listOfAllFloorsNodes
             nodeCounter += 1
             Dim xNode As XmlElement = xdoc.CreateElement("node")
-            xNode.SetAttribute("x", ajdh.Position.X.ToString())
-            xNode.SetAttribute("y", ajdh.Position.Y.ToString())
-            xNode.SetAttribute("z", ajdh.Position.Z.ToString())
-            xNode.SetAttribute("isWayPoint", ajdh.isWayPoint.ToString())
-            xNode.SetAttribute("isElevator", ajdh.isElevator.ToString())
-            xNode.SetAttribute("isStaircase", ajdh.isStaircase.ToString())
-            xNode.SetAttribute("floorNumber", ajdh.FloorNumber.ToString())
+            xNode.SetAttribute("x", mergedNode.Position.X.ToString())
+            xNode.SetAttribute("y", mergedNode.Position.Y.ToString())
+            xNode.SetAttribute("z", mergedNode.Position.Z.ToString())
+            xNode.SetAttribute("isWayPoint", mergedNode.isWayPoint.ToString())
+            xNode.SetAttribute("isElevator", mergedNode.isElevator.ToString())
+            xNode.SetAttribute("isStaircase", mergedNode.isStaircase.ToString())
+            xNode.SetAttribute("floorNumber", mergedNode.FloorNumber.ToString())
             ' Only elevator and staircase nodes carry AssocFloorNode in the output.
-            If ajdh.isElevator OrElse ajdh.isStaircase Then
-                Dim isStr As String = ajdh.AssocFloorNodeString
+            If mergedNode.isElevator OrElse mergedNode.isStaircase Then
+                Dim isStr As String = mergedNode.AssocFloorNodeString
                 If isStr.Contains(",") Then
                     Dim DifArr1() As String = isStr.Split(",")
                     Dim DifArr As New List(Of String)
-                    For IAJS As Integer = 0 To DifArr1.Length - 1
-                        DifArr.Add(DifArr1(IAJS))
+                    For partIndex As Integer = 0 To DifArr1.Length - 1
+                        DifArr.Add(DifArr1(partIndex))
                     Next
 
                     ' Walks backwards so RemoveAt never shifts an entry still to be visited. For
@@ -408,23 +408,23 @@ Partial Public Class ProjectData
                 xNode.SetAttribute("AssocFloorNode", isStr.Replace(",,", ","))
             End If
 
-            xNode.SetAttribute("Passable", ajdh.Passable.ToString())
-            xNode.SetAttribute("roomNumber", ajdh.roomNumber)
-            xNode.SetAttribute("roomDescription", ajdh.roomDescription)
-            xNode.SetAttribute("isExtraNode", ajdh.isExtraNode.ToString())
-            xNode.SetAttribute("PoiCategoryName", ajdh.PoiCategoryName)
-            xNode.SetAttribute("IsKiosk", ajdh.IsKiosk)
-            xNode.SetAttribute("Accessible", ajdh.isAccessible.ToString())
-            xNode.SetAttribute("IsBuildingEntrance", ajdh.IsBuildingEntrance)
-            xNode.SetAttribute("ID", ajdh.ID)
+            xNode.SetAttribute("Passable", mergedNode.Passable.ToString())
+            xNode.SetAttribute("roomNumber", mergedNode.roomNumber)
+            xNode.SetAttribute("roomDescription", mergedNode.roomDescription)
+            xNode.SetAttribute("isExtraNode", mergedNode.isExtraNode.ToString())
+            xNode.SetAttribute("PoiCategoryName", mergedNode.PoiCategoryName)
+            xNode.SetAttribute("IsKiosk", mergedNode.IsKiosk)
+            xNode.SetAttribute("Accessible", mergedNode.isAccessible.ToString())
+            xNode.SetAttribute("IsBuildingEntrance", mergedNode.IsBuildingEntrance)
+            xNode.SetAttribute("ID", mergedNode.ID)
 
-            If Not IsNothing(ajdh.Departments) AndAlso ajdh.Departments.Length > 0 Then
-                For I As Integer = 0 To ajdh.Departments.Length - 1
-                    Dim hjagjgh As XmlElement = xdoc.CreateElement("Department")
+            If Not IsNothing(mergedNode.Departments) AndAlso mergedNode.Departments.Length > 0 Then
+                For I As Integer = 0 To mergedNode.Departments.Length - 1
+                    Dim xDepartment As XmlElement = xdoc.CreateElement("Department")
                     ' The department id is its zero-based index within this node.
-                    hjagjgh.SetAttribute("id", I)
-                    hjagjgh.SetAttribute("name", ajdh.Departments(I))
-                    xNode.AppendChild(hjagjgh)
+                    xDepartment.SetAttribute("id", I)
+                    xDepartment.SetAttribute("name", mergedNode.Departments(I))
+                    xNode.AppendChild(xDepartment)
                 Next
             End If
 
@@ -441,36 +441,36 @@ Partial Public Class ProjectData
         allArcsInAllFloors.SetAttribute("ArcsList_Count", listOfAllFloorsArcs.Count)
         Dim twowaylistarcs As New List(Of Arc)
         For I = 0 To listOfAllFloorsArcs.Count - 1
-            Dim ght As Arc = listOfAllFloorsArcs(I)
+            Dim floorArc As Arc = listOfAllFloorsArcs(I)
             ' An arc is skipped when it is the opposite of a two-way arc already written, so each
             ' two-way pair gives one edge element.
-            If twowaylistarcs.Contains(ght) Then
+            If twowaylistarcs.Contains(floorArc) Then
                 Continue For
             End If
             arcid2 += 1
             Dim xArc As XmlElement = xdoc.CreateElement("edge")
             xArc.SetAttribute("IsElevator", "False")
-            xArc.SetAttribute("x", ght.StartNode.X.ToString())
-            xArc.SetAttribute("y", ght.StartNode.Y.ToString())
-            xArc.SetAttribute("endx", ght.EndNode.X.ToString())
-            xArc.SetAttribute("endy", ght.EndNode.Y.ToString())
+            xArc.SetAttribute("x", floorArc.StartNode.X.ToString())
+            xArc.SetAttribute("y", floorArc.StartNode.Y.ToString())
+            xArc.SetAttribute("endx", floorArc.EndNode.X.ToString())
+            xArc.SetAttribute("endy", floorArc.EndNode.Y.ToString())
 
             ' The oneway attribute is the inverse of isTwoWay. A two-way arc is written once with
             ' oneway False, and its opposite arc is recorded so the later loop skips it.
             Dim isTwowaytempb As Boolean = True
-            If ght.isTwoWay Then
+            If floorArc.isTwoWay Then
                 isTwowaytempb = False
-                If Not twowaylistarcs.Contains(ght.oppositeArc) Then
-                    twowaylistarcs.Add(ght.oppositeArc)
+                If Not twowaylistarcs.Contains(floorArc.oppositeArc) Then
+                    twowaylistarcs.Add(floorArc.oppositeArc)
                 End If
             End If
-            xArc.SetAttribute("Passable", ght.Passable.ToString())
-            xArc.SetAttribute("Accessible", ght.isAccessible.ToString())
+            xArc.SetAttribute("Passable", floorArc.Passable.ToString())
+            xArc.SetAttribute("Accessible", floorArc.isAccessible.ToString())
 
             xArc.SetAttribute("oneway", isTwowaytempb.ToString())
-            xArc.SetAttribute("weight", ght.Weight.ToString())
-            xArc.SetAttribute("Name", ght.StreetName)
-            xArc.SetAttribute("isExtraArc", ght.isExtraArc.ToString())
+            xArc.SetAttribute("weight", floorArc.Weight.ToString())
+            xArc.SetAttribute("Name", floorArc.StreetName)
+            xArc.SetAttribute("isExtraArc", floorArc.isExtraArc.ToString())
             xArc.SetAttribute("ID", arcid2.ToString())
             allArcsInAllFloors.AppendChild(xArc)
         Next
@@ -489,27 +489,27 @@ Partial Public Class ProjectData
                     ' All floors are in one list here, so only the y offsets keep floors apart. An
                     ' exact match is tried first, then a match after rounding both values with
                     ' CInt. fval1/fval2 keep the searched y before the node is replaced.
-                    For Each ajkf As Node In listOfAllFloorsNodes
-                        If ajkf.X = elevanode.X AndAlso ajkf.Y = elevanode.Y Then
+                    For Each candidateNode As Node In listOfAllFloorsNodes
+                        If candidateNode.X = elevanode.X AndAlso candidateNode.Y = elevanode.Y Then
 
                             fval1 = elevanode.Y
-                            elevanode = ajkf
+                            elevanode = candidateNode
                             f1found = True
-                        ElseIf (CInt(ajkf.X) = CInt(elevanode.X) AndAlso CInt(ajkf.Y) = CInt(elevanode.Y)) Then
+                        ElseIf (CInt(candidateNode.X) = CInt(elevanode.X) AndAlso CInt(candidateNode.Y) = CInt(elevanode.Y)) Then
 
                             fval1 = elevanode.Y
-                            elevanode = ajkf
+                            elevanode = candidateNode
                             f1found = True
                         End If
-                        If ajkf.X = floornode.X AndAlso ajkf.Y = floornode.Y Then
+                        If candidateNode.X = floornode.X AndAlso candidateNode.Y = floornode.Y Then
 
                             fval2 = floornode.Y
-                            floornode = ajkf
+                            floornode = candidateNode
                             f2found = True
-                        ElseIf (CInt(ajkf.X) = CInt(floornode.X) AndAlso CInt(ajkf.Y) = CInt(floornode.Y)) Then
+                        ElseIf (CInt(candidateNode.X) = CInt(floornode.X) AndAlso CInt(candidateNode.Y) = CInt(floornode.Y)) Then
 
                             fval2 = floornode.Y
-                            floornode = ajkf
+                            floornode = candidateNode
                             f2found = True
                         End If
                         ' Stops scanning once both ends are resolved. A later match for the same
@@ -536,13 +536,13 @@ Partial Public Class ProjectData
 
                         Dim repeatPoss1 As Boolean = False
                         Dim repeatPoss2 As Boolean = False
-                        For Each aj1f As Arc In allelevatorarcs
-                            If aj1f.StartNode.Equals(possible1.StartNode) AndAlso _
-                               aj1f.EndNode.Equals(possible1.EndNode) Then
+                        For Each existingArc As Arc In allelevatorarcs
+                            If existingArc.StartNode.Equals(possible1.StartNode) AndAlso _
+                               existingArc.EndNode.Equals(possible1.EndNode) Then
                                 repeatPoss1 = True
                             End If
-                            If aj1f.StartNode.Equals(possible1.StartNode) AndAlso _
-                               aj1f.EndNode.Equals(possible1.EndNode) Then
+                            If existingArc.StartNode.Equals(possible1.StartNode) AndAlso _
+                               existingArc.EndNode.Equals(possible1.EndNode) Then
                                 repeatPoss2 = True
                             End If
                             If repeatPoss1 AndAlso repeatPoss2 Then
@@ -596,34 +596,34 @@ Partial Public Class ProjectData
         ' Lift edges continue the arcid2 numbering after the floor edges, so edge IDs stay unique.
         ' For example, after 40 floor edges the first lift edge gets ID 41.
         For I = 0 To allelevatorarcs.Count - 1
-            Dim ght As Arc = allelevatorarcs(I)
-            If twowaylistarcs.Contains(ght) Then
+            Dim liftArc As Arc = allelevatorarcs(I)
+            If twowaylistarcs.Contains(liftArc) Then
                 Continue For
             End If
             arcid2 += 1
 
             Dim xArc As XmlElement = xdoc.CreateElement("edge")
             xArc.SetAttribute("IsElevator", "True")
-            xArc.SetAttribute("x", ght.StartNode.X.ToString())
-            xArc.SetAttribute("y", ght.StartNode.Y.ToString())
-            xArc.SetAttribute("endx", ght.EndNode.X.ToString())
-            xArc.SetAttribute("endy", ght.EndNode.Y.ToString())
+            xArc.SetAttribute("x", liftArc.StartNode.X.ToString())
+            xArc.SetAttribute("y", liftArc.StartNode.Y.ToString())
+            xArc.SetAttribute("endx", liftArc.EndNode.X.ToString())
+            xArc.SetAttribute("endy", liftArc.EndNode.Y.ToString())
             ' Only lift edges carry LiftTypeAsInt.
-            xArc.SetAttribute("LiftTypeAsInt", ght.LiftType)
+            xArc.SetAttribute("LiftTypeAsInt", liftArc.LiftType)
             Dim isTwowaytempb As Boolean = True
-            If ght.isTwoWay Then
+            If liftArc.isTwoWay Then
                 isTwowaytempb = False
-                If Not twowaylistarcs.Contains(ght.oppositeArc) Then
-                    twowaylistarcs.Add(ght.oppositeArc)
+                If Not twowaylistarcs.Contains(liftArc.oppositeArc) Then
+                    twowaylistarcs.Add(liftArc.oppositeArc)
                 End If
             End If
-            xArc.SetAttribute("Passable", ght.Passable.ToString())
-            xArc.SetAttribute("Accessible", ght.isAccessible.ToString())
+            xArc.SetAttribute("Passable", liftArc.Passable.ToString())
+            xArc.SetAttribute("Accessible", liftArc.isAccessible.ToString())
 
             xArc.SetAttribute("oneway", isTwowaytempb.ToString())
-            xArc.SetAttribute("weight", ght.Weight.ToString())
-            xArc.SetAttribute("Name", ght.StreetName)
-            xArc.SetAttribute("isExtraArc", ght.isExtraArc.ToString())
+            xArc.SetAttribute("weight", liftArc.Weight.ToString())
+            xArc.SetAttribute("Name", liftArc.StreetName)
+            xArc.SetAttribute("isExtraArc", liftArc.isExtraArc.ToString())
             xArc.SetAttribute("ID", arcid2.ToString())
             allArcsInAllFloors.AppendChild(xArc)
         Next
