@@ -248,8 +248,8 @@ ByVal bPnt1 As Point, ByVal bPnt2 As Point) As Point
             ArcsPanel.Children.Remove(oldAC)
             oldAC.IsDeleted = True
             Dim OldList = New List(Of Arc)
-            For Each Arfefe In oldAC.Arcs
-                OldList.Add(Arfefe)
+            For Each oldArc In oldAC.Arcs
+                OldList.Add(oldArc)
             Next
             UndoList.Add(New DeleteRecord(Me, oldAC, OldList))
         Next
