@@ -364,7 +364,6 @@ Partial Public Class HomeWindow2
     End Sub
 
     Private Sub mnuWebPreview_Click(sender As Object, e As RoutedEventArgs)
-        Dim stst As Object = sender.Name
     End Sub
 
     Private Sub mnuExit_Click(sender As Object, e As RoutedEventArgs) Handles mnuExit.Click

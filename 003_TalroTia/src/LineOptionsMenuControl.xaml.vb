@@ -96,8 +96,6 @@ Public Class LineOptionsMenuControl
         ' Moving focus to pathWidth fires NodeSize_GotFocus, which closes the open pickers.
         pathWidth.Focus()
       End If
-    Else
-      Dim foic As String = ""
     End If
   End Sub
 
