@@ -124,8 +124,8 @@ ByVal bPnt1 As Point, ByVal bPnt2 As Point) As Point
     End Function
 
     ''' <summary>
-    ''' Moves past a, away from b, by distance units. Example: a = (10,0), b = (0,0) and distance 5
-    ''' give (15,0).
+    ''' Moves from a toward b by distance units (the - operator gives b minus a). Example: a = (10,0),
+    ''' b = (0,0) and distance 5 give (5,0).
     ''' </summary>
     Private Function GetExtendedPoint(a As Vector2, b As Vector2, distance As Double) As Vector2
         Dim AB As Vector2 = a - b
