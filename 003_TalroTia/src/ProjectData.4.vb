@@ -43,7 +43,7 @@ Partial Public Class ProjectData
 
         ' A building kept only because of its name still ends in the exception below when no
         ' building carries the id.
-        Dim MainBuildingNode As XmlNode = xmlDoc.SelectSingleNode("//building[@id=" & XPathLiteral(buildId) & "]")
+        Dim MainBuildingNode As XmlNode = xmlDoc.SelectSingleNode("//building[@id=" & XPathStringLiteral(buildId) & "]")
         If IsNothing(MainBuildingNode) Then
             Throw New Exception("Failed To Load Building Data For The Building ID {" & buildId & "}")
         End If
@@ -53,12 +53,12 @@ Partial Public Class ProjectData
 
 
         '' Save the Elevator Groups
-        Dim VerticleLiftGrpsBuilding As XmlNode = xmlDoc.SelectSingleNode("//building[@name=" & XPathLiteral(buildName) & "][@id=" & XPathLiteral(buildId) & "]/VerticalLiftGroups")
+        Dim VerticleLiftGrpsBuilding As XmlNode = xmlDoc.SelectSingleNode("//building[@name=" & XPathStringLiteral(buildName) & "][@id=" & XPathStringLiteral(buildId) & "]/VerticalLiftGroups")
         ' Groups are read from the XML only when the building holds none yet. When groups already
         ' exist, they are used as they are and the lift XML keeps its unshifted positions.
         If CurrentlySelectedBuilding.ElevatorGroups.Count = 0 AndAlso Not IsNothing(VerticleLiftGrpsBuilding) Then
 
-            For Each VerticleLift As XmlNode In XMLDoc2.SelectNodes("//building[@name=" & XPathLiteral(buildName) & "][@id=" & XPathLiteral(buildId) & "]/VerticalLiftGroups/VerticalLift")
+            For Each VerticleLift As XmlNode In XMLDoc2.SelectNodes("//building[@name=" & XPathStringLiteral(buildName) & "][@id=" & XPathStringLiteral(buildId) & "]/VerticalLiftGroups/VerticalLift")
 
 
                 Dim ElevG As New VerticalLiftEx
@@ -67,13 +67,13 @@ Partial Public Class ProjectData
 
                 ' The path starts with "//", so it selects from the whole document by building and
                 ' lift ID rather than relative to VerticleLift.
-                For Each FloorNode As XmlNode In VerticleLift.SelectNodes("//building[@name=" & XPathLiteral(buildName) & "][@id=" & XPathLiteral(buildId) & "]/VerticalLiftGroups/VerticalLift[@ID='" & VerticleLift.Attributes("ID").Value & "']/FloorNodes/FloorNode")
+                For Each FloorNode As XmlNode In VerticleLift.SelectNodes("//building[@name=" & XPathStringLiteral(buildName) & "][@id=" & XPathStringLiteral(buildId) & "]/VerticalLiftGroups/VerticalLift[@ID='" & VerticleLift.Attributes("ID").Value & "']/FloorNodes/FloorNode")
 
 
                     Dim elev As New Elevator
                     elev.OwnersFloorNumber = CInt(FloorNode.Attributes("FloorNumber").Value)
 
-                    Dim xmlNodeOwnersNode As XmlNode = FloorNode.SelectSingleNode("//building[@name=" & XPathLiteral(buildName) & "][@id=" & XPathLiteral(buildId) & "]/VerticalLiftGroups/VerticalLift[@ID='" & VerticleLift.Attributes("ID").Value & "']/FloorNodes/FloorNode[@FloorNumber='" & FloorNode.Attributes("FloorNumber").Value & "']/Node")
+                    Dim xmlNodeOwnersNode As XmlNode = FloorNode.SelectSingleNode("//building[@name=" & XPathStringLiteral(buildName) & "][@id=" & XPathStringLiteral(buildId) & "]/VerticalLiftGroups/VerticalLift[@ID='" & VerticleLift.Attributes("ID").Value & "']/FloorNodes/FloorNode[@FloorNumber='" & FloorNode.Attributes("FloorNumber").Value & "']/Node")
 
                     Dim pointOwner As Point3D = Point3D.FromString(xmlNodeOwnersNode.Attributes("Position").Value)
                     elev.OwnersNode_NotOffset = New Node(CInt(pointOwner.X), CInt(pointOwner.Y), elev.OwnersFloorNumber)
@@ -143,7 +143,7 @@ Partial Public Class ProjectData
 
         '' Lets make sure that the code is too get all the floor nodes for each floor nodes .... Although the windows6 project has its xml in the correct format
         Dim floorXmlNodes As XmlNodeList
-        floorXmlNodes = xmlDoc.SelectNodes("//building[@name=" & XPathLiteral(buildName) & "][@id=" & XPathLiteral(buildId) & "]/floor")
+        floorXmlNodes = xmlDoc.SelectNodes("//building[@name=" & XPathStringLiteral(buildName) & "][@id=" & XPathStringLiteral(buildId) & "]/floor")
 
         'Declare Variables
         Dim _Name As String
@@ -164,7 +164,7 @@ Partial Public Class ProjectData
 
             ' This lookup is not scoped to the building. It only sees the kept buildings because
             ' the others were removed above.
-            xmlMap = xmlDoc.SelectSingleNode("//floor[@name=" & XPathLiteral(_Name) & "][@floorNum=" & XPathLiteral(_FloorNum) & "]/map")
+            xmlMap = xmlDoc.SelectSingleNode("//floor[@name=" & XPathStringLiteral(_Name) & "][@floorNum=" & XPathStringLiteral(_FloorNum) & "]/map")
             If Not IsNothing(xmlMap) Then
                 If Not IsNothing(xmlMap.Attributes("path")) Then
                     SinglegFloorNodes.MapImageName = xmlMap.Attributes("path").Value
@@ -173,7 +173,7 @@ Partial Public Class ProjectData
                 End If
             End If
 
-            xmlNodes = xmlDoc.SelectNodes("//building[@name=" & XPathLiteral(buildName) & "][@id=" & XPathLiteral(buildId) & "]/floor[@name=" & XPathLiteral(_Name) & "][@floorNum=" & XPathLiteral(_FloorNum) & "]/nodes/node")
+            xmlNodes = xmlDoc.SelectNodes("//building[@name=" & XPathStringLiteral(buildName) & "][@id=" & XPathStringLiteral(buildId) & "]/floor[@name=" & XPathStringLiteral(_Name) & "][@floorNum=" & XPathStringLiteral(_FloorNum) & "]/nodes/node")
             For Each nodeXml As XmlNode In xmlNodes
 
                 ' Extra nodes are never added, so an edge ending at one finds no endpoint and is
@@ -255,7 +255,7 @@ Partial Public Class ProjectData
             Next
 
             '######## LOOP ARCS ########
-            xmlNodes = xmlDoc.SelectNodes("//building[@name=" & XPathLiteral(buildName) & "][@id=" & XPathLiteral(buildId) & "]/floor[@name=" & XPathLiteral(_Name) & "][@floorNum=" & XPathLiteral(_FloorNum) & "]/edges/edge")
+            xmlNodes = xmlDoc.SelectNodes("//building[@name=" & XPathStringLiteral(buildName) & "][@id=" & XPathStringLiteral(buildId) & "]/floor[@name=" & XPathStringLiteral(_Name) & "][@floorNum=" & XPathStringLiteral(_FloorNum) & "]/edges/edge")
             For Each edgeXml As XmlNode In xmlNodes
 
                 'Declare Variables
@@ -783,16 +783,6 @@ Partial Public Class ProjectData
 
 
         Return combinedXml
-    End Function
-
-    Private Shared Function XPathLiteral(ByVal value As String) As String
-        If Not value.Contains("'") Then
-            Return "'" & value & "'"
-        End If
-        If Not value.Contains("""") Then
-            Return """" & value & """"
-        End If
-        Return "concat('" & value.Replace("'", "',""'"",'") & "')"
     End Function
 
 End Class
