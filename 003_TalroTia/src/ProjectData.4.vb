@@ -674,8 +674,8 @@ Partial Public Class ProjectData
                                 foundmatchforelevatorArc1 = True
                             End If
 
-                            If addedArc.StartNode.Equals(elevatorArc2.StartNode) AndAlso _
-                               addedArc.EndNode.Equals(elevatorArc2.EndNode) Then
+                            If addedArc.StartNode.Equals(elevatorArc1.StartNode) AndAlso _
+                               addedArc.EndNode.Equals(elevatorArc1.EndNode) Then
                                 foundmatchforelevatorArc2 = True
                             End If
 
