@@ -602,12 +602,12 @@ Partial Public Class ArcControl
 
 #Region "----- Define One DependencyProperty for Visibility -----"
 
-    ''' <summary>Arc Visibility Brush</summary>
-    Public Property ArcVisibility() As Brush
+    ''' <summary>Arc Visibility</summary>
+    Public Property ArcVisibility() As Visibility
         Get
-            Return CType(GetValue(ArcVisibilityProperty), Brush)
+            Return CType(GetValue(ArcVisibilityProperty), Visibility)
         End Get
-        Set(ByVal value As Brush)
+        Set(ByVal value As Visibility)
             SetValue(ArcVisibilityProperty, value)
         End Set
     End Property
