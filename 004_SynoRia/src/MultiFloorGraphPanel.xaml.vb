@@ -194,8 +194,8 @@ Public Class MultiFloorGraphPanel
 
     ''' <summary>
     ''' When hidden, the panel detaches its toolbox and group handlers so it ignores changes. When
-    ''' shown again, it resets each lift arc's passability from its group's IsDisabled state, which
-    ''' catches changes made while it was hidden.
+    ''' shown again, it attaches them again and resets each lift arc's passability from its group's
+    ''' IsDisabled state, which catches changes made while it was hidden.
     ''' </summary>
     Private Sub MultiFloorGraphPanel_IsVisibleChanged(sender As Object, e As System.Windows.DependencyPropertyChangedEventArgs) Handles Me.IsVisibleChanged
         If Not Me.IsVisible Then
@@ -222,7 +222,40 @@ Public Class MultiFloorGraphPanel
                 Next
             End If
         Else
+            ' The handlers detached when the panel was hidden are attached again, once each.
+            If Not IsNothing(_Elevator_ToolBox_ByRef) Then
+                RemoveHandler _Elevator_ToolBox_ByRef.CreateGroupRequested, AddressOf Elevator_ToolBox_ByRef_CreateGroupRequested
+                AddHandler _Elevator_ToolBox_ByRef.CreateGroupRequested, AddressOf Elevator_ToolBox_ByRef_CreateGroupRequested
+                RemoveHandler _Elevator_ToolBox_ByRef.ClearSelection, AddressOf Elevator_ToolBox_ByRef_ClearSelection
+                AddHandler _Elevator_ToolBox_ByRef.ClearSelection, AddressOf Elevator_ToolBox_ByRef_ClearSelection
+                RemoveHandler _Elevator_ToolBox_ByRef.DeleteGroupRequested, AddressOf Elevator_ToolBox_ByRef_DeleteGroupRequested
+                AddHandler _Elevator_ToolBox_ByRef.DeleteGroupRequested, AddressOf Elevator_ToolBox_ByRef_DeleteGroupRequested
+                RemoveHandler _Elevator_ToolBox_ByRef.TestPathCheckedChanged, AddressOf Elevator_ToolBox_ByRef_TestPathCheckedChanged
+                AddHandler _Elevator_ToolBox_ByRef.TestPathCheckedChanged, AddressOf Elevator_ToolBox_ByRef_TestPathCheckedChanged
+                RemoveHandler _Elevator_ToolBox_ByRef.TreeViewSelectedItemChanged, AddressOf Elevator_ToolBox_ByRef_TreeViewSelectedItemChanged
+                AddHandler _Elevator_ToolBox_ByRef.TreeViewSelectedItemChanged, AddressOf Elevator_ToolBox_ByRef_TreeViewSelectedItemChanged
+                RemoveHandler _Elevator_ToolBox_ByRef.ZoomChanged, AddressOf Elevator_ToolBox_ByRef_ZoomChanged
+                AddHandler _Elevator_ToolBox_ByRef.ZoomChanged, AddressOf Elevator_ToolBox_ByRef_ZoomChanged
+                RemoveHandler _Elevator_ToolBox_ByRef.UpdateGroupRequested, AddressOf Elevator_ToolBox_ByRef_UpdateGroupRequested
+                AddHandler _Elevator_ToolBox_ByRef.UpdateGroupRequested, AddressOf Elevator_ToolBox_ByRef_UpdateGroupRequested
+                RemoveHandler _Elevator_ToolBox_ByRef.TreeViewItem_MouseIn, AddressOf TreeViewItem_MouseIn
+                AddHandler _Elevator_ToolBox_ByRef.TreeViewItem_MouseIn, AddressOf TreeViewItem_MouseIn
+                RemoveHandler _Elevator_ToolBox_ByRef.TreeViewItem_MouseOut, AddressOf TreeViewItem_MouseOut
+                AddHandler _Elevator_ToolBox_ByRef.TreeViewItem_MouseOut, AddressOf TreeViewItem_MouseOut
+            End If
             For Each vle As VerticalLiftEx In GlobalFunctions.CurrentlySelectedBuilding.ElevatorGroups
+                RemoveHandler vle.DeleteRequested, AddressOf Elevator_ToolBox_ByRef_DeleteGroupRequested
+                AddHandler vle.DeleteRequested, AddressOf Elevator_ToolBox_ByRef_DeleteGroupRequested
+                RemoveHandler vle.ElevatorDeleted, AddressOf Elevator_ToolBox_ByRef_ElevatorDeleted
+                AddHandler vle.ElevatorDeleted, AddressOf Elevator_ToolBox_ByRef_ElevatorDeleted
+                RemoveHandler vle.DirectionChanged, AddressOf Elevator_Toolbox_ByRef_DirectionChanged
+                AddHandler vle.DirectionChanged, AddressOf Elevator_Toolbox_ByRef_DirectionChanged
+                RemoveHandler vle.IsDisabledChanged, AddressOf Elevator_Toolbox_ByRef_IsDisabledChanged
+                AddHandler vle.IsDisabledChanged, AddressOf Elevator_Toolbox_ByRef_IsDisabledChanged
+                RemoveHandler vle.TypeChanged, AddressOf Elevator_Toolbox_ByRef_TypeChanged
+                AddHandler vle.TypeChanged, AddressOf Elevator_Toolbox_ByRef_TypeChanged
+                RemoveHandler vle.WeightChanged, AddressOf Elevator_Toolbox_ByRef_WeightChanged
+                AddHandler vle.WeightChanged, AddressOf Elevator_Toolbox_ByRef_WeightChanged
                 For i As Integer = ArcsPanel.Children.Count - 1 To 0 Step -1
                     Dim ac As ArcControl = ArcsPanel.Children(i)
                     If ac.IsElevator Then
@@ -1243,7 +1276,8 @@ RestartSearch:
             If ac.IsElevator Then
                 ' An arc control belongs to the group when both its start and end TrueIDs match
                 ' elevators of the group. The flags carry over between elevators, so start and end
-                ' may match different ones. The handlers below use the same test.
+                ' may match different ones. The handlers below use the same test, except
+                ' ElevatorDeleted, which takes either end.
                 Dim IstartEC_Found As Boolean = False, IEndEC_Found As Boolean = False
                 For Each el As Elevator In sender.Elevators
                     If ac.EllipseEx_Start.TrueID = el.EllipseControlTrueId Then IstartEC_Found = True
@@ -1263,9 +1297,10 @@ RestartSearch:
     End Sub
 
     ''' <summary>
-    ''' Handles removal of one elevator from a group. With one or no elevators left, the group's
-    ''' arcs and the group itself go, because a lift needs at least two floors. Otherwise the group
-    ''' is rebuilt from its remaining elevators.
+    ''' Handles removal of one elevator from a group. The deleted elevator is no longer in the
+    ''' group, so every lift arc with either end on a remaining elevator is removed. With one or no
+    ''' elevators left the group itself goes, because a lift needs at least two floors. Otherwise
+    ''' the group is rebuilt from its remaining elevators.
     ''' </summary>
     Private Sub Elevator_ToolBox_ByRef_ElevatorDeleted(sender As VerticalLiftEx)
         tmrFindPath.Stop()
@@ -1280,7 +1315,7 @@ RestartSearch:
                         If ac.EllipseEx_Start.TrueID = el.EllipseControlTrueId Then IstartEC_Found = True
                         If ac.EllipseEx_End.TrueID = el.EllipseControlTrueId Then IEndEC_Found = True
 
-                        If IstartEC_Found AndAlso IEndEC_Found Then
+                        If IstartEC_Found OrElse IEndEC_Found Then
                             For Each a As Arc In ac.Arcs
                                 Plotter.RemoveArc(a, True)
                             Next
@@ -1304,7 +1339,7 @@ RestartSearch:
                         If ac.EllipseEx_Start.TrueID = el.EllipseControlTrueId Then IstartEC_Found = True
                         If ac.EllipseEx_End.TrueID = el.EllipseControlTrueId Then IEndEC_Found = True
 
-                        If IstartEC_Found AndAlso IEndEC_Found Then
+                        If IstartEC_Found OrElse IEndEC_Found Then
                             For Each a As Arc In ac.Arcs
                                 Plotter.RemoveArc(a, True)
                             Next
@@ -1610,16 +1645,18 @@ RestartSearch:
                 Dim EC_end As EllipseControl = ElevatorToEllipseControl(selectedEx_List(i + 1))
 
 
-                If IsNothing(EC_start) OrElse IsNothing(EC_end) Then
-                End If
+                If IsNothing(EC_start) OrElse IsNothing(EC_end) Then Continue For
 
                 Dim p As New PointCollection
                 p.Add(EC_start.Point)
                 p.Add(EC_end.Point)
 
                 Dim ac As ArcControl = AddArcControl(p, Colors.Red, Colors.Red, newDirectionBoolean, EC_start, EC_end)
-                ' New controls take their passability from the group's disabled state.
+                If IsNothing(ac) Then Continue For
+                ' New controls take their passability, and its lasting value, from the group's
+                ' disabled state.
                 ac.IsPassable = Not SelectedVerticalLiftEx.IsDisabled
+                ac.IsPassable_TrueValue = ac.IsPassable
 
                 ac.IsElevator = True
 
