@@ -106,8 +106,9 @@ Partial Class GraphPanel
     End Sub
 
     Private Sub bw_uploadmapimage_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bw_uploadmapimage.RunWorkerCompleted
-        ' Reset on every completion, whatever the result holds.
-        MapImageUpdated = False
+        ' Cleared only when the service answered True, so a failed upload is sent again at the
+        ' next save.
+        If IsNothing(e.Error) AndAlso True.Equals(e.Result) Then MapImageUpdated = False
 
     End Sub
 #End Region

@@ -386,8 +386,9 @@ Partial Public Class GraphPanel
     End Sub
 
     Private Sub bw_uploadmapimage_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bw_uploadmapimage.RunWorkerCompleted
-        ' The flag is cleared whatever the upload's outcome.
-        MapImageUpdated = False
+        ' The flag is cleared only when the service answered True, so a failed upload is sent
+        ' again at the next save.
+        If IsNothing(e.Error) AndAlso True.Equals(e.Result) Then MapImageUpdated = False
     End Sub
 
     Private Sub NodesPanel_ChildAdded(child As DependencyObject) Handles NodesPanel.ChildAdded
