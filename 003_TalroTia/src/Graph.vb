@@ -722,9 +722,8 @@ Public Sub findInterSects()
         txt += "Graph.vb_ClosestArc()_Started: " + Now.ToString + vbCrLf
         For Each NextArc As Arc In LA
             i = i + 1 'just for debug purpose
-            ' Here impassable arcs are skipped when IgnorePassableProperty is True, the opposite
-            ' of ClosestNode.
-            If IgnorePassableProperty AndAlso Not NextArc.Passable Then Continue For
+            ' When IgnorePassableProperty is False, impassable arcs are skipped.
+            If IgnorePassableProperty = False AndAlso Not NextArc.Passable Then Continue For
             ProjectionPoint = Point3D.ProjectOnLine(P, NextArc.StartNode.Position, NextArc.EndNode.Position)
             Dim d As Double = Point3D.DistanceBetween(P, ProjectionPoint)
             If MinDist = -1 OrElse MinDist > d Then

@@ -348,7 +348,7 @@ Partial Public Class ProjectData
         Dim mapEl As XmlElement = xmlDoc.CreateElement("map")
 
 
-        nameOfFile = System.IO.Path.GetFileName(cmtbi.MyGraphPanel.MapImagePath)
+        nameOfFile = If(System.IO.Path.GetFileName(cmtbi.MyGraphPanel.MapImagePath), "")
         ' The same rewrite as for floor images: the directory is dropped and '+' and '#' become
         ' '_'.
         nameOfFile = nameOfFile.Replace("+", "_").Replace("#", "_")

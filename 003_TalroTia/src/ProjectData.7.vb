@@ -139,9 +139,8 @@ Partial Public Class ProjectData
             xmlCampusMap.SetAttribute("DataBaseId", cmtbi.DataBaseId)
         End If
         Dim xmlMap As XmlElement = myXmlDocument.CreateElement("map")
-        ' A Nothing MapImagePath makes GetFileName return Nothing, and the Replace call that
-        ' follows throws.
-        Dim MapPath As String = IO.Path.GetFileName(cmtbi.MyGraphPanel.MapImagePath)
+        ' A campus with no image path is written with an empty path.
+        Dim MapPath As String = If(IO.Path.GetFileName(cmtbi.MyGraphPanel.MapImagePath), "")
         MapPath = MapPath.Replace("+", "_").Replace("#", "_")
         xmlMap.SetAttribute("path", MapPath)
 

@@ -442,6 +442,7 @@ Partial Public Class ProjectData
             s = _RENTETORWebService.GetCampus(GlobalFunctions.PID)
         Catch ex As Exception
             fetched = False
+            HomeWindow2.Instance.InfoBarControl1.ShowError("'Campus Map' could not be reloaded: " & ex.Message)
         End Try
 
         ' Nothing is cleared unless the server returned data.
@@ -501,7 +502,7 @@ Partial Public Class ProjectData
         Try
             s = _RENTETORWebService.GetCampus(GlobalFunctions.PID)
         Catch ex As Exception
-
+            HomeWindow2.Instance.InfoBarControl1.ShowError("The new 'Campus Map' could not be loaded: " & ex.Message)
         End Try
 
         If Not String.IsNullOrEmpty(s) Then

@@ -46,12 +46,14 @@ Partial Public Class ProjectData
         HomeWindow2.Instance.ShowLoadingBuildingBusyIndicator(floorDisplayName & " is reloading.")
 
         Dim updatedFloor As String = ""
+        Dim fetched As Boolean = True
         Try
-            ' Any service error is swallowed and leaves the string empty. Parsing is then skipped,
-            ' but the floor is still marked saved and the indicator hidden below.
+            ' A service error is reported and leaves the string empty. Parsing is then skipped,
+            ' the floor is not marked saved, and the indicator is hidden below.
             updatedFloor = _RENTETORWebService.GetFloor(PID, ftbi.MapID)
         Catch ex As Exception
-
+            fetched = False
+            HomeWindow2.Instance.InfoBarControl1.ShowError(floorDisplayName & " could not be reloaded: " & ex.Message)
         End Try
 
         If Not String.IsNullOrEmpty(updatedFloor) Then
@@ -110,12 +112,12 @@ Partial Public Class ProjectData
         ftbi.LastGoodFloorNum = ftbi.FloorNumber
         ' The floor number must appear in the parent's AllowedFloorNumbers. With no match
         ' ElementAtOrDefault returns Nothing and reading used throws. This step also runs when the
-        ' fetch returned nothing, so the number is marked used even if the graph was not reloaded.
+        ' fetch returned nothing, since the floor keeps its number either way.
         If Enumerable.ElementAtOrDefault(ftbi.ParentBuilding.AllowedFloorNumbers.Where(Function(fni) fni.number = ftbi.FloorNumber), 0).used = False Then
             Enumerable.ElementAtOrDefault(ftbi.ParentBuilding.AllowedFloorNumbers.Where(Function(fni) fni.number = ftbi.FloorNumber), 0).used = True
         End If
 
-        ftbi.IsFloorSaved = True
+        If fetched Then ftbi.IsFloorSaved = True
 
         Console.WriteLine("LoadUpdatedFloor() Finished!")
 
@@ -150,7 +152,7 @@ Partial Public Class ProjectData
         Try
             addedCampus = _RENTETORWebService.GetFloor(PID, ftbi.MapID)
         Catch ex As Exception
-
+            HomeWindow2.Instance.InfoBarControl1.ShowError(buildingDisplayName & "'s new floor could not be loaded: " & ex.Message)
         End Try
 
         If Not String.IsNullOrEmpty(addedCampus) Then
@@ -211,7 +213,7 @@ Partial Public Class ProjectData
 
         End If
 
-        ' Set even when the fetch failed and nothing was loaded.
+        ' Set even when the fetch failed and nothing was loaded; the failure was reported above.
         ftbi.IsFloorSaved = True
 
         Console.WriteLine("LoadAddedCampus() Finished!")
@@ -346,8 +348,8 @@ Public Class PushLockStatus
         For index = 0 To fis.Length - 1
             Dim fi = fis(index)
             ' Every field is written as a JSON string through an implicit conversion, so True
-            ' becomes "True" and numbers are quoted. A field holding Nothing, such as an ItemName
-            ' left unset, makes temp Nothing and Replace throws.
+            ' becomes "True" and numbers are quoted. A field holding Nothing makes temp Nothing and
+            ' Replace throws.
             Dim temp As String = fi.GetValue(Me)
             ' Double quotes are swapped for apostrophes, so say "hi" is sent as say 'hi'.
             ' Backslashes and control characters pass through unescaped.
@@ -403,7 +405,7 @@ Public Class AddedItem
         For index = 0 To fis.Length - 1
             Dim fi = fis(index)
             Dim temp As String = fi.GetValue(Me)
-            temp = temp.Replace("""", "'")
+            If Not IsNothing(temp) Then temp = temp.Replace("""", "'")
             json += """" & fi.Name & """" & ":" & """" & temp & """"
             If numFis > 1 AndAlso index < fis.Length - 1 Then
                 json += ","
@@ -452,7 +454,7 @@ Public Class DeletedItem
         For index = 0 To fis.Length - 1
             Dim fi = fis(index)
             Dim temp As String = fi.GetValue(Me)
-            temp = temp.Replace("""", "'")
+            If Not IsNothing(temp) Then temp = temp.Replace("""", "'")
             json += """" & fi.Name & """" & ":" & """" & temp & """"
             If numFis > 1 AndAlso index < fis.Length - 1 Then
                 json += ","

@@ -112,7 +112,7 @@ Partial Public Class ProjectData
 
         ' Unlike a floor, the campus map element is written even when no image path is set.
         Dim mapElement As XmlElement = xmlDoc.CreateElement("map")
-        Dim mapFileName As String = Path.GetFileName(cmtbi.MyGraphPanel.MapImagePath)
+        Dim mapFileName As String = If(Path.GetFileName(cmtbi.MyGraphPanel.MapImagePath), "")
         mapFileName = mapFileName.Replace("+", "_").Replace("#", "_")
         mapElement.SetAttribute("path", mapFileName)
         campusElement.AppendChild(mapElement)

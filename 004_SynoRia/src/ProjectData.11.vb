@@ -22,7 +22,7 @@ Partial Public Class ProjectData
         End If
 
         Dim mapElement As Xml.XmlElement = xDoc.CreateElement("map")
-        Dim imageFileName As String = IO.Path.GetFileName(cmtbi.MyGraphPanel.MapImagePath)
+        Dim imageFileName As String = If(IO.Path.GetFileName(cmtbi.MyGraphPanel.MapImagePath), "")
         ' Only the file name is kept, with "+" and "#" changed to "_". For example,
         ' "C:\maps\Hall#2+A.png" becomes "Hall_2_A.png".
         imageFileName = imageFileName.Replace("+", "_").Replace("#", "_")
@@ -221,10 +221,10 @@ Partial Public Class ProjectData
 
             Dim lockItemIdentifier As String = GlobalFunctions.UserInfo.id & "," & GlobalFunctions.PID & "," & btbi.BuildingId
 
-            ' The list is parsed only when it holds a ";". A single entry or an empty setting goes
-            ' to the Else branch, which overwrites it with this identifier. Example stored value:
+            ' Any stored list, one entry included, is parsed and this identifier appended when
+            ' missing. Only an empty setting goes to the Else branch. Example stored value:
             ' "5,12,3;5,12,7".
-            If Not String.IsNullOrEmpty(My.Settings.LockedBuildings) AndAlso My.Settings.LockedBuildings.Contains(";") Then
+            If Not String.IsNullOrEmpty(My.Settings.LockedBuildings) Then
                 Dim isLocked As Boolean = False
                 'split
                 For Each lockedItemIdentifierInSettings In My.Settings.LockedBuildings.Split(";")
@@ -241,7 +241,7 @@ Partial Public Class ProjectData
                     My.Settings.Save()
                 End If
             Else
-                'simple case, just one or not initialized yet
+                'simple case, not initialized yet
                 My.Settings.LockedBuildings = lockItemIdentifier
                 My.Settings.Save()
             End If
@@ -258,6 +258,7 @@ Partial Public Class ProjectData
                 lockstatus.LastUpdated = HomeWindow2.Instance.AltMsgService.GetItemLastSavedDate(GlobalFunctions.PID, Nothing, btbi.BuildingId, LockedItemType.Building)
                 btbi.RefreshLockedStatus(lockstatus)
             Catch ex As Exception
+                Return False
             End Try
             Return True
         Catch ex As Exception
@@ -317,6 +318,7 @@ Partial Public Class ProjectData
                 lockstatus.LastUpdated = HomeWindow2.Instance.AltMsgService.GetItemLastSavedDate(GlobalFunctions.PID, Nothing, btbi.BuildingId, LockedItemType.Building)
                 btbi.RefreshLockedStatus(lockstatus)
             Catch ex As Exception
+                Return False
             End Try
             Return True
         Catch ex As Exception
@@ -346,7 +348,7 @@ Partial Public Class ProjectData
             ' user and project.
             Dim lockItemIdentifier As String = GlobalFunctions.UserInfo.id & "," & GlobalFunctions.PID
 
-            If Not String.IsNullOrEmpty(My.Settings.LockedCampusMaps) AndAlso My.Settings.LockedCampusMaps.Contains(";") Then
+            If Not String.IsNullOrEmpty(My.Settings.LockedCampusMaps) Then
                 Dim isLocked As Boolean = False
                 'split
                 For Each lockedItemIdentifierInSettings In My.Settings.LockedCampusMaps.Split(";")
@@ -362,7 +364,7 @@ Partial Public Class ProjectData
                     My.Settings.Save()
                 End If
             Else
-                'simple case, just one or not initialized yet
+                'simple case, not initialized yet
                 My.Settings.LockedCampusMaps = lockItemIdentifier
                 My.Settings.Save()
             End If
@@ -378,6 +380,7 @@ Partial Public Class ProjectData
                 lockstatus.LastUpdated = HomeWindow2.Instance.AltMsgService.GetItemLastSavedDate(GlobalFunctions.PID, Nothing, Nothing, LockedItemType.Project)
                 cmtbi.RefreshLockedStatus(lockstatus)
             Catch ex As Exception
+                Return False
             End Try
             Return True
         Catch ex As Exception
@@ -430,6 +433,7 @@ Partial Public Class ProjectData
                 lockstatus.LastUpdated = HomeWindow2.Instance.AltMsgService.GetItemLastSavedDate(GlobalFunctions.PID, Nothing, Nothing, LockedItemType.Project)
                 cmtbi.RefreshLockedStatus(lockstatus)
             Catch ex As Exception
+                Return False
             End Try
             Return True
         Catch ex As Exception
@@ -458,7 +462,7 @@ Partial Public Class ProjectData
             ' ParentBuilding throws here, after the timer has started, and False is returned.
             Dim lockItemIdentifier As String = GlobalFunctions.UserInfo.id & "," & GlobalFunctions.PID & "," & ftbi.ParentBuilding.BuildingId & "," & ftbi.MapID
 
-            If Not String.IsNullOrEmpty(My.Settings.LockedFloors) AndAlso My.Settings.LockedFloors.Contains(";") Then
+            If Not String.IsNullOrEmpty(My.Settings.LockedFloors) Then
                 Dim isLocked As Boolean = False
                 'split
                 For Each lockedItemIdentifierInSettings In My.Settings.LockedFloors.Split(";")
@@ -474,7 +478,7 @@ Partial Public Class ProjectData
                     My.Settings.Save()
                 End If
             Else
-                'simple case, just one or not initialized yet
+                'simple case, not initialized yet
                 My.Settings.LockedFloors = lockItemIdentifier
                 My.Settings.Save()
             End If
@@ -490,6 +494,7 @@ Partial Public Class ProjectData
                 lockstatus.LastUpdated = HomeWindow2.Instance.AltMsgService.GetItemLastSavedDate(GlobalFunctions.PID, ftbi.ParentBuilding.BuildingId, ftbi.MapID, LockedItemType.Floor)
                 ftbi.RefreshLockedStatus(lockstatus)
             Catch ex As Exception
+                Return False
             End Try
 
             Return True

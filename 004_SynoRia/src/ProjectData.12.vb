@@ -79,6 +79,7 @@ Partial Public Class ProjectData
                 ftbi.RefreshLockedStatus(status)
 
             Catch ex As Exception
+                Return False
             End Try
 
 
@@ -459,6 +460,7 @@ Partial Public Class ProjectData
             xmlString = _RENTETORWebService.GetCampus(PID)
         Catch ex As Exception
             fetched = False
+            HomeWindow2.Instance.InfoBarControl1.ShowError("'Campus Map' could not be reloaded: " & ex.Message)
         End Try
         If Not String.IsNullOrEmpty(xmlString) Then
             ' A new graph panel is applied only when XML was received, so a failed fetch keeps

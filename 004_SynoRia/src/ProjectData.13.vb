@@ -31,11 +31,11 @@ Partial Public Class ProjectData
         HomeWindow2.Instance.ShowLoadingBuildingBusyIndicator("'Campus Map' is loading.")
         Dim addedCampusLayout As String = ""
         Try
-            ' A failed call leaves the layout empty, so parsing is skipped. The campus is still
-            ' marked saved and the busy indicator is still hidden below.
+            ' A failed call is reported and leaves the layout empty, so parsing is skipped. The
+            ' campus is still marked saved and the busy indicator is still hidden below.
             addedCampusLayout = _RENTETORWebService.GetCampus(GlobalFunctions.PID)
         Catch ex As Exception
-
+            HomeWindow2.Instance.InfoBarControl1.ShowError("The new 'Campus Map' could not be loaded: " & ex.Message)
         End Try
         If Not String.IsNullOrEmpty(addedCampusLayout) Then
             ' Monitoring is off while the layout is rebuilt and is switched back on only on this
@@ -101,10 +101,12 @@ Partial Public Class ProjectData
         HomeWindow2.Instance.InfoBarControl1.ShowInfo(ftbi.LockStatus.LockedByName & " has saved changes to " & floorName & ".")
         HomeWindow2.Instance.ShowLoadingBuildingBusyIndicator(floorName & " is reloading.")
         Dim addedFloorLayout As String = ""
+        Dim fetched As Boolean = True
         Try
             addedFloorLayout = _RENTETORWebService.GetFloor(GlobalFunctions.PID, ftbi.MapID)
         Catch ex As Exception
-
+            fetched = False
+            HomeWindow2.Instance.InfoBarControl1.ShowError(floorName & " could not be reloaded: " & ex.Message)
         End Try
         If Not String.IsNullOrEmpty(addedFloorLayout) Then
             GlobalFunctions.DoMonitorBuildingFloorChanges = False
@@ -132,8 +134,8 @@ Partial Public Class ProjectData
             Next
             GlobalFunctions.DoMonitorBuildingFloorChanges = True
         End If
-        ' These lines run even when the fetch failed or returned nothing. The current floor number
-        ' is then recorded as good and marked used anyway.
+        ' These lines run even when the fetch failed or returned nothing, since the floor keeps
+        ' its number either way.
         ftbi.LastGoodFloorNum = ftbi.FloorNumber
         ' ElementAtOrDefault(0) returns Nothing when no AllowedFloorNumbers entry matches
         ' FloorNumber, and reading .used then throws. The building must already list this floor
@@ -141,7 +143,7 @@ Partial Public Class ProjectData
         If Not ftbi.ParentBuilding.AllowedFloorNumbers.Where(Function(fni) fni.number = ftbi.FloorNumber).ElementAtOrDefault(0).used Then
             ftbi.ParentBuilding.AllowedFloorNumbers.Where(Function(fni) fni.number = ftbi.FloorNumber).ElementAtOrDefault(0).used = True
         End If
-        ftbi.IsFloorSaved = True
+        If fetched Then ftbi.IsFloorSaved = True
         Console.WriteLine("LoadUpdatedFloor() Finished!")
         HomeWindow2.Instance.HideLoadingBuildingBusyIndicator()
         ' A force-closed floor is cleared in both branches. It is reselected only when no graph is
@@ -169,7 +171,7 @@ Partial Public Class ProjectData
         Try
             addedFloorLayout = _RENTETORWebService.GetFloor(GlobalFunctions.PID, ftbi.MapID)
         Catch ex As Exception
-
+            HomeWindow2.Instance.InfoBarControl1.ShowError(buildingname & "'s new floor could not be loaded: " & ex.Message)
         End Try
         If Not String.IsNullOrEmpty(addedFloorLayout) Then
             GlobalFunctions.DoMonitorBuildingFloorChanges = False
@@ -393,7 +395,7 @@ Public Class AddedItem
         For i As Integer = 0 To fis.Length - 1
             Dim fi As FieldInfo = fis(i)
             Dim val As String = fi.GetValue(Me)
-            val = val.Replace(ControlChars.Quote, "'")
+            If Not IsNothing(val) Then val = val.Replace(ControlChars.Quote, "'")
             rs = rs & ControlChars.Quote & fi.Name & ControlChars.Quote & ":" & ControlChars.Quote & val & ControlChars.Quote
             If totalFields > 1 AndAlso i < fis.Length - 1 Then
                 rs = rs & ","
@@ -435,7 +437,7 @@ Public Class DeletedItem
         For i As Integer = 0 To fis.Length - 1
             Dim fi As FieldInfo = fis(i)
             Dim val As String = fi.GetValue(Me)
-            val = val.Replace(ControlChars.Quote, "'")
+            If Not IsNothing(val) Then val = val.Replace(ControlChars.Quote, "'")
             rs = rs & ControlChars.Quote & fi.Name & ControlChars.Quote & ":" & ControlChars.Quote & val & ControlChars.Quote
             If totalFields > 1 AndAlso i < fis.Length - 1 Then
                 rs = rs & ","

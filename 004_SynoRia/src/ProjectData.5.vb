@@ -187,8 +187,7 @@ Partial Public Class ProjectData
     End Sub
 
     ''' <summary>
-    ''' Same steps as the floor overload. Here the placeholder build has no Try, so a layout with no
-    ''' Campus element or no nodes throws out of this method.
+    ''' Same steps as the floor overload.
     ''' </summary>
     Private Sub DownloadMap(ByRef cmtbi As CampusMapToolBoxItem, ByVal ImageName As String)
         Dim TmpImg As New BitmapImage
@@ -231,7 +230,9 @@ Partial Public Class ProjectData
                 TmpImg.EndInit()
             Else
                 Dim doc As XDocument = XDocument.Parse(xmlDataStr)
-                ' Max and Min throw InvalidOperationException when there are no nodes.
+                Try
+                ' Max and Min throw InvalidOperationException when there are no nodes. The Catch
+                ' then leaves TmpImg as an uninitialised BitmapImage, as in the floor overload.
                 Dim c As IEnumerable(Of XElement) = doc.Root.Elements("Campus").First.Descendants("node")
                 Dim CamMaxX As Integer = c.Max(Function(xn) CInt(xn.Attribute("x").Value))
                 Dim CamMaxY As Integer = c.Max(Function(xn) CInt(xn.Attribute("y").Value))
@@ -262,6 +263,9 @@ Partial Public Class ProjectData
                 TmpImg.EndInit()
                 ImageByte = outStream.ToArray()
                 outStream.Close()
+                Catch ex As Exception
+
+                End Try
 
             End If
         End If

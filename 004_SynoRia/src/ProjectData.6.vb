@@ -93,7 +93,7 @@ Partial Public Class ProjectData
             Dim MapElement = opXmlDoc.CreateElement("map")
             ' Only the file name is kept, with '+' and '#' turned into '_'. For example,
             ' "C:\maps\Floor#2+B.png" is written as "Floor_2_B.png".
-            Dim mapPath As String = Path.GetFileName(CampusMap.MyGraphPanel.MapImagePath)
+            Dim mapPath As String = If(Path.GetFileName(CampusMap.MyGraphPanel.MapImagePath), "")
             mapPath = mapPath.Replace("+", "_").Replace("#", "_")
             MapElement.SetAttribute("path", mapPath)
             CampusElement.AppendChild(MapElement)

@@ -101,6 +101,7 @@ Public Class GraphAndDataTests
         Dim t As New Date(2024, 1, 2, 3, 4, 5)
         Dim lock = JsonConvert.DeserializeObject(Of PushLockStatus)(New PushLockStatus(7, 3, 9, LockedItemType.Floor, True, 42, t, "Ann ""A"" Lee", t).ToJson)
         Assert.Equal({7, 3, 9, LockedItemType.Floor, True, 42, "Ann 'A' Lee", t}, {lock.PID, lock.ParentItemID, lock.ItemID, lock.LockType, lock.IsLocked, lock.LockedById, lock.LockedByName, lock.LockedAsOf})
+        Assert.Equal("", JsonConvert.DeserializeObject(Of AddedItem)(New AddedItem With {.PID = 7}.ToJson).ItemName)
     End Sub
 
     <Fact>

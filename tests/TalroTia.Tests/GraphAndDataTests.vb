@@ -70,6 +70,16 @@ Public Class GraphAndDataTests
         Assert.All(lift.AssocFloorNodes, Sub(f) Assert.Contains(f.FlrNode.ToString, saved))
     End Sub
 
+    <Theory>
+    <InlineData(False, 10)>
+    <InlineData(True, 0)>
+    Public Sub ClosestArcSkipsImpassableArcsUnlessTold(ignorePassable As Boolean, expectedY As Double)
+        Dim g As New Graph
+        Dim n = Build(g, {{0, 0}, {10, 0}, {0, 10}, {10, 10}}, {{0, 1}, {2, 3}})
+        n(0).ArcGoingTo(n(1)).Passable = False : n(1).ArcGoingTo(n(0)).Passable = False
+        Assert.Equal(expectedY, g.ClosestArc(5, 1, 0, 0, ignorePassable).StartNode.Y)
+    End Sub
+
     Private Shared Function Receive(Of T)(tag As String, json As String) As T
         Return JsonConvert.DeserializeObject(Of T)((tag & json).Replace(tag, ""))
     End Function
@@ -84,6 +94,7 @@ Public Class GraphAndDataTests
         Assert.Equal({7, LockedItemType.Building, -1, 12, True}, {used.PID, used.ItemType, used.ParentID, used.ItemID, used.IsFrozen})
         Dim num = Receive(Of UsedFloorNumber)("UsedFloorNumber", New UsedFloorNumber(7, 4, -2, False).ToJson)
         Assert.Equal({7, 4, -2, False}, {num.PID, num.ParentID, num.FloorNumber, num.IsFrozen})
+        Assert.Equal("", Receive(Of AddedItem)("AddedItem", New AddedItem With {.PID = 7}.ToJson).ItemName)
     End Sub
 
     <Theory>
