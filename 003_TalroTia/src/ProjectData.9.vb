@@ -366,7 +366,8 @@ Public Class PushLockStatus
 End Class
 
 ''' <summary>
-''' Same serialization rules as PushLockStatus; ItemName has no default.
+''' Same serialization rules as PushLockStatus, except that a field holding Nothing, such as
+''' ItemName, which has no default, is written as an empty string.
 ''' </summary>
 Public Class AddedItem
     Public PID As Integer

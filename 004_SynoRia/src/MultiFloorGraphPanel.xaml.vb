@@ -1298,9 +1298,10 @@ RestartSearch:
 
     ''' <summary>
     ''' Handles removal of one elevator from a group. The deleted elevator is no longer in the
-    ''' group, so every lift arc with either end on a remaining elevator is removed. With one or no
-    ''' elevators left the group itself goes, because a lift needs at least two floors. Otherwise
-    ''' the group is rebuilt from its remaining elevators.
+    ''' group, so every lift arc with either end on a remaining elevator is removed, unless both
+    ''' ends are stops of another group. With one or no elevators left the group itself goes,
+    ''' because a lift needs at least two floors. Otherwise the group is rebuilt from its remaining
+    ''' elevators.
     ''' </summary>
     Private Sub Elevator_ToolBox_ByRef_ElevatorDeleted(sender As VerticalLiftEx)
         tmrFindPath.Stop()
@@ -1315,7 +1316,7 @@ RestartSearch:
                         If ac.EllipseEx_Start.TrueID = el.EllipseControlTrueId Then IstartEC_Found = True
                         If ac.EllipseEx_End.TrueID = el.EllipseControlTrueId Then IEndEC_Found = True
 
-                        If IstartEC_Found OrElse IEndEC_Found Then
+                        If (IstartEC_Found OrElse IEndEC_Found) AndAlso Not GlobalFunctions.CurrentlySelectedBuilding.ElevatorGroups.Any(Function(g) g IsNot sender AndAlso g.Elevators.Any(Function(x) x.EllipseControlTrueId = ac.EllipseEx_Start.TrueID) AndAlso g.Elevators.Any(Function(x) x.EllipseControlTrueId = ac.EllipseEx_End.TrueID)) Then
                             For Each a As Arc In ac.Arcs
                                 Plotter.RemoveArc(a, True)
                             Next
@@ -1339,7 +1340,7 @@ RestartSearch:
                         If ac.EllipseEx_Start.TrueID = el.EllipseControlTrueId Then IstartEC_Found = True
                         If ac.EllipseEx_End.TrueID = el.EllipseControlTrueId Then IEndEC_Found = True
 
-                        If IstartEC_Found OrElse IEndEC_Found Then
+                        If (IstartEC_Found OrElse IEndEC_Found) AndAlso Not GlobalFunctions.CurrentlySelectedBuilding.ElevatorGroups.Any(Function(g) g IsNot sender AndAlso g.Elevators.Any(Function(x) x.EllipseControlTrueId = ac.EllipseEx_Start.TrueID) AndAlso g.Elevators.Any(Function(x) x.EllipseControlTrueId = ac.EllipseEx_End.TrueID)) Then
                             For Each a As Arc In ac.Arcs
                                 Plotter.RemoveArc(a, True)
                             Next

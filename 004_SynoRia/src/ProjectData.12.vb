@@ -19,8 +19,8 @@ Partial Public Class ProjectData
 
     ''' <summary>
     ''' Removes this floor's entry from the LockedFloors setting, saves it, then records the
-    ''' unlock on the service. Returns True even if the service step fails. Returns False only
-    ''' if the local step throws, and by then the timer is already stopped.
+    ''' unlock on the service. Returns False if the service step or the local step fails, and by
+    ''' then the timer is already stopped.
     ''' </summary>
     Public Function UnlockFloor(ByVal ftbi As FloorToolBoxItem) As Boolean
         Try

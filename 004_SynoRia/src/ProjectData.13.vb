@@ -344,8 +344,8 @@ Public Class PushLockStatus
         Dim totalFields As Integer = fis.Length
         For i As Integer = 0 To fis.Length - 1
             Dim fi As FieldInfo = fis(i)
-            ' Every field is read through a String variable, so a Nothing value such as an unset
-            ' ItemName makes Replace throw. Set all string fields before calling ToJson.
+            ' Every field is read through a String variable, so a Nothing value makes Replace
+            ' throw. Set all string fields before calling ToJson.
             Dim val As String = fi.GetValue(Me)
             val = val.Replace(ControlChars.Quote, "'")
             ' Every value is written as a quoted string, numbers included, and double quotes
