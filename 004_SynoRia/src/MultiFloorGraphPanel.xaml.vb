@@ -243,19 +243,9 @@ Public Class MultiFloorGraphPanel
                 RemoveHandler _Elevator_ToolBox_ByRef.TreeViewItem_MouseOut, AddressOf TreeViewItem_MouseOut
                 AddHandler _Elevator_ToolBox_ByRef.TreeViewItem_MouseOut, AddressOf TreeViewItem_MouseOut
             End If
+            ' The groups are wired again by the handler that wires groups added to the building.
+            ElevatorGroups_CollectionChanged(GlobalFunctions.CurrentlySelectedBuilding.ElevatorGroups, New Specialized.NotifyCollectionChangedEventArgs(Specialized.NotifyCollectionChangedAction.Add, GlobalFunctions.CurrentlySelectedBuilding.ElevatorGroups))
             For Each vle As VerticalLiftEx In GlobalFunctions.CurrentlySelectedBuilding.ElevatorGroups
-                RemoveHandler vle.DeleteRequested, AddressOf Elevator_ToolBox_ByRef_DeleteGroupRequested
-                AddHandler vle.DeleteRequested, AddressOf Elevator_ToolBox_ByRef_DeleteGroupRequested
-                RemoveHandler vle.ElevatorDeleted, AddressOf Elevator_ToolBox_ByRef_ElevatorDeleted
-                AddHandler vle.ElevatorDeleted, AddressOf Elevator_ToolBox_ByRef_ElevatorDeleted
-                RemoveHandler vle.DirectionChanged, AddressOf Elevator_Toolbox_ByRef_DirectionChanged
-                AddHandler vle.DirectionChanged, AddressOf Elevator_Toolbox_ByRef_DirectionChanged
-                RemoveHandler vle.IsDisabledChanged, AddressOf Elevator_Toolbox_ByRef_IsDisabledChanged
-                AddHandler vle.IsDisabledChanged, AddressOf Elevator_Toolbox_ByRef_IsDisabledChanged
-                RemoveHandler vle.TypeChanged, AddressOf Elevator_Toolbox_ByRef_TypeChanged
-                AddHandler vle.TypeChanged, AddressOf Elevator_Toolbox_ByRef_TypeChanged
-                RemoveHandler vle.WeightChanged, AddressOf Elevator_Toolbox_ByRef_WeightChanged
-                AddHandler vle.WeightChanged, AddressOf Elevator_Toolbox_ByRef_WeightChanged
                 For i As Integer = ArcsPanel.Children.Count - 1 To 0 Step -1
                     Dim ac As ArcControl = ArcsPanel.Children(i)
                     If ac.IsElevator Then
